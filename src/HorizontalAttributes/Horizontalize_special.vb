@@ -33,7 +33,7 @@ Public Class Commands2
         Dim myBlock As BlockReference
         Dim myObjId As ObjectId
 
-        myDocument = MdiActiveDocument
+        myDocument = DocumentManager.MdiActiveDocument
         myEditor = myDocument.Editor
 
         'PromptEntityOptions to choose a block reference
@@ -92,7 +92,7 @@ Public Class Commands2
         Dim myBlock As BlockReference
         Dim myObjId As ObjectId
 
-        myDocument = MdiActiveDocument
+        myDocument = DocumentManager.MdiActiveDocument
         myEditor = myDocument.Editor
 
         'PromptEntityOptions to choose a block reference

@@ -1,0 +1,26 @@
+''' <summary>
+''' Runs a script through the stand-in host (stubs/acad) in a fresh application domain, so that each
+''' test starts a new AutoCAD session (a new drawing, no overrules registered), and returns what the
+''' host printed: the prompts, the messages and, at the end, the drawing.
+''' </summary>
+Public Class Session
+    Inherits MarshalByRefObject
+
+    Public Function Run(script As String) As String
+        Dim output As New IO.StringWriter()
+        Console.SetIn(New IO.StringReader(script))
+        Console.SetOut(output)
+        acad.Host.Main({GetType(zalranex.AutoRebar.Initialization).Assembly.Location})
+        Return output.ToString()
+    End Function
+
+    Public Shared Function Script(ParamArray lines As String()) As String
+        Dim domain = AppDomain.CreateDomain("AutoCAD", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            Dim session = CType(domain.CreateInstanceAndUnwrap(GetType(Session).Assembly.FullName, GetType(Session).FullName), Session)
+            Return session.Run(String.Join(vbLf, lines) & vbLf)
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Function
+End Class
