@@ -144,8 +144,8 @@ Public Class AutoRebarEvents
     Private Sub UpdateLinkedHandles(db As Database, id As ObjectId)
         ' Ids erased or invalid by the time the command ends are skipped.
         If Not id.IsNull AndAlso Not id.IsErased AndAlso id.IsValid Then
-            ' Opened only to read the object. It is disposed without Commit.
-            Using db.TransactionManager.StartTransaction()
+            ' Committed, so that the refreshes made inside it are kept.
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
                 Dim dbObj As DBObject = id.GetObject(OpenMode.ForRead)
                 ' Only a polyline with rebar XData, a line with mark XData, or a dimension with
                 ' dimension XData leads to an update.
@@ -166,6 +166,7 @@ Public Class AutoRebarEvents
                     If XdataDimension.ContainsDimensionXData(Dimension) Then _
                     Call UpdateObjectsLinkedToDimension(db, Dimension)
                 End If
+                tr.Commit()
             End Using
 
         End If

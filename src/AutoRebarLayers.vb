@@ -71,6 +71,16 @@ Public Class AutoRebarLayers
         ' colour at the same index in listaColori.
         Dim lista() As String = New String() {AutoRebarLayers.BarreDinamiche.Name, AutoRebarLayers.BarreStatiche.Name, AutoRebarLayers.SimboliAnnotazioni.Name, AutoRebarLayers.Marks.Name, AutoRebarLayers.ExplodedMarks.Name, AutoRebarLayers.BBS.Name, AutoRebarLayers.ExplodedBBS.Name, AutoRebarLayers.Calls.Name, AutoRebarLayers.ExplodedCalls.Name, AutoRebarLayers.SecBars.Name, AutoRebarLayers.ExplodedSecBars.Name}
         Dim listaColori As Short() = New Short() {AutoRebarLayers.BarreDinamiche.ColorIndex, AutoRebarLayers.BarreStatiche.ColorIndex, AutoRebarLayers.SimboliAnnotazioni.ColorIndex, AutoRebarLayers.Marks.ColorIndex, AutoRebarLayers.ExplodedMarks.ColorIndex, AutoRebarLayers.BBS.ColorIndex, AutoRebarLayers.ExplodedBBS.ColorIndex, AutoRebarLayers.Calls.ColorIndex, AutoRebarLayers.ExplodedCalls.ColorIndex, AutoRebarLayers.SecBars.ColorIndex, AutoRebarLayers.ExplodedSecBars.ColorIndex}
+        Controlla(databaseIn, lista, listaColori)
+    End Sub
+
+    ''' <summary>
+    ''' Makes sure each layer of lista exists, is thawed and is unlocked, all in one transaction,
+    ''' and returns their ids in the order of lista. A missing layer gets the colour index at the
+    ''' same position in listaColori.
+    ''' </summary>
+    Public Shared Function Controlla(ByVal databaseIn As Database, ByVal lista() As String, ByVal listaColori As Short()) As ObjectId()
+        Dim ids(lista.Count - 1) As ObjectId
 
         Using tr As Transaction = databaseIn.TransactionManager.StartTransaction
             Dim tLayer As LayerTable = DirectCast(databaseIn.LayerTableId.GetObject(OpenMode.ForRead), LayerTable)
@@ -93,10 +103,11 @@ Public Class AutoRebarLayers
                 End If
             Next
 
-            ' This runs after creation, so tLayer(Item) finds every name, including layers
-            ' just added.
-            For Each Item As String In lista
-                Dim ltr As LayerTableRecord = DirectCast(tLayer(Item).GetObject(OpenMode.ForRead), LayerTableRecord)
+            ' This runs after creation, so tLayer finds every name, including layers just
+            ' added.
+            For i As Integer = 1 To lista.Count
+                ids(i - 1) = tLayer(lista(i - 1))
+                Dim ltr As LayerTableRecord = DirectCast(ids(i - 1).GetObject(OpenMode.ForRead), LayerTableRecord)
                 Dim unfroze As Boolean = False
                 If ltr.IsFrozen = True Then
                     ltr.UpgradeOpen()
@@ -116,6 +127,7 @@ Public Class AutoRebarLayers
             ' thaw and unlock changes.
             tr.Commit()
         End Using
-    End Sub
+        Return ids
+    End Function
 
 End Class

@@ -128,7 +128,7 @@ Public Class BBS
             maxCount = Math.Max(maxCount, n(i - 1))
         Next
         Dim minTitleHeigth_ud As Double
-        Dim bendingSchedule As BendingScheduleOptions = Options.Current.BendingSchedule
+        Dim bendingSchedule As New Options.Current.BendingSchedule
         minTitleHeigth_ud = bendingSchedule.TableTextHeigh_ud(Options.Current.ScaleForBendingSchedule)
         ' The header height depends only on the largest number of title lines. With 2 lines, a
         ' text height of 2.5 and a gap of 1, it is 2 × 2.5 + 1 × 1 = 6, before the padding on the

@@ -65,7 +65,7 @@ Public Class CommandArEdit
          ' The names must match the stored registered-application names exactly. Unknown names do
          ' nothing.
          Select Case regAppName
-            Case "AReb.RebarX"
+            Case "AReb.Rebar"
                EditRebarX(entId)
 
             Case "AReb.Stirrup"
@@ -74,10 +74,10 @@ Public Class CommandArEdit
             Case Else
                Dim commandX_Edit As New Commands.CommandX_Edit
                Select Case regAppName
-                  Case "AReb.Crosshair"
+                  Case "AReb.SecBar"
                      commandX_Edit.EditCrosshair(entId)
 
-                  Case "AReb.Crosshairs"
+                  Case "AReb.SecBars"
                      commandX_Edit.EditCrosshairs(entId)
 
                   Case "AReb.Loop"
@@ -86,10 +86,10 @@ Public Class CommandArEdit
                   Case "AReb.Spiral"
                      commandX_Edit.EditSpiral(entId)
 
-                  Case "AReb.MarkX"
+                  Case "AReb.Mark"
                      commandX_Edit.EditMarkX(entId)
 
-                  Case "AReb.Callout"
+                  Case "AReb.Call"
                      commandX_Edit.EditCallX(entId)
 
                End Select
@@ -111,7 +111,7 @@ Public Class CommandArEdit
    Public Shared Sub EditRebarX(ByVal entId As ObjectId)
 
       Dim db As Database = entId.Database
-      Dim x As New XdataRebarX
+      Dim x As New XdataRebar
 
       ' The transaction spans reading, the dialog and writing, and commits even on Cancel. In that
       ' case nothing has been written.

@@ -10,7 +10,18 @@ Public Class CommandCall
 
     Public Shared Sub Run()
 
+        zalranex.AutoRebarX.Commands.CommandX.Start()
         If Version.IsOk(False, Utility.TypeOfAutoRebarObject.MarkCall) = False Then Exit Sub
+
+        PlaceCallout()
+
+    End Sub
+
+    ''' <summary>
+    ''' The command after the licence check: asks for the mark, the insertion point and the
+    ''' rotation, and draws the callout.
+    ''' </summary>
+    Public Shared Sub PlaceCallout()
 
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim isLineAlreadySet As Boolean

@@ -21,6 +21,16 @@ Public Class CommandExplodeAll
 
         If Not Version.IsOk(True, Utility.TypeOfAutoRebarObject.None) Then Exit Sub
 
+        ExplodeAllObjects()
+
+    End Sub
+
+    ''' <summary>
+    ''' The command after the licence check: asks whether to save a backup, then replaces every
+    ''' AutoRebar object and the bending schedule with standard entities.
+    ''' </summary>
+    Public Sub ExplodeAllObjects()
+
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
 
@@ -229,7 +239,7 @@ Public Class CommandExplodeAll
         Next
 
         For Each cl As MarkCall In calls
-            cl.DrawMe()
+            cl.DrawMe(space, False)
             cl.Dispose()
         Next
 
@@ -278,7 +288,7 @@ Public Class CommandExplodeAll
                 Exit Sub
             End If
 
-            Dim bid As ObjectIdCollection = blktbl("AutoRebar_BBS").GetObject(OpenMode.ForRead).GetBlockReferenceIds(False, False)
+            Dim bid As ObjectIdCollection = CType(blktbl("AutoRebar_BBS").GetObject(OpenMode.ForRead), BlockTableRecord).GetBlockReferenceIds(False, False)
 
             If bid.Count = 0 Then
                 tr.Commit()

@@ -4,6 +4,7 @@ Imports Autodesk.AutoCAD.ApplicationServices.Core
 Public Class CommandExplodeSelected
 
     Public Shared Sub Run()
+        zalranex.AutoRebarX.Commands.CommandX.Start()
         Dim doc = Application.DocumentManager.MdiActiveDocument
         Dim result As EditorInput.PromptSelectionResult = doc.Editor.SelectImplied
 

@@ -81,7 +81,7 @@ Public Class CommandPRebar
         If TypeOf (ent) Is Polyline Then
           ' A polyline that already carries rebar xdata is left unchanged, and the user is asked
           ' to pick another polyline instead.
-          If XdataX.HasXdataX(ent, "AReb.RebarX") Then
+          If XdataX.HasXdataX(ent, "AReb.Rebar") Then
             writeXdata = False
           Else
             writeXdata = True
@@ -104,17 +104,17 @@ Public Class CommandPRebar
     ' only after the xdata write.
     If writeXdata Then
       'Write xdata
-      Dim xdata = New XdataRebarX With {
+      Dim xdata = New XdataRebar With {
         .Diameter_ud = diameter_ud,
         .Direction = Vector3d.XAxis.RotateBy(doc.UcsAngle(), Vector3d.ZAxis),
-        .Hide045 = Options.Current.LocalDimension.Hide45,
-        .Hide090 = Options.Current.LocalDimension.Hide90,
+        .Hide45 = Options.Current.LocalDimension.Hide45,
+        .Hide90 = Options.Current.LocalDimension.Hide90,
         .Hide135 = Options.Current.LocalDimension.Hide135,
-        .DisplayDimensions = Options.Current.Rebar.IncludeLocalDimensions,
+        .IncludeLocalDimensions = Options.Current.Rebar.IncludeLocalDimensions,
         .Modality = Options.Current.Rebar.Modality,
         .Scale = Options.Current.Scale,
-        .SpecialEnd1 = SpecialEndType.None,
-        .SpecialEnd2 = SpecialEndType.None
+        .SpecialEnd1Type = SpecialEnd.SpecialEndType.None,
+        .SpecialEnd2Type = SpecialEnd.SpecialEndType.None
       }
 
       '#Step 1: Register app name

@@ -30,14 +30,15 @@ Public Class CommandRebar
     ''' </summary>
     Public Shared Sub Run()
 
+        zalranex.AutoRebarX.Commands.CommandX.Start()
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
 
         Dim mod_ As Rebar.Modality = Options.Current.Rebar.Modality
         Dim includeLocalDimensions As Boolean = Options.Current.Rebar.IncludeLocalDimensions
         Dim overruling As Boolean = Options.Current.Rebar.IsOverruling
         Dim hiddata As HideData = New HideData(Options.Current.LocalDimension.Hide45, Options.Current.LocalDimension.Hide90, Options.Current.LocalDimension.Hide135)
-        Dim startEndType As SpecialEndType = CInt(Store.Get(Store.Item.RebarSpecialEndStart))
-        Dim endEndType As SpecialEndType = CInt(Store.Get(Store.Item.RebarSpecialEndEnd))
+        Dim startEndType As SpecialEnd.SpecialEndType = CInt(Store.Get(Store.Item.RebarSpecialEndStart))
+        Dim endEndType As SpecialEnd.SpecialEndType = CInt(Store.Get(Store.Item.RebarSpecialEndEnd))
 
         Dim r As Rebar = Nothing
         Dim diam As Double

@@ -29,7 +29,7 @@ Public Class CurvedSection
             If mArco3d.Radius > 0 Then
                 Try
                     Dim lTangente1 = CType(mArco3d.GetTangent(PointInitial), LinearEntity3d)
-                    Return lTangente1.Direction.MultiplyBy(-1)
+                    Return lTangente1.Direction
                 Catch ex As Exception
                     Return mArco3d.StartPoint.GetVectorTo(mArco3d.EndPoint).GetNormal
                 End Try
@@ -43,7 +43,7 @@ Public Class CurvedSection
             If mArco3d.Radius > 0 Then
                 Try
                     Dim lTangente2 = CType(mArco3d.GetTangent(PointFinal), LinearEntity3d)
-                    Return lTangente2.Direction.MultiplyBy(-1)
+                    Return lTangente2.Direction
                 Catch ex As Exception
                     Return mArco3d.StartPoint.GetVectorTo(mArco3d.EndPoint).GetNormal
                 End Try
@@ -104,5 +104,15 @@ Public Class CurvedSection
     End Sub
     Public Sub New(startPoint As Point3d, pointOnArc As Point3d, endPoint As Point3d)
         mArco3d = New CircularArc3d(startPoint, pointOnArc, endPoint)
+    End Sub
+    ''' <summary>
+    ''' The arc leaving startPoint along startTangent and ending at endPoint. It turns through twice
+    ''' the signed angle from the tangent to the chord, on half the chord over the sine of that
+    ''' angle: a chord of 2 at 45° to the tangent gives a quarter circle of radius √2.
+    ''' </summary>
+    Public Sub New(startPoint As Point3d, startTangent As Vector3d, endPoint As Point3d)
+        Me.New(startPoint, startTangent,
+               startPoint.DistanceTo(endPoint) / (2 * Math.Abs(Math.Sin(Utility.SignedAngleFromVaToVb(startTangent, startPoint.GetVectorTo(endPoint))))),
+               2 * Utility.SignedAngleFromVaToVb(startTangent, startPoint.GetVectorTo(endPoint)))
     End Sub
 End Class

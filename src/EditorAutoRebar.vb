@@ -253,7 +253,7 @@ Public Class EditorAutoRebar
         Return myPromptKeywordResult
     End Function
     ''' <summary>
-    ''' Repeats the pick until a lightweight polyline carrying "AReb.RebarX" extended data is
+    ''' Repeats the pick until a lightweight polyline carrying "AReb.Rebar" extended data is
     ''' chosen, or the status is not OK. Rejected picks re-prompt without a message.
     ''' </summary>
     Public Shared Function GetRebar() As PromptEntityResult
@@ -279,7 +279,7 @@ Public Class EditorAutoRebar
             Using trans As Transaction = doc.TransactionManager.StartTransaction
                 myEnt = CType(entres.ObjectId.GetObject(OpenMode.ForRead), Polyline)
 
-                If AutoRebarX.Xdata.XdataX.HasXdataX(myEnt, "AReb.RebarX") Then
+                If AutoRebarX.Xdata.XdataX.HasXdataX(myEnt, "AReb.Rebar") Then
                     Exit While
                 End If
             End Using
@@ -307,8 +307,6 @@ Public Class EditorAutoRebar
             Using trans As Transaction = doc.TransactionManager.StartTransaction
                 myEnt = CType(entres.ObjectId.GetObject(OpenMode.ForRead), Polyline)
 
-                ' This pick is accepted on XdataRebar.ContainsRebarXData, not on the "AReb.RebarX"
-                ' name that GetRebar checks.
                 If XdataRebar.ContainsRebarXData(myEnt) Then
                     Exit While
                 End If

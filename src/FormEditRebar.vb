@@ -46,7 +46,7 @@ Public Class FormEditRebar
 	''' item lists; other values make the SelectedIndex assignments throw. Set Disable_TrimEnds
 	''' before calling this.
 	''' </summary>
-	Public Sub Read(ByVal xd As XdataRebarX)
+	Public Sub Read(ByVal xd As XdataRebar)
 
 		Me.TextBoxTypeOfSteel.Text = xd.TypeOfSteel
 
@@ -96,23 +96,23 @@ Public Class FormEditRebar
 			Me.CheckBoxTrimEnd2.Enabled = False
 		End If
 
-		Me.CheckBoxDisplayDimensions.Checked = xd.DisplayDimensions
-		Me.CheckBoxHide045.Checked = xd.Hide045
-		Me.CheckBoxHide090.Checked = xd.Hide090
+		Me.CheckBoxDisplayDimensions.Checked = xd.IncludeLocalDimensions
+		Me.CheckBoxHide045.Checked = xd.Hide45
+		Me.CheckBoxHide090.Checked = xd.Hide90
 		Me.CheckBoxHide135.Checked = xd.Hide135
 		Me.CheckBoxHide180.Checked = xd.Hide180
 
 		Me.TextBoxScale.Text = xd.Scale.ToString
 
-		Me.ComboBoxSpecialEnd1.SelectedIndex = xd.SpecialEnd1
-		Me.ComboBoxSpecialEnd2.SelectedIndex = xd.SpecialEnd2
+		Me.ComboBoxSpecialEnd1.SelectedIndex = xd.SpecialEnd1Type
+		Me.ComboBoxSpecialEnd2.SelectedIndex = xd.SpecialEnd2Type
 
 	End Sub
 	''' <summary>
 	''' The texts are parsed with CDbl, which throws on text that is not a number. The boxes are
 	''' handed to the keeper for input checking in FormEditRebar_Load.
 	''' </summary>
-	Friend Sub Write(ByRef xd As XdataRebarX)
+	Friend Sub Write(ByRef xd As XdataRebar)
 		xd.TypeOfSteel = Me.TextBoxTypeOfSteel.Text
 		If Not Options.Current.Units.UseImperialBarSizes Then
 			' The diameter is written before the offset because GetOffset_u reads the new
@@ -139,16 +139,16 @@ Public Class FormEditRebar
 		xd.TrimEnd1 = Me.CheckBoxTrimEnd1.Checked
 		xd.TrimEnd2 = Me.CheckBoxTrimEnd2.Checked
 
-		xd.DisplayDimensions = Me.CheckBoxDisplayDimensions.Checked
-		xd.Hide045 = Me.CheckBoxHide045.Checked
-		xd.Hide090 = Me.CheckBoxHide090.Checked
+		xd.IncludeLocalDimensions = Me.CheckBoxDisplayDimensions.Checked
+		xd.Hide45 = Me.CheckBoxHide045.Checked
+		xd.Hide90 = Me.CheckBoxHide090.Checked
 		xd.Hide135 = Me.CheckBoxHide135.Checked
 		xd.Hide180 = Me.CheckBoxHide180.Checked
 
 		xd.Scale = CDbl(Me.TextBoxScale.Text)
 
-		xd.SpecialEnd1 = Me.ComboBoxSpecialEnd1.SelectedIndex
-		xd.SpecialEnd2 = Me.ComboBoxSpecialEnd2.SelectedIndex
+		xd.SpecialEnd1Type = Me.ComboBoxSpecialEnd1.SelectedIndex
+		xd.SpecialEnd2Type = Me.ComboBoxSpecialEnd2.SelectedIndex
 
 	End Sub
 

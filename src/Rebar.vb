@@ -164,7 +164,7 @@ Public Class Rebar
             ' Mass 0.
             If Options.Current.Mark.RebarLengthModality = Options.RebarLengthCalculationMode.SumOfDimensions Then
                 Lunghezza = Me.LocalDimensionList.SumOfDimensionValues
-            ElseIf Options.Current.Mark.RebarLengthModality = Options.RebarLengthCalculationMode.VectorSum Then
+            ElseIf Options.Current.Mark.RebarLengthModality = Options.RebarLengthCalculationMode.ActualLength Then
                 For Each myTratto As Section In Me.CenterLine
                     If TypeOf myTratto Is StraightSection Then
                         Dim mySTraightsection As StraightSection = DirectCast(myTratto, StraightSection)
@@ -199,8 +199,8 @@ Public Class Rebar
 
     Protected Friend ReadOnly Property Polyline As Polyline
         Get
-            ' Built once and then cached. BuildMe does not clear it, so the outline reflects the
-            ' centre line as it was at the first read.
+            ' Built on first read and cached until EraseMe erases it, so the next DrawMe draws the
+            ' centre line as it is then.
             If IsNothing(mPolyline) = False Then
                 Return mPolyline
             Else
@@ -296,7 +296,7 @@ Public Class Rebar
             Return mScale
         End Get
         Set(ByVal value As Double)
-            If value <= 0.0 Then value = zalranex.AutoRebarX.Options.Current.Scale
+            If value <= 0.0 Then value = Options.Current.Scale
             mScale = value
         End Set
     End Property
@@ -521,7 +521,7 @@ Public Class Rebar
     End Sub
 
     Private Sub SetLocalDimensionList()
-        mLocalDimensionList = New LocalDimensionList(Me, zalranex.AutoRebarX.Options.Current.LocalDimension.Factor(), zalranex.AutoRebarX.Options.Current.Digits.LocalDimensionDigits, zalranex.AutoRebarX.Options.Current.LocalDimension.TextHeight_ud(Me.Scale), zalranex.AutoRebarX.Styles.TextStyle.Id(Me.Database), zalranex.AutoRebarX.Options.Current.LocalDimension.UnitarOffset, Me.HideData)
+        mLocalDimensionList = New LocalDimensionList(Me, Options.Current.LocalDimension.Factor(), Options.Current.Digits.LocalDimensionDigits, Options.Current.LocalDimension.TextHeight_ud(Me.Scale), Styles.TextStyle.Id(Me.Database), Options.Current.LocalDimension.UnitarOffset, Me.HideData)
     End Sub
 
 #End Region
@@ -542,17 +542,17 @@ Public Class Rebar
             mPolylineObjectId = Utility.AddToBTR(Me.Database, myPolyline, BlockTableRecordName)
             ' Stores every setting GetRebar reads back, so the bar can be rebuilt from this
             ' polyline alone.
-            Dim xdataRebar = New Xdata.XdataRebarX With _
+            Dim xdataRebar = New XdataRebar With _
                     {.Diameter_ud = Me.Diameter_ud, _
                     .Modality = Me.CurrentModality, _
-                    .DisplayDimensions = Me.IncludeLocalDimensions, _
+                    .IncludeLocalDimensions = Me.IncludeLocalDimensions, _
                     .Scale = Me.Scale, _
                     .Direction = Me.Direction, _
-                    .Hide045 = Me.HideData.Hide45, _
-                    .Hide090 = Me.HideData.Hide90, _
+                    .Hide45 = Me.HideData.Hide45, _
+                    .Hide90 = Me.HideData.Hide90, _
                     .Hide135 = Me.HideData.Hide135, _
-                    .SpecialEnd1 = Me.SpecialEnd1Type, _
-                    .SpecialEnd2 = Me.SpecialEnd2Type}
+                    .SpecialEnd1Type = Me.SpecialEnd1Type, _
+                    .SpecialEnd2Type = Me.SpecialEnd2Type}
             xdataRebar.Write(mPolylineObjectId)
         Else
             ' The outline, the optional dimensions and the end details are added as separate
@@ -578,6 +578,8 @@ Public Class Rebar
     Public Sub EraseMe()
         Utility.EraseEntity(Me.PolylineObjectId)
         If Me.IsOverruling = False Then
+            ' The erased outline stays in the database, so it cannot be added again.
+            mPolyline = Nothing
             Utility.EraseEntity(Me.Database, Me.LocalDimensionList.DBObjectCollection)
             ' Uses the fields rather than the properties because every property read builds new
             ' objects. The fields hold the objects from the last read, which is the one DrawMe
@@ -608,7 +610,7 @@ Public Class Rebar
     Public Function BuildMe(ByVal myNodeInput As NodeInput) As Boolean
         Dim result As Boolean
         Dim newNodePoint3d As Point3d = myNodeInput.Point
-        Dim bendingRadius_ud As Double = zalranex.AutoRebarX.Options.Current.Rebar.BendingRadius_ud(Me.Diameter_ud)
+        Dim bendingRadius_ud As Double = Options.Current.Rebar.BendingRadius_ud(Me.Diameter_ud)
         Dim myTrattoCorrente As Section = Me.CenterLine(Me.CenterLine.Count - 1)
         Dim myOverruledTrattoCorrente As Section = Me.OverruledCenterLine(Me.OverruledCenterLine.Count - 1)
 
@@ -747,7 +749,7 @@ Public Class Rebar
 
         Else
 
-            Dim myPoint As Point3d = zalranex.AutoRebarX.Utility.MidPointOnArc(myRawPolyline.GetArcSegmentAt(0))
+            Dim myPoint As Point3d = Utility.MidPointOnArc(myRawPolyline.GetArcSegmentAt(0))
             mySection = New CurvedSection(point0, myPoint, point1)
 
         End If

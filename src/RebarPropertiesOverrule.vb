@@ -11,7 +11,7 @@ Public Class RebarPropertiesOverrule : Inherits PropertiesOverrule
   Public Overrides Sub List(ByVal entity As Entity)
     ' The conversion throws an InvalidCastException when entity is not a Polyline.
     Dim poly As Polyline = entity
-    Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+    Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
     Dim bar As Rebar = Rebar.GetRebar(doc.Database, poly)
 
     ' Each value is converted from the model unit to its display unit, then rounded to that unit's

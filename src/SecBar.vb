@@ -5,7 +5,7 @@ Imports zalranex.AutoRebarX
 ''' <summary>
 ''' Holds one section bar and the new, not yet saved entities that draw it. In overruling mode that
 ''' is a single point. Otherwise it is a circle, plus two crosshair lines unless the modality is
-''' noCross.
+''' none.
 ''' </summary>
 Public Class SecBar
     Implements IDisposable
@@ -178,7 +178,7 @@ Public Class SecBar
 
         ' The circle is always the first object; the lines follow only when a crosshair modality
         ' is set.
-        If Not Options.Current.SecBars.CrossHairs = Options.CrossHairsModality.noCross Then
+        If Not Options.Current.SecBars.CrossHairs = Options.CrossHairsModality.none Then
             Me.DBObjects.Add(ln1)
             Me.DBObjects.Add(ln2)
         End If

@@ -1,4 +1,5 @@
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Runtime
 
 Friend Class Units
     Public Const ShortNameImperialFormat As String = "ft'-in⅛"""

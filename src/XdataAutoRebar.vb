@@ -29,7 +29,7 @@ Public Class XdataAutoRebar
     End Sub
 
 
-    Private Shared Sub Register(databaseIn As Database, xdataAppName As String)
+    Protected Shared Sub Register(databaseIn As Database, xdataAppName As String)
         Using t = databaseIn.TransactionManager.StartTransaction
             Dim regAppTable = CType(t.GetObject(databaseIn.RegAppTableId, OpenMode.ForRead), RegAppTable)
             ' Only missing names are added, so repeat calls add nothing.

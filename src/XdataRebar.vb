@@ -2,8 +2,8 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 
 ''' <summary>
-''' Rebar xdata layout: index 0 is the app name, 1 to 10 are the fixed fields, and each linked
-''' entity's handle follows from index 11.
+''' Rebar xdata layout: index 0 is the app name, 1 to 16 are the fixed fields, and each linked
+''' entity's handle follows from index 17.
 ''' </summary>
 Public Class XdataRebar
     Inherits XdataAutoRebar
@@ -12,7 +12,7 @@ Public Class XdataRebar
     ''' Counts the fields after the app name, so the first linked handle sits at index
     ''' numOfFixedFields + 1.
     ''' </summary>
-    Private Const numOfFixedFields As Integer = 10
+    Private Const numOfFixedFields As Integer = 16
 
     Property Diameter_ud As Double
     Property Modality As Rebar.Modality
@@ -24,6 +24,12 @@ Public Class XdataRebar
     Property Hide135 As Boolean
     Property SpecialEnd1Type As SpecialEnd.SpecialEndType
     Property SpecialEnd2Type As SpecialEnd.SpecialEndType
+    Property TypeOfSteel As String = ""
+    Property Offset_ud As Double
+    Property DrawConcreteEdge As Boolean
+    Property TrimEnd1 As Boolean
+    Property TrimEnd2 As Boolean
+    Property Hide180 As Boolean
     Property LinkedHandles As New List(Of Handle)
 
     Friend Sub New()
@@ -37,6 +43,14 @@ Public Class XdataRebar
         Else
             Return True
         End If
+    End Function
+
+
+    ''' <summary>
+    ''' Reads an object the caller has opened, as Read(Polyline) does.
+    ''' </summary>
+    Public Function Read(dbObject As DBObject) As Boolean
+        Return Read(CType(dbObject, Polyline))
     End Function
 
 
@@ -65,9 +79,15 @@ Public Class XdataRebar
         Me.Hide135 = resultArray(8).Value
         Me.SpecialEnd1Type = resultArray(9).Value
         Me.SpecialEnd2Type = resultArray(10).Value
+        Me.TypeOfSteel = resultArray(11).Value
+        Me.Offset_ud = resultArray(12).Value
+        Me.DrawConcreteEdge = resultArray(13).Value
+        Me.TrimEnd1 = resultArray(14).Value
+        Me.TrimEnd2 = resultArray(15).Value
+        Me.Hide180 = resultArray(16).Value
 
-        ' Entries past the fixed fields are handles. For example, 13 entries give 13 - 10 - 1 = 2
-        ' linked handles, at indices 11 and 12.
+        ' Entries past the fixed fields are handles. For example, 19 entries give 19 - 16 - 1 = 2
+        ' linked handles, at indices 17 and 18.
         Dim numLinkedPlines As Integer = resultArray.Count - numOfFixedFields - 1
         ' Emptied first so that reading twice does not pile up handles.
         Me.LinkedHandles.Clear()
@@ -79,12 +99,20 @@ Public Class XdataRebar
     End Function
 
 
+    ''' <summary>
+    ''' Writes to the object's own database, as Write(Database, ObjectId) does.
+    ''' </summary>
+    Public Sub Write(id As ObjectId)
+        Write(id.Database, id)
+    End Sub
+
+
     Public Sub Write(database As Database, ByRef polylineaId As ObjectId)
 
         Using t = database.TransactionManager.StartTransaction
             Dim numLinkedPlines As Integer = Me.LinkedHandles.Count
-            ' VB declares the upper bound, so there are 11 + count entries. With 2 handles that is
-            ' indices 0 to 12.
+            ' VB declares the upper bound, so there are 17 + count entries. With 2 handles that is
+            ' indices 0 to 18.
             Dim values(numOfFixedFields + numLinkedPlines) As TypedValue
             values(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, XdataAppNameRebar)
             values(1) = New TypedValue(DxfCode.ExtendedDataReal, Me.Diameter_ud)
@@ -97,7 +125,13 @@ Public Class XdataRebar
             values(7) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.Hide90)
             values(8) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.Hide135)
             values(9) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.SpecialEnd1Type)
-            values(numOfFixedFields) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.SpecialEnd2Type)
+            values(10) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.SpecialEnd2Type)
+            values(11) = New TypedValue(DxfCode.ExtendedDataAsciiString, Me.TypeOfSteel)
+            values(12) = New TypedValue(DxfCode.ExtendedDataReal, Me.Offset_ud)
+            values(13) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.DrawConcreteEdge)
+            values(14) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.TrimEnd1)
+            values(15) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.TrimEnd2)
+            values(numOfFixedFields) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.Hide180)
 
             For index As Integer = 1 To numLinkedPlines
                 values(numOfFixedFields + index) = New TypedValue(DxfCode.ExtendedDataHandle, Me.LinkedHandles.Item(index - 1).ToString)

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Runs a script through the stand-in host (stubs/acad) in a fresh application domain, so that each
 ''' test starts a new AutoCAD session (a new drawing, no overrules registered), and returns what the
-''' host printed: the prompts, the messages and, at the end, the drawing.
+''' host printed: the prompts, the messages and, at the end, the drawing. The host loads the plug-in and
+''' this assembly, so the commands of TestCommands run beside the plug-in's.
 ''' </summary>
 Public Class Session
     Inherits MarshalByRefObject
@@ -10,7 +11,7 @@ Public Class Session
         Dim output As New IO.StringWriter()
         Console.SetIn(New IO.StringReader(script))
         Console.SetOut(output)
-        acad.Host.Main({GetType(zalranex.AutoRebar.Initialization).Assembly.Location})
+        acad.Host.Main({GetType(zalranex.AutoRebar.Initialization).Assembly.Location, GetType(Session).Assembly.Location})
         Return output.ToString()
     End Function
 

@@ -883,6 +883,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return mBlockTable(BlockTableRecord.ModelSpace)
             End Get
         End Property
+        Private mClayer As ObjectId
+        ''' <summary>The current layer (CLAYER): entities appended with no layer of their own take it. Layer 0 until set.</summary>
+        Public Property Clayer As ObjectId
+            Get
+                Return If(mClayer.IsNull, mLayerTable("0"), mClayer)
+            End Get
+            Set(value As ObjectId)
+                mClayer = value
+            End Set
+        End Property
         ''' <summary>The UCS X axis: the world X axis.</summary>
         Public ReadOnly Property Ucsxdir As Vector3d
             Get

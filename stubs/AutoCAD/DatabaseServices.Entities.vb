@@ -32,7 +32,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public MustInherit Class Entity
         Inherits DBObject
         Private mLayerId As ObjectId
-        Private mLayerName As String = "0"
+        Private mLayerName As String
 
         ''' <summary>ACI colour: 256 ByLayer (the default), 0 ByBlock.</summary>
         Public Property ColorIndex As Integer = 256
@@ -40,7 +40,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Layer As String
             Get
                 Dim record = TryCast(mLayerId.Target, LayerTableRecord)
-                Return If(record Is Nothing, mLayerName, record.Name)
+                Return If(record Is Nothing, If(mLayerName, "0"), record.Name)
             End Get
             Set(value As String)
                 Dim db = If(Database, HostApplicationServices.WorkingDatabase)
@@ -68,8 +68,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Friend Overrides Sub OnAddedToDatabase()
             If mLayerId.IsNull Then
-                Dim record = If(Database.LayerTableInternal.Find(mLayerName), Database.LayerTableInternal.Find("0"))
-                If record IsNot Nothing Then LayerId = record.Id
+                Dim record = If(mLayerName Is Nothing, Nothing, Database.LayerTableInternal.Find(mLayerName))
+                LayerId = If(record Is Nothing, Database.Clayer, record.Id)
             End If
         End Sub
         Friend Sub CopyPropertiesTo(other As Entity)

@@ -142,6 +142,16 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Property AllowNone As Boolean
     End Class
 
+    Public Class PromptStringOptions
+        Inherits PromptEditorOptions
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+        Public Property AllowSpaces As Boolean
+        Public Property DefaultValue As String = ""
+        Public Property UseDefaultValue As Boolean
+    End Class
+
     Public Class PromptEntityOptions
         Inherits PromptEditorOptions
         Friend ReadOnly Allowed As New List(Of KeyValuePair(Of Type, Boolean))
@@ -373,6 +383,15 @@ Namespace Autodesk.AutoCAD.EditorInput
             Dim answer As String = Nothing
             Dim status = Ask(options.Message, options.Keywords, Nothing, options.AllowNone, Function(a) Refuse("Invalid option keyword."), answer)
             Return New PromptResult(If(status = PromptStatus.Keyword, PromptStatus.OK, status), answer)
+        End Function
+
+        ''' <summary>The answer line is the string (up to its first space unless AllowSpaces); Enter gives OK with the default, or "".</summary>
+        Public Function GetString(options As PromptStringOptions) As PromptResult
+            Dim answer = Prompt(options.Message, options.Keywords, If(options.UseDefaultValue, options.DefaultValue, Nothing))
+            If answer Is Nothing Then Return New PromptResult(PromptStatus.Cancel, "")
+            If answer = "" AndAlso options.UseDefaultValue Then answer = options.DefaultValue
+            If Not options.AllowSpaces Then answer = answer.Split(" "c)(0)
+            Return New PromptResult(PromptStatus.OK, answer)
         End Function
 
         ''' <summary>The answer is the entity's handle, optionally followed by a space and the picked point.</summary>

@@ -47,7 +47,7 @@ Module Builtins
         Return If(res.Status = PromptStatus.OK, res.Value.GetObjectIds(), New ObjectId() {})
     End Function
 
-    ''' <summary>Adds to the current space, on layer 0 (the current layer: the stand-in has no CLAYER).</summary>
+    ''' <summary>Adds to the current space, on the current layer.</summary>
     Sub Add(tr As Transaction, ent As Entity)
         Dim space = CType(tr.GetObject(Doc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
         space.AppendEntity(ent)

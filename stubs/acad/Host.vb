@@ -15,18 +15,20 @@ Public Module Host
 
     <STAThread>
     Function Main(args As String()) As Integer
-        Dim path = If(args.Length > 0, args(0), Environment.GetEnvironmentVariable("ACAD_PLUGIN"))
-        If String.IsNullOrEmpty(path) Then
-            Console.Error.WriteLine("usage: mono acad.exe PLUGIN.dll < script   (or set ACAD_PLUGIN)")
+        Dim paths = If(args.Length > 0, args, {Environment.GetEnvironmentVariable("ACAD_PLUGIN")})
+        If String.IsNullOrEmpty(paths(0)) Then
+            Console.Error.WriteLine("usage: mono acad.exe PLUGIN.dll [MORE.dll ...] < script   (or set ACAD_PLUGIN)")
             Return 2
         End If
         Dim doc = Application.DocumentManager.MdiActiveDocument
-        Dim types As Type()
-        Try
-            types = Assembly.LoadFrom(IO.Path.GetFullPath(path)).GetTypes()
-        Catch ex As ReflectionTypeLoadException
-            types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
-        End Try
+        Dim types As New List(Of Type)
+        For Each path In paths
+            Try
+                types.AddRange(Assembly.LoadFrom(IO.Path.GetFullPath(path)).GetTypes())
+            Catch ex As ReflectionTypeLoadException
+                types.AddRange(ex.Types.Where(Function(t) t IsNot Nothing))
+            End Try
+        Next
         Dim apps = types.Where(Function(t) GetType(IExtensionApplication).IsAssignableFrom(t) AndAlso Not t.IsAbstract).
             Select(Function(t) CType(Activator.CreateInstance(t), IExtensionApplication)).ToList()
         For Each app In apps

@@ -1,0 +1,87 @@
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.Runtime
+
+''' <summary>
+''' The licence check: arLicense (CommandLicenseX) and the three commands that call Version.IsOk
+''' first. The stand-in licence server (stubs/licence-server) refuses every licence; with no server
+''' the licence is refused too. The stand-in is started at the address the setting
+''' Store.Item.LicenseServer holds (its default, on this machine).
+''' </summary>
+Public Class LicenceTests
+
+    <Fact>
+    Public Sub ArLicenseIsRefusedByTheStandInServer()
+        Using server = LicenceServer.Server.Start(zalranex.AutoRebarX.LicenseOfficer.ServerAddress)
+            Dim output = Session.Script("CloseDialogs", "arLicense", "ANY-KEY-1")
+            Assert.Contains("Enter license key", output)
+            Assert.Contains("Dialog AutoRebar License Manager: License: ANY-KEY-1 ", output)
+            Assert.Contains("License not valid. License refused by the licence server stand-in.", output)
+        End Using
+        Assert.Equal("ANY-KEY-1", zalranex.AutoRebarX.LicenseOfficer.RegistryLicense)
+    End Sub
+
+    <Fact>
+    Public Sub ArLicenseIsRefusedWithNoServer()
+        Dim output = Session.Script("CloseDialogs", "arLicense", "ANY-KEY-2")
+        Assert.Contains("License not valid. The license server " & zalranex.AutoRebarX.LicenseOfficer.ServerAddress & " could not be reached", output)
+        Assert.False(zalranex.AutoRebarX.LicenseOfficer.RegistryLicenseIsValid)
+    End Sub
+
+    <Theory>
+    <InlineData("Callout")>
+    <InlineData("LinkDimension")>
+    <InlineData("ExplodeAll")>
+    Public Sub CommandStopsAtTheLicenceCheck(command As String)
+        Dim output = Session.Script("CloseDialogs", command, "ANY-KEY-3")
+        ' The licence dialog is the last thing the command does: no prompt or message box follows
+        ' it before the host prints the drawing.
+        Dim lines = output.Split(ControlChars.Lf).ToList()
+        Dim dialog = lines.FindIndex(Function(l) l.StartsWith("Dialog AutoRebar License Manager: License: ANY-KEY-3 "))
+        Assert.Contains("License not valid.", lines(dialog))
+        Assert.Equal("Layers:", lines(dialog + 1))
+    End Sub
+
+End Class
+
+''' <summary>
+''' Test commands for the host: the licence-checked commands, run through the classes their lines in
+''' Commands.vb run, and CloseDialogs, which from then on closes every modal dialog as soon as it
+''' shows and prints it as "Dialog TITLE: TEXT".
+''' </summary>
+Public Class LicenceCommands
+
+    <CommandMethod("arLicense")>
+    Public Sub ArLicense()
+        Call New zalranex.AutoRebarX.CommandLicenseX().Run()
+    End Sub
+
+    <CommandMethod("Callout", CommandFlags.UsePickSet)>
+    Public Sub Callout()
+        zalranex.AutoRebar.CommandCall.Run()
+    End Sub
+
+    <CommandMethod("LinkDimension", CommandFlags.UsePickSet)>
+    Public Sub LinkDimension()
+        Call New zalranex.AutoRebar.CommandLink().Run()
+    End Sub
+
+    <CommandMethod("ExplodeAll")>
+    Public Sub ExplodeAll()
+        Call New zalranex.AutoRebar.CommandExplodeAll().Run()
+    End Sub
+
+    <CommandMethod("CloseDialogs")>
+    Public Sub CloseDialogs()
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf CloseModalDialogs
+    End Sub
+
+    Private Shared Sub CloseModalDialogs(sender As Object, e As EventArgs)
+        For Each dialog In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+            Dim texts = dialog.Controls.OfType(Of TextBox)().SelectMany(Function(t) t.Lines)
+            Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(
+                "Dialog " & dialog.Text & ": " & String.Join(" ", texts) & vbLf)
+            dialog.Close()
+        Next
+    End Sub
+
+End Class
