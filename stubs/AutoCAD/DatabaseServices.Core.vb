@@ -299,93 +299,51 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
     End Class
 
-    Public Class DBObjectCollection
+    ''' <summary>The list behind DBObjectCollection and ObjectIdCollection.</summary>
+    Public MustInherit Class ItemCollection(Of T)
         Inherits DisposableWrapper
         Implements IEnumerable
-        Private ReadOnly mItems As New List(Of DBObject)
+        Protected ReadOnly mItems As New List(Of T)
 
-        Public Function Add(value As DBObject) As Integer
+        Public Function Add(value As T) As Integer
             mItems.Add(value)
             Return mItems.Count - 1
         End Function
         Public Sub Clear()
             mItems.Clear()
         End Sub
-        Public Function Contains(value As DBObject) As Boolean
+        Public Function Contains(value As T) As Boolean
             Return mItems.Contains(value)
         End Function
-        Public Function IndexOf(value As DBObject) As Integer
-            Return mItems.IndexOf(value)
-        End Function
-        Public Sub Remove(value As DBObject)
+        Public Sub Remove(value As T)
             mItems.Remove(value)
-        End Sub
-        Public Sub RemoveAt(index As Integer)
-            mItems.RemoveAt(index)
         End Sub
         Public ReadOnly Property Count As Integer
             Get
                 Return mItems.Count
             End Get
         End Property
-        Default Public Property Item(index As Integer) As DBObject
+        Default Public ReadOnly Property Item(index As Integer) As T
             Get
                 Return mItems(index)
             End Get
-            Set(value As DBObject)
-                mItems(index) = value
-            End Set
         End Property
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New IndexEnumerator(Of DBObject)(mItems)
+            Return New IndexEnumerator(Of T)(mItems)
         End Function
     End Class
 
-    Public Class ObjectIdCollection
-        Inherits DisposableWrapper
-        Implements IEnumerable
-        Private ReadOnly mItems As New List(Of ObjectId)
+    Public Class DBObjectCollection
+        Inherits ItemCollection(Of DBObject)
+    End Class
 
+    Public Class ObjectIdCollection
+        Inherits ItemCollection(Of ObjectId)
         Public Sub New()
         End Sub
         Public Sub New(values As ObjectId())
             mItems.AddRange(values)
         End Sub
-        Public Function Add(value As ObjectId) As Integer
-            mItems.Add(value)
-            Return mItems.Count - 1
-        End Function
-        Public Sub Clear()
-            mItems.Clear()
-        End Sub
-        Public Function Contains(value As ObjectId) As Boolean
-            Return mItems.Contains(value)
-        End Function
-        Public Function IndexOf(value As ObjectId) As Integer
-            Return mItems.IndexOf(value)
-        End Function
-        Public Sub Remove(value As ObjectId)
-            mItems.Remove(value)
-        End Sub
-        Public Sub RemoveAt(index As Integer)
-            mItems.RemoveAt(index)
-        End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mItems.Count
-            End Get
-        End Property
-        Default Public Property Item(index As Integer) As ObjectId
-            Get
-                Return mItems(index)
-            End Get
-            Set(value As ObjectId)
-                mItems(index) = value
-            End Set
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New IndexEnumerator(Of ObjectId)(mItems)
-        End Function
     End Class
 
     Public Structure IdPair
