@@ -41,6 +41,20 @@ Public Class LicenceTests
         Assert.Equal("Layers:", lines(dialog + 1))
     End Sub
 
+    <Fact>
+    Public Sub BehindTheCheckCalloutAndLinkDimensionDoTheirJobs()
+        ' A bar (18) with a mark (1A), its callout (1C), then a dimension (1D) linked to the mark.
+        Dim output = Session.Script("Rebar", "16", "0,0", "1000,0", "1000,500", "",
+                                    "Mark", "18 500,0", "500,100", "900,100",
+                                    "PlaceCallout", "1A", "2000,0", "2500,0",
+                                    "DIMLINEAR", "0,0", "1000,0", "500,-300",
+                                    "LinkMarkToDimension", "1A", "1D")
+        Assert.Contains("1C AcDbLine layer AutoRebar - Calls (2000,0,0) (2500,0,0)" & vbLf & "    xdata AReb.Call: 1 0 0 0 0 1A 50", output)
+        Assert.Contains("Mark successfully linked to dimension. Range = 1000 mm", output)
+        Assert.Contains("xdata AReb.Mark: 1 18 0 0  50 1 1 0 0 1 0 1D 1C", output)
+        Assert.Contains("xdata AReb.Dimension: 1A", output)
+    End Sub
+
 End Class
 
 ''' <summary>

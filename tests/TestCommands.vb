@@ -35,6 +35,17 @@ Public Class TestCommands
         Call New SettingCommand().Run()
     End Sub
 
+    ''' <summary>The code of Callout and LinkDimension that runs after their licence check.</summary>
+    <CommandMethod("PlaceCallout")>
+    Public Sub PlaceCallout()
+        CommandCall.PlaceCallout()
+    End Sub
+
+    <CommandMethod("LinkMarkToDimension")>
+    Public Sub LinkMarkToDimension()
+        Call New CommandLink().LinkMarkToDimension()
+    End Sub
+
     ''' <summary>Watch: stands for the screen; from now on every object AutoCAD redraws because it was modified is written as "Redrawn HANDLE".</summary>
     <CommandMethod("Watch")>
     Public Sub Watch()
