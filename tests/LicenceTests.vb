@@ -12,9 +12,9 @@ Public Class LicenceTests
     <Fact>
     Public Sub ArLicenseIsRefusedByTheStandInServer()
         Using server = LicenceServer.Server.Start(zalranex.AutoRebarX.LicenseOfficer.ServerAddress)
-            Dim output = Session.Script("CloseDialogs", "arLicense", "ANY-KEY-1")
+            Dim output = Session.Script("arLicense", "ANY-KEY-1", "*Cancel*")
             Assert.Contains("Enter license key", output)
-            Assert.Contains("Dialog AutoRebar License Manager: License: ANY-KEY-1 ", output)
+            Assert.Contains("Dialog ""AutoRebar License Manager"":" & vbLf & "  TextBoxLicense = License: ANY-KEY-1 ", output)
             Assert.Contains("License not valid. License refused by the licence server stand-in.", output)
         End Using
         Assert.Equal("ANY-KEY-1", zalranex.AutoRebarX.LicenseOfficer.RegistryLicense)
@@ -22,7 +22,7 @@ Public Class LicenceTests
 
     <Fact>
     Public Sub ArLicenseIsRefusedWithNoServer()
-        Dim output = Session.Script("CloseDialogs", "arLicense", "ANY-KEY-2")
+        Dim output = Session.Script("arLicense", "ANY-KEY-2", "*Cancel*")
         Assert.Contains("License not valid. The license server " & zalranex.AutoRebarX.LicenseOfficer.ServerAddress & " could not be reached", output)
         Assert.False(zalranex.AutoRebarX.LicenseOfficer.RegistryLicenseIsValid)
     End Sub
@@ -32,11 +32,11 @@ Public Class LicenceTests
     <InlineData("LinkDimension")>
     <InlineData("ExplodeAll")>
     Public Sub CommandStopsAtTheLicenceCheck(command As String)
-        Dim output = Session.Script("CloseDialogs", command, "ANY-KEY-3")
+        Dim output = Session.Script(command, "ANY-KEY-3", "*Cancel*")
         ' The licence dialog is the last thing the command does: no prompt or message box follows
         ' it before the host prints the drawing.
         Dim lines = output.Split(ControlChars.Lf).ToList()
-        Dim dialog = lines.FindIndex(Function(l) l.StartsWith("Dialog AutoRebar License Manager: License: ANY-KEY-3 "))
+        Dim dialog = lines.FindIndex(Function(l) l.StartsWith("  TextBoxLicense = License: ANY-KEY-3 "))
         Assert.Contains("License not valid.", lines(dialog))
         Assert.Equal("Layers:", lines(dialog + 1))
     End Sub
@@ -59,8 +59,7 @@ End Class
 
 ''' <summary>
 ''' Test commands for the host: the licence-checked commands, run through the classes their lines in
-''' Commands.vb run, and CloseDialogs, which from then on closes every modal dialog as soon as it
-''' shows and prints it as "Dialog TITLE: TEXT".
+''' Commands.vb run. The host answers their dialogs from the script.
 ''' </summary>
 Public Class LicenceCommands
 
@@ -82,20 +81,6 @@ Public Class LicenceCommands
     <CommandMethod("ExplodeAll")>
     Public Sub ExplodeAll()
         Call New zalranex.AutoRebar.CommandExplodeAll().Run()
-    End Sub
-
-    <CommandMethod("CloseDialogs")>
-    Public Sub CloseDialogs()
-        AddHandler System.Windows.Forms.Application.Idle, AddressOf CloseModalDialogs
-    End Sub
-
-    Private Shared Sub CloseModalDialogs(sender As Object, e As EventArgs)
-        For Each dialog In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-            Dim texts = dialog.Controls.OfType(Of TextBox)().SelectMany(Function(t) t.Lines)
-            Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(
-                "Dialog " & dialog.Text & ": " & String.Join(" ", texts) & vbLf)
-            dialog.Close()
-        Next
     End Sub
 
 End Class

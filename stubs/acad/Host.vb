@@ -43,11 +43,13 @@ Public Module Host
         Next
 
         Editor.Input = Console.In
+        Dialogs.Start()
         Do
             Dim line = Editor.ReadAnswer()
             If line Is Nothing Then Exit Do
             line = line.Trim()
             If line = "" Then Continue Do
+            If Not Builtins.Commands.ContainsKey(line) AndAlso Not PluginCommands.ContainsKey(line) AndAlso Dialogs.AnswerModeless(line) Then Continue Do
             Say("Command: " & line)
             Dim cmd As (Name As String, Method As MethodInfo) = Nothing
             If Builtins.Commands.ContainsKey(line) Then
@@ -61,6 +63,7 @@ Public Module Host
                 Continue Do
             End If
             Guard(Sub() doc.RaiseCommandEnded(cmd.Name))
+            Dialogs.PrintNewModeless()
         Loop
 
         PrintDrawing(doc.Database)
