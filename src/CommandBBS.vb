@@ -7,6 +7,11 @@ Imports Autodesk.AutoCAD.EditorInput
 Public Class CommandBBS
    Inherits CommandX
 
+   ''' <summary>
+   ''' Which marks make the table: all of them (BBS) or the selected ones (selBBS).
+   ''' </summary>
+   Public Property Inclusion As Include
+
    Protected Overrides ReadOnly Property CommandName As String
       Get
          Return "BBS"
@@ -64,11 +69,13 @@ Public Class CommandBBS
       Dim db As Database = doc.Database
       ' Keyed by mark number, so each number yields one schedule row.
       Dim cmdDictionary As New Dictionary(Of Integer, BBSInput)
+      Dim selectedIds As ObjectId() = GetSelectedIds(doc)
       Dim psrAll As PromptSelectionResult = EditorAutoRebar.SelectAllMarks(doc)
       If psrAll.Status = PromptStatus.OK Then
          Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = doc.TransactionManager.StartTransaction
 
             For Each obj As ObjectId In psrAll.Value.GetObjectIds
+               If selectedIds IsNot Nothing AndAlso Not selectedIds.Contains(obj) Then Continue For
                ' Expects SelectAllMarks to return only lines. Any other object type fails this
                ' cast.
                Dim myLine As Line = obj.GetObject(OpenMode.ForRead)
@@ -81,6 +88,21 @@ Public Class CommandBBS
       End If
 
       Return GetListFromDictionary(cmdDictionary)
+   End Function
+
+   ''' <summary>
+   ''' With Include.Selection, the pick-first set or, when there is none, the marks the user
+   ''' selects; Nothing with Include.All. A cancelled selection holds no mark.
+   ''' </summary>
+   Private Function GetSelectedIds(ByVal doc As Document) As ObjectId()
+      If Inclusion = Include.All Then Return Nothing
+      Dim res As PromptSelectionResult = doc.Editor.SelectImplied
+      If res.Status <> PromptStatus.OK Then
+         Dim filter As New SelectionFilter({New TypedValue(DxfCode.Start, "LINE"), New TypedValue(1001, "AReb.Mark")})
+         res = doc.Editor.GetSelection(New PromptSelectionOptions With {.MessageForAdding = "Select marks"}, filter)
+      End If
+      If res.Status <> PromptStatus.OK Then Return New ObjectId() {}
+      Return res.Value.GetObjectIds
    End Function
 
    Private Sub AddToDictionary(ByRef myDictionary As Dictionary(Of Integer, BBSInput), myMark As Mark, db As Database)

@@ -11,6 +11,12 @@ Imports zalranex.AutoRebarX.Commands
 ''' </summary>
 Public Class CommandBarList
     Inherits CommandX
+
+    ''' <summary>
+    ''' Which marks make the list: all of them (BarList) or the selected ones (selBarList).
+    ''' </summary>
+    Public Property Inclusion As Include
+
     Protected Overrides ReadOnly Property CommandName() As String
         Get
             Return "BarList"
@@ -20,7 +26,7 @@ Public Class CommandBarList
     Protected Overrides Sub Implementation()
         Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
-        Dim cmdBBS As New CommandBBS()
+        Dim cmdBBS As New CommandBBS With {.Inclusion = Inclusion}
         Dim bbsInputs = cmdBBS.GetBBSInputs(doc)
         Dim bbsIngenious = New BBS(HostApplicationServices.WorkingDatabase, bbsInputs, New Geometry.Point3d(0, 0, 0), 0)
 

@@ -87,7 +87,7 @@ Public Class CommandCall
         Autodesk.AutoCAD.Internal.Utils.SetFocusToDwgView()
         ' The trailing space submits the command. Focus goes to the drawing first so the string
         ' reaches the command line.
-        doc.SendStringToExecute("CALL ", True, False, True)
+        doc.SendStringToExecute("Callout ", True, False, True)
     End Sub
 
 End Class

@@ -149,7 +149,7 @@ Public Class CommandPRebar
     ' as a command; the trailing space acts as Enter.
     SendKeys.Send("{ESC}")
     Autodesk.AutoCAD.Internal.Utils.SetFocusToDwgView()
-    doc.SendStringToExecute("PRebar ", True, False, True)
+    doc.SendStringToExecute("polRebar ", True, False, True)
   End Sub
 #End Region
 #End Region

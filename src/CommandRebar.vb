@@ -23,12 +23,17 @@ Public Class CommandRebar
         Gancio
     End Enum
 
+    ''' <summary>
+    ''' Set by offRebar: the bar is drawn offset by the concrete cover.
+    ''' </summary>
+    Public Property IsOffset As Boolean
+
 
     ''' <summary>
     ''' Every option is read once here, so changes made while the command is running apply only to
     ''' the next run.
     ''' </summary>
-    Public Shared Sub Run()
+    Public Sub Run()
 
         zalranex.AutoRebarX.Commands.CommandX.Start()
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
@@ -41,6 +46,8 @@ Public Class CommandRebar
         Dim endEndType As SpecialEnd.SpecialEndType = CInt(Store.Get(Store.Item.RebarSpecialEndEnd))
 
         Dim r As Rebar = Nothing
+        ' The sections before each step that changed the bar, for Undo.
+        Dim steps As New Stack(Of Section()())
         Dim diam As Double
         ' If the starter or its palette set is missing, the condition is Nothing, which If treats
         ' as False, so the diameter is prompted for.
@@ -216,7 +223,8 @@ LProssimoNodo2:
                                 ' and DrawMe then shows the whole bar again.
                                 r.EraseMe()
                                 Dim inputNodo As NodeInput = New NodeInput(Utility.ToGlobal(res_prossimo_vertice.Value, doc))
-                                r.BuildMe(inputNodo)
+                                Dim before As Section()() = Sections(r)
+                                If r.BuildMe(inputNodo) Then steps.Push(before)
                                 r.DrawMe()
                                 puntoPartenza = Utility.ToLocal(r.CenterLine.VerticeFinal, doc)
 
@@ -230,7 +238,7 @@ LProssimoNodo2:
                                 If res_prossimo_vertice.StringResult = "Undo" Then
 
                                     r.EraseMe()
-                                    r.CenterLine.RemoveLast()
+                                    If steps.Count > 0 Then Restore(r, steps.Pop()) Else r.CenterLine.RemoveLast()
                                     If r.CenterLine.Count = 0 Then
                                         cosaFare = DaFare.Vertice
                                         puntoPartenza = res_vertice1.Value
@@ -263,7 +271,8 @@ LProssimoNodo2:
                                 Dim inputNodo As SingleNodeCurvedSectionInput = New SingleNodeCurvedSectionInput(
                                     Utility.ToGlobal(res_calandratura.Value, doc))
 
-                                r.BuildMe(inputNodo)
+                                Dim before As Section()() = Sections(r)
+                                If r.BuildMe(inputNodo) Then steps.Push(before)
                                 r.DrawMe()
                                 puntoPartenza = Utility.ToLocal(r.CenterLine.VerticeFinal, doc)
                                 cosaFare = DaFare.Vertice
@@ -304,7 +313,8 @@ LProssimoNodo2:
                                 ' costruisco le mie impostazioni
 
                                 Dim inputNodo As AngleRadiusCurvedSectionInput = New AngleRadiusCurvedSectionInput(rad, radius)
-                                r.BuildMe(inputNodo)
+                                Dim before As Section()() = Sections(r)
+                                If r.BuildMe(inputNodo) Then steps.Push(before)
                                 r.DrawMe()
                                 puntoPartenza = Utility.ToLocal(r.CenterLine.VerticeFinal, doc)
                                 cosaFare = DaFare.Vertice
@@ -318,7 +328,7 @@ LProssimoNodo2:
                                 If res_piega.StringResult = "Undo" Then
 
                                     r.EraseMe()
-                                    r.CenterLine.RemoveLast()
+                                    If steps.Count > 0 Then Restore(r, steps.Pop()) Else r.CenterLine.RemoveLast()
                                     If r.CenterLine.Count = 0 Then
                                         cosaFare = DaFare.Vertice
                                         puntoPartenza = res_vertice1.Value
@@ -356,7 +366,8 @@ LProssimoNodo2:
 
                                     ' aggiungo il gancio
                                     Dim inputNodo As AngleRadiusCurvedSectionInput = New AngleRadiusCurvedSectionInput(angle, radius)
-                                    r.BuildMe(inputNodo)
+                                    Dim before As Section()() = Sections(r)
+                                    If r.BuildMe(inputNodo) Then steps.Push(before)
                                     r.DrawMe()
                                     puntoPartenza = Utility.ToLocal(r.CenterLine.VerticeFinal, doc)
                                     cosaFare = DaFare.Vertice
@@ -396,6 +407,29 @@ LFineRebar:
         If Not IsNothing(r) Then r.Dispose()
     End Sub
 
+
+    ''' <summary>
+    ''' The sections of both centre lines, taken before each step so that Undo puts the bar back as
+    ''' it was: in static mode a node also trims the straight before it and adds the bend between.
+    ''' </summary>
+    Private Shared Function Sections(r As Rebar) As Section()()
+        Return {r.CenterLine.Cast(Of Section).ToArray(), r.OverruledCenterLine.Cast(Of Section).ToArray()}
+    End Function
+
+    ''' <summary>
+    ''' Puts back the sections that Sections took, and the local dimensions that go with them.
+    ''' </summary>
+    Private Shared Sub Restore(r As Rebar, saved As Section()())
+        r.CenterLine.Clear()
+        r.OverruledCenterLine.Clear()
+        For Each s As Section In saved(0)
+            r.CenterLine.Add(s)
+        Next
+        For Each s As Section In saved(1)
+            r.OverruledCenterLine.Add(s)
+        Next
+        r.LocalDimensionList.Update()
+    End Sub
 
     ''' <summary>
     ''' Sends ESC to cancel whatever command is active, returns focus to the drawing, then queues

@@ -44,7 +44,7 @@ Public Class Commands
 
     <CommandMethod("Rebar")> _
     Public Sub Rebar()
-        Dim command As New CommandX_RebarX()
+        Dim command As New CommandRebar()
         command.Run()
     End Sub
     ''' <summary>
@@ -52,7 +52,7 @@ Public Class Commands
     ''' </summary>
     <CommandMethod("offRebar")> _
     Public Sub OffRebar()
-        Dim command As New CommandX_RebarX With {.IsOffset = True}
+        Dim command As New CommandRebar With {.IsOffset = True}
         command.Run()
     End Sub
     ''' <summary>
@@ -151,12 +151,12 @@ Public Class Commands
     End Sub
     <CommandMethod("Mark", CommandFlags.UsePickSet)>
     Public Sub Mark()
-        Dim command As New AutoRebarX.Commands.CommandX_Mark
+        Dim command As New CommandMark
         command.Run()
     End Sub
     <CommandMethod("LinkDimension", CommandFlags.UsePickSet)>
     Public Sub LinkDimension()
-        Dim command As New AutoRebarX.Commands.CommandX_LinkDimension
+        Dim command As New CommandLink
         command.Run()
     End Sub
     <CommandMethod("LinkCrosshairs", CommandFlags.UsePickSet)>
@@ -166,7 +166,7 @@ Public Class Commands
     End Sub
     <CommandMethod("Callout", CommandFlags.UsePickSet)>
     Public Sub Callout()
-        Dim command As New CommandX_Callout()
+        Dim command As New CommandCall()
         command.Run()
     End Sub
     ''' <summary>
@@ -175,12 +175,12 @@ Public Class Commands
     ''' </summary>
     <CommandMethod("BBS")>
     Public Sub BBS()
-        Dim command As New CommandX_BBS With {.Inclusion = AutoRebarX.Commands.Include.All}
+        Dim command As New CommandBBS With {.Inclusion = AutoRebarX.Commands.Include.All}
         command.Run()
     End Sub
     <CommandMethod("selBBS", CommandFlags.UsePickSet)> _
     Public Sub SelBBS()
-        Dim command As New CommandX_BBS With {.Inclusion = AutoRebarX.Commands.Include.Selection}
+        Dim command As New CommandBBS With {.Inclusion = AutoRebarX.Commands.Include.Selection}
         command.Run()
     End Sub
     ''' <summary>
@@ -188,12 +188,12 @@ Public Class Commands
     ''' </summary>
     <CommandMethod("BarList")>
     Public Sub BarList()
-        Dim command As New CommandX_BarList With {.Inclusion = AutoRebarX.Commands.Include.All}
+        Dim command As New CommandBarList With {.Inclusion = AutoRebarX.Commands.Include.All}
         command.Run()
     End Sub
     <CommandMethod("selBarList", CommandFlags.UsePickSet)>
     Public Sub SelBarList()
-        Dim command As New CommandX_BarList With {.Inclusion = AutoRebarX.Commands.Include.Selection}
+        Dim command As New CommandBarList With {.Inclusion = AutoRebarX.Commands.Include.Selection}
         command.Run()
     End Sub
 
@@ -218,7 +218,7 @@ Public Class Commands
     End Sub
     <CommandMethod("EditScale", CommandFlags.UsePickSet)>
     Public Sub EditScale()
-        Dim command As New AutoRebarX.Commands.CommandX_EditScale
+        Dim command As New CommandeEditScale
         command.Run()
     End Sub
     ''' <summary>
@@ -226,12 +226,12 @@ Public Class Commands
     ''' </summary>
     <CommandMethod("ExplodeSel", CommandFlags.UsePickSet)> _
     Public Sub ExplodeSel()
-        Dim command As New CommandX_ExplodeSel()
+        Dim command As New CommandExplodeSelected()
         command.Run()
     End Sub
     <CommandMethod("ExplodeAll")> _
     Public Sub ExplodeAll()
-        Dim command As New CommandX_ExplodeAll
+        Dim command As New CommandExplodeAll
         command.Run()
     End Sub
     <CommandMethod("TraceLinks")>

@@ -11,10 +11,10 @@ Imports zalranex.AutoRebarX.Commands
 ''' </summary>
 Public Class TestCommands
 
-    ''' <summary>Rebar: CommandRebar's Shared Run.</summary>
+    ''' <summary>Rebar: a bar by vertices.</summary>
     <CommandMethod("Rebar")>
     Public Sub Rebar()
-        CommandRebar.Run()
+        Call New CommandRebar().Run()
     End Sub
 
     ''' <summary>Append: a vertex at the nearer end of a bar.</summary>
@@ -23,10 +23,10 @@ Public Class TestCommands
         Call New CommandAppend().Run()
     End Sub
 
-    ''' <summary>Mark: stands for CommandX_Mark (a later issue), see MarkCommand.</summary>
+    ''' <summary>Mark: a mark on a bar.</summary>
     <CommandMethod("Mark", CommandFlags.UsePickSet)>
     Public Sub Mark()
-        Call New MarkCommand().Run()
+        Call New CommandMark().Run()
     End Sub
 
     ''' <summary>Setting: stands for arSettings and the palette, which write the settings; see SettingCommand.</summary>
@@ -51,40 +51,6 @@ Public Class TestCommands
     Public Sub Watch()
         Dim doc = Application.DocumentManager.MdiActiveDocument
         AddHandler doc.Database.ObjectModified, Sub(s, e) doc.Editor.WriteMessage("Redrawn " & e.DBObject.Handle.ToString() & vbLf)
-    End Sub
-
-End Class
-
-''' <summary>
-''' A mark on one bar as J11 traces it: "Select rebar:", the insertion point, the end point, the
-''' first free mark number, one bar (GroupingData's defaults), drawn in the bars' mode. Mark's
-''' constructors are Friend, as they are for the src command that will call them, so they are
-''' reached here by reflection.
-''' </summary>
-Public Class MarkCommand
-    Inherits CommandX
-
-    Protected Overrides ReadOnly Property CommandName As String
-        Get
-            Return "Mark"
-        End Get
-    End Property
-
-    Protected Overrides Sub Implementation()
-        Dim doc = Application.DocumentManager.MdiActiveDocument
-        Dim bar = EditorAutoRebar.GetRebar()
-        If bar.Status <> PromptStatus.OK Then Return
-        Dim start = EditorAutoRebar.GetInsertionPoint(False)
-        If start.Status <> PromptStatus.OK Then Return
-        Dim [end] = EditorAutoRebar.GetEndPoint(EditorAutoRebar.GetMyPromptPointOptions(start.Value))
-        If [end].Status <> PromptStatus.OK Then Return
-        Dim number = zalranex.AutoRebar.Mark.GetFreeMarkNumber(doc, Options.Current.Mark.StartingMark)
-        Dim group = Activator.CreateInstance(GetType(GroupingData), True)
-        Using m = CType(Activator.CreateInstance(GetType(Mark), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing,
-                {doc.Database, number, group, bar.ObjectId.Handle, "", Utility.ToGlobal(start.Value, doc), Utility.ToGlobal([end].Value, doc),
-                 Options.Current.Scale, Options.Current.Rebar.IsOverruling}, Nothing), Mark)
-            m.DrawMe()
-        End Using
     End Sub
 
 End Class
