@@ -581,6 +581,8 @@ Public Class Rebar
             ' The erased outline stays in the database, so it cannot be added again.
             mPolyline = Nothing
             Utility.EraseEntity(Me.Database, Me.LocalDimensionList.DBObjectCollection)
+            ' New texts for the next DrawMe, also when no section is added or removed before it.
+            Me.LocalDimensionList.Update()
             ' Uses the fields rather than the properties because every property read builds new
             ' objects. The fields hold the objects from the last read, which is the one DrawMe
             ' makes when it draws the ends.

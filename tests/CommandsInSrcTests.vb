@@ -1,0 +1,217 @@
+Imports System.Globalization
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Runtime
+
+''' <summary>
+''' The commands whose class is in src, run by their Commands.vb names, and the rules they rest on.
+''' In a new drawing the bar drawn first gets handle 18, the next object 19 or, after a mark on
+''' the first bar, 1A.
+''' </summary>
+Public Class CommandsInSrcTests
+
+    Private Shared ReadOnly Bar As String() = {"Rebar", "16", "0,0", "1000,0", "1000,500", ""}
+    Private Shared ReadOnly MarkedBar As String() = Bar.Concat({"Mark", "18 500,0", "500,100", "900,100"}).ToArray()
+
+    <Fact>
+    Public Sub RebarUndoInStaticModeTakesBackTheLastVertexAndItsBend()
+        Dim output = Session.Script({"Setting", "IsOverruling", "False"}.Concat(Bar.Take(5)).Concat({"Undo", ""}).ToArray())
+        Assert.DoesNotContain("*Error*", output)
+        Assert.Contains("AcDbPolyline layer AutoRebar - exploded Rebars (0,0,0) (1000,0,0)" & vbLf, output)
+        Assert.Contains("AcDbText layer 0 ""1000""", output)
+        Assert.DoesNotContain("""508""", output)
+    End Sub
+
+    ''' <summary>
+    ''' A node in line with the last straight, or too near for the bend (radius 40 for 16 mm), adds
+    ''' nothing; Undo then takes back the node before it, in both modes.
+    ''' </summary>
+    <Theory>
+    <InlineData("1000,800", "True")>
+    <InlineData("1030,500", "True")>
+    <InlineData("1030,500", "False")>
+    Public Sub RebarRefusesANodeItCannotBendTo(node As String, overruling As String)
+        Dim output = Session.Script({"Setting", "IsOverruling", overruling}.Concat(Bar.Take(5)).Concat({node, "Undo", ""}).ToArray())
+        Assert.Matches("AcDbPolyline layer AutoRebar - (exploded )?Rebars \(0,0,0\) \(1000,0,0\)" & vbLf, output)
+    End Sub
+
+    <Fact>
+    Public Sub PolRebarMakesAPolylineABarOnceOnly()
+        Dim output = Session.Script("PLINE", "0,0", "1000,0", "", "polRebar", "12", "E", "polRebar", "12", "E", "*Cancel*")
+        Assert.Contains("E AcDbPolyline layer AutoRebar - Rebars (0,0,0) (1000,0,0)" & vbLf & "    xdata AReb.Rebar: 12 ", output)
+        ' The second time the bar is refused and the prompt repeats until Esc.
+        Assert.Single(Regex.Matches(output, "Select polyline: E" & vbLf & "Select polyline: \*Cancel\*"))
+    End Sub
+
+    <Fact>
+    Public Sub ChairIsOneBarOfFeetLegsAndTop()
+        Dim output = Session.Script("Chair", "12", "400", "1000", "500", "0,0")
+        Assert.Contains("Specify body width (Millimeters) <500.0000>: 500", output)
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,0,0) (257.387,-257.387,0) bulge 0.668179 (308.6,-236.174,0) " &
+                        "(308.6,721.826,0) (796.6,721.826,0) (796.6,-257.262,0) bulge 0.198912 (805.387,-278.475,0) (1077.69,-550.774,0)" & vbLf &
+                        "    xdata AReb.Rebar: 12 ", output)
+    End Sub
+
+    <Fact>
+    Public Sub AVariableMarkTakesTheNextNumberAndBothLengths()
+        Dim output = Session.Script(MarkedBar.Concat({"Rebar", "12", "0,1000", "2000,1000", "",
+                                                      "Mark", "1B", "Variable", "18", "0,1200", "500,1200"}).ToArray())
+        Assert.Contains("Specify insertion point or [Variable]: Variable" & vbLf & "Select second Rebar for variable Mark: 18" & vbLf &
+                        "Specify insertion point: 0,1200", output)
+        Assert.Contains("1C AcDbLine layer AutoRebar - Marks (0,1200,0) (500,1200,0)" & vbLf & "    xdata AReb.Mark: 2 1B 1 18 ", output)
+        Assert.Contains("text ""L=2000~1483""", output)
+    End Sub
+
+    ''' <summary>
+    ''' Bars of a mark: n x (a + b) times the bars along the range (range / spacing, to the nearest
+    ''' even integer, plus one); without a spacing the range does not count.
+    ''' </summary>
+    <Theory>
+    <InlineData(1, 1, 0, 0.0, 1000.0, 1)>
+    <InlineData(1, 1, 0, 200.0, 1000.0, 6)>
+    <InlineData(1, 1, 0, 200.0, 1100.0, 7)>
+    <InlineData(1, 1, 0, 200.0, 900.0, 5)>
+    <InlineData(2, 1, 1, 200.0, 1050.0, 24)>
+    Public Sub MarkQuantityFollowsRangeAndSpacing(n As Integer, a As Integer, b As Integer, spacing As Double, range As Double, quantity As Integer)
+        Dim group = Activator.CreateInstance(GetType(GroupingData), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {n, a, b, spacing, range}, Nothing)
+        Assert.Equal(quantity, CType(group, GroupingData).GetTotalNumber)
+    End Sub
+
+    <Fact>
+    Public Sub ALinkedMarkCountsItsBarsAlongTheDimension()
+        Dim output = Session.Script(MarkedBar.Concat({"EditMark", "1A", "Spacing_ud", "200", "DIMLINEAR", "0,0", "1000,0", "500,-300",
+                                                      "LinkMarkToDimension", "1A", "1B"}).ToArray())
+        Assert.Contains("Range = 1000 mm", output)
+        Assert.Contains("text ""N=6""", output)
+    End Sub
+
+    <Fact>
+    Public Sub BBSAsksItsPlaceOnceAndIsRebuiltOnEachRun()
+        Dim output = Session.Script(Bar.Concat({"Rebar", "12", "0,1000", "2000,1000", "", "Mark", "18 500,0", "500,100", "900,100",
+                                                "BBS", "5000,0", "Mark", "19 500,1000", "500,1100", "900,1100", "BBS"}).ToArray())
+        Assert.Single(Regex.Matches(output, "Specify insertion point:"))
+        Assert.Single(Regex.Matches(output, "AcDbBlockReference layer AutoRebar - BBS block AutoRebar_BBS at \(5000,0,0\)"))
+        Dim table = output.Substring(output.IndexOf("Block AutoRebar_BBS:"))
+        For Each cell In {"Mark", "∅", "Shape", "Length", "QTY", "Mass", "% of", "Notes", "∅16", "1483", "2.34", "∅12", "2000", "1.78", "43.1%", "Total mass = 4 kg"}
+            Assert.Contains("""" & cell & """", table)
+        Next
+        Assert.Single(Regex.Matches(table, """∅16"""))
+    End Sub
+
+    ''' <summary>
+    ''' Two marks with one number on one bar are one row with both counts; a third on another bar
+    ''' is a conflict: a warning, and the row keeps the mark met first.
+    ''' </summary>
+    <Fact>
+    Public Sub BBSSumsMarksOfOneBarAndWarnsOfANumberOnTwoBars()
+        Dim output = Session.Script(MarkedBar.Concat({"COPY", "1A", "0,0", "0,300", "Rebar", "12", "0,1000", "2000,1000", "",
+                                                      "Mark", "1C 500,1000", "500,1100", "900,1100", "EditMark", "1D", "MarkNumber", "1",
+                                                      "BBS", "5000,0"}).ToArray())
+        Assert.Contains("WARNING: a conflit of Mark numbers has been detected. Two Marks share the same position n. 1", output)
+        Dim table = output.Substring(output.IndexOf("Block AutoRebar_BBS:"))
+        Assert.Contains("""4.68""", table)
+        Assert.DoesNotContain("∅12", table)
+    End Sub
+
+    <Fact>
+    Public Sub SelBBSTabulatesOnlyTheSelectedMarks()
+        Dim output = Session.Script(MarkedBar.Concat({"Rebar", "12", "0,1000", "2000,1000", "",
+                                                      "Mark", "1B 500,1000", "500,1100", "900,1100", "selBBS", "5000,0", "1C"}).ToArray())
+        Assert.Contains("Select marks: 1C", output)
+        Dim table = output.Substring(output.IndexOf("Block AutoRebar_BBS:"))
+        Assert.Contains("""∅12""", table)
+        Assert.DoesNotContain("∅16", table)
+    End Sub
+
+    ''' <summary>
+    ''' The fields are parted by the culture's list separator; with ";" the decimal mark becomes a
+    ''' comma, and with a separator other than "," or ";" the number fields stay empty.
+    ''' </summary>
+    <Theory>
+    <InlineData("en-US", "", "Mark,Diameter [mm],Length [mm],QTY,Mass [kg],%Mass/TOT,Notes|1,16,1483,2,4.68,100%,|")>
+    <InlineData("de-DE", "", "Mark;Diameter [mm];Length [mm];QTY;Mass [kg];%Mass/TOT;Notes|1;16;1483;2;4,68;100%;|")>
+    <InlineData("en-US", "|", "Mark|Diameter [mm]|Length [mm]|QTY|Mass [kg]|%Mass/TOT|Notes|1|||2||||")>
+    Public Sub BarListWritesOneRowPerMark(culture As String, separator As String, csv As String)
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "barlist-" & Guid.NewGuid().ToString("N") & ".csv")
+        Try
+            Dim output = Session.Script(MarkedBar.Concat({"COPY", "1A", "0,0", "0,300", "Culture", culture, separator, "BarList", file}).ToArray())
+            Assert.Contains("Export Bar List", output)
+            Assert.Equal(csv, IO.File.ReadAllText(file).Replace(vbCrLf, "|"))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EditScaleRedrawsTheObjectsAtTheNewScale()
+        Dim output = Session.Script(MarkedBar.Concat({"EditScale", "18 1A", "100"}).ToArray())
+        Assert.Contains("xdata AReb.Rebar: 16 2 1 100 ", output)
+        Assert.Contains("xdata AReb.Mark: 1 18 0 0  100 ", output)
+        Assert.Contains("arc (675,283,0) r 175", output)
+    End Sub
+
+    <Fact>
+    Public Sub ExplodeSelLeavesPlainEntities()
+        Dim output = Session.Script(MarkedBar.Concat({"PlaceCallout", "1A", "2000,0", "2500,0", "ExplodeSel", "18 1A 1C"}).ToArray())
+        Dim drawing = output.Substring(output.IndexOf("Block *Model_Space:"))
+        Assert.DoesNotContain("xdata", drawing)
+        Assert.Contains("AcDbPolyline layer AutoRebar - exploded Rebars (0,0,0) (960,0,0) bulge 0.414214 (1000,40,0) (1000,500,0)", drawing)
+        Assert.Contains("AcDbText layer AutoRebar - exploded Marks ""L=1483""", drawing)
+        Assert.Contains("AcDbText layer AutoRebar - exploded Calls ""∅16""", drawing)
+    End Sub
+
+    ''' <summary>
+    ''' The end nearer the pick, measured along the bar, gets the new vertex or loses its own.
+    ''' </summary>
+    <Theory>
+    <InlineData("Append", "18 100,0", "-500,0", "(-500,0,0) (0,0,0) (1000,0,0) (1000,500,0)")>
+    <InlineData("Remove", "18 100,0", "", "(1000,0,0) (1000,500,0)")>
+    <InlineData("Remove", "18 1000,100", "", "(0,0,0) (1000,0,0)")>
+    Public Sub AppendAndRemoveWorkAtTheNearerEnd(command As String, pick As String, node As String, vertices As String)
+        Dim output = Session.Script(Bar.Concat({command, pick, node}).ToArray())
+        Assert.Contains("18 AcDbPolyline layer AutoRebar - Rebars " & vertices & vbLf, output)
+    End Sub
+
+    <Fact>
+    Public Sub RemoveErasesATwoVertexBar()
+        Dim output = Session.Script("Rebar", "16", "0,0", "1000,0", "", "Remove", "17")
+        Assert.DoesNotContain("AcDbPolyline", output)
+    End Sub
+
+End Class
+
+''' <summary>
+''' Test commands for the host: EditMark stands for Edit's mark dialog (another issue) and sets one
+''' member of a mark's xdata; Culture sets the culture, and optionally its list separator, that the
+''' commands run in afterwards.
+''' </summary>
+Public Class CommandsInSrcCommands
+
+    <CommandMethod("EditMark")>
+    Public Sub EditMark()
+        Dim doc = Application.DocumentManager.MdiActiveDocument
+        Dim mark = doc.Editor.GetEntity(New PromptEntityOptions("Mark"))
+        Dim member = doc.Editor.GetString(New PromptStringOptions("Member")).StringResult
+        Dim value = doc.Editor.GetString(New PromptStringOptions("Value")).StringResult
+        Dim xdata = Activator.CreateInstance(GetType(XdataMark), True)
+        Using tr = doc.TransactionManager.StartTransaction()
+            xdata.Read(tr.GetObject(mark.ObjectId, OpenMode.ForRead))
+            Interaction.CallByName(xdata, member, CallType.Let, value)
+            xdata.Write(doc.Database, mark.ObjectId)
+            tr.Commit()
+        End Using
+    End Sub
+
+    <CommandMethod("Culture")>
+    Public Sub Culture()
+        Dim ed = Application.DocumentManager.MdiActiveDocument.Editor
+        Dim culture = CType(CultureInfo.GetCultureInfo(ed.GetString(New PromptStringOptions("Culture")).StringResult).Clone(), CultureInfo)
+        Dim separator = ed.GetString(New PromptStringOptions("List separator")).StringResult
+        If separator <> "" Then culture.TextInfo.ListSeparator = separator
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+    End Sub
+
+End Class
