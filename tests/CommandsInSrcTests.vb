@@ -89,6 +89,14 @@ Public Class CommandsInSrcTests
     End Sub
 
     <Fact>
+    Public Sub ACalloutShowsTheMarksLabelAlongItsRotation()
+        Dim output = Session.Script(MarkedBar.Concat({"PlaceCallout", "1A", "2000,0", "2000,500"}).ToArray())
+        Assert.Contains("1C AcDbLine layer AutoRebar - Calls (2000,0,0) (2000,500,0)" & vbLf & "    xdata AReb.Call: 1 0 0 0 0 1A 50" & vbLf &
+                        "    drawn by overrule:" & vbLf & "      text ""1"" at (1975,50,0)", output)
+        Assert.Contains("text ""∅16"" at (1975,225,0)", output)
+    End Sub
+
+    <Fact>
     Public Sub BBSAsksItsPlaceOnceAndIsRebuiltOnEachRun()
         Dim output = Session.Script(Bar.Concat({"Rebar", "12", "0,1000", "2000,1000", "", "Mark", "18 500,0", "500,100", "900,100",
                                                 "BBS", "5000,0", "Mark", "19 500,1000", "500,1100", "900,1100", "BBS"}).ToArray())
@@ -163,6 +171,18 @@ Public Class CommandsInSrcTests
         Assert.Contains("AcDbText layer AutoRebar - exploded Calls ""∅16""", drawing)
     End Sub
 
+    <Fact>
+    Public Sub ExplodeAllAsksThenLeavesOnlyPlainEntities()
+        Dim output = Session.Script(MarkedBar.Concat({"PlaceCallout", "1A", "2000,0", "2500,0", "BBS", "5000,0", "ExplodeAllObjects", "No"}).ToArray())
+        Assert.Contains("Dialog ""AReb.AutoRebar"":", output)
+        Dim drawing = output.Substring(output.IndexOf("Block *Model_Space:"))
+        Assert.DoesNotContain("xdata", drawing)
+        Assert.DoesNotContain("AcDbBlockReference", drawing)
+        For Each layer In {"Rebars", "Marks", "Calls", "BBS"}
+            Assert.Contains("layer AutoRebar - exploded " & layer & " ", drawing)
+        Next
+    End Sub
+
     ''' <summary>
     ''' The end nearer the pick, measured along the bar, gets the new vertex or loses its own.
     ''' </summary>
@@ -185,8 +205,8 @@ End Class
 
 ''' <summary>
 ''' Test commands for the host: EditMark stands for Edit's mark dialog (another issue) and sets one
-''' member of a mark's xdata; Culture sets the culture, and optionally its list separator, that the
-''' commands run in afterwards.
+''' member of a mark's xdata; ExplodeAllObjects runs ExplodeAll behind its licence check; Culture sets
+''' the culture, and optionally its list separator, that the commands run in afterwards.
 ''' </summary>
 Public Class CommandsInSrcCommands
 
@@ -203,6 +223,12 @@ Public Class CommandsInSrcCommands
             xdata.Write(doc.Database, mark.ObjectId)
             tr.Commit()
         End Using
+    End Sub
+
+    ''' <summary>The code of ExplodeAll that runs after its licence check.</summary>
+    <CommandMethod("ExplodeAllObjects")>
+    Public Sub ExplodeAllObjects()
+        Call New zalranex.AutoRebar.CommandExplodeAll().ExplodeAllObjects()
     End Sub
 
     <CommandMethod("Culture")>
