@@ -25,10 +25,17 @@ Public Class CommandRebar
 
 
     ''' <summary>
+    ''' True for offRebar: the points picked are the concrete edge, and the bar is drawn at the
+    ''' concrete cover from it (RunOffset).
+    ''' </summary>
+    Public Property IsOffset As Boolean
+
+
+    ''' <summary>
     ''' Every option is read once here, so changes made while the command is running apply only to
     ''' the next run.
     ''' </summary>
-    Public Shared Sub Run()
+    Public Sub Run()
 
         zalranex.AutoRebarX.Commands.CommandX.Start()
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
@@ -76,6 +83,11 @@ Public Class CommandRebar
 
         ' A single radius derived from the diameter serves every bend and hook in this command.
         Dim radius As Double = Options.Current.Rebar.BendingRadius_ud(diam)
+
+        If IsOffset Then
+            RunOffset(doc, diam, overruling, mod_, includeLocalDimensions, hiddata, startEndType, endEndType)
+            Exit Sub
+        End If
 
         Dim res_vertice1 As PromptPointResult = EditorAutoRebar.GetVertice1()
         Select Case res_vertice1.Status

@@ -11,10 +11,10 @@ Imports zalranex.AutoRebarX.Commands
 ''' </summary>
 Public Class TestCommands
 
-    ''' <summary>Rebar: CommandRebar's Shared Run.</summary>
+    ''' <summary>Rebar: CommandRebar's Run.</summary>
     <CommandMethod("Rebar")>
     Public Sub Rebar()
-        CommandRebar.Run()
+        Call New CommandRebar().Run()
     End Sub
 
     ''' <summary>Append: a vertex at the nearer end of a bar.</summary>
