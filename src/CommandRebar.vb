@@ -23,10 +23,8 @@ Public Class CommandRebar
         Gancio
     End Enum
 
-
     ''' <summary>
-    ''' True for offRebar: the points picked are the concrete edge, and the bar is drawn at the
-    ''' concrete cover from it (RunOffset).
+    ''' Set by offRebar: the bar is drawn offset by the concrete cover.
     ''' </summary>
     Public Property IsOffset As Boolean
 

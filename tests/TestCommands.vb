@@ -11,7 +11,7 @@ Imports zalranex.AutoRebarX.Commands
 ''' </summary>
 Public Class TestCommands
 
-    ''' <summary>Rebar: CommandRebar's Run.</summary>
+    ''' <summary>Rebar: a bar by vertices.</summary>
     <CommandMethod("Rebar")>
     Public Sub Rebar()
         Call New CommandRebar().Run()
