@@ -73,6 +73,14 @@ Public Class ModelBarTests
     End Sub
 
     <Fact>
+    Public Sub TheCrosstieHookAnglesComeFromTheSettings()
+        Dim output = Session.Script("Setting", "CrosstieHookAngle1", "3", "Setting", "CrosstieHookAngle2", "0",
+                                    "Crosstie", "10", "20", "20", "0,0", "300,0")
+        ' A half turn around bar 1, a right angle at bar 2.
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (85,-25,0) (10,-25,0) bulge -1 (10,25,0) (315,25,0) (315,-75,0)", output)
+    End Sub
+
+    <Fact>
     Public Sub CrosshairIsOneSectionBarWithTheCrosshairTheSettingsChoose()
         Dim output = Session.Script("Crosshair", "16", "100,100", "Setting", "IsOverruling", "False", "Setting", "CrossHairsSymbol", "3",
                                     "Crosshair", "16", "0,1000")
