@@ -56,7 +56,8 @@ Namespace Global.zalranex.AutoRebarX.Commands
             Dim resStart As PromptPointResult = EditorAutoRebar.GetVertice1()
             If resStart.Status <> PromptStatus.OK Then Return
             Dim startPoint As Point3d = resStart.Value.ToGlobal(doc)
-            Dim secondPoint, endPoint As Point3d
+            Dim secondPoint As Point3d = Nothing
+            Dim endPoint As Point3d
             If FlagPath = Crosshairs.Path.Linear Then
                 Dim resEnd As PromptPointResult = EditorAutoRebar.GetEndPoint(EditorAutoRebar.GetMyPromptPointOptions(resStart.Value))
                 If resEnd.Status <> PromptStatus.OK Then Return
@@ -115,16 +116,15 @@ Namespace Global.zalranex.AutoRebarX.Commands
                 End If
                 row.DrawMe()
             Else
-                Dim positions As List(Of Point3d) = GetPositionsOnArc(New CircularArc3d(startPoint, secondPoint, endPoint), offset_ud,
-                                                                      FlagPath = Crosshairs.Path.Circular, mode, spacing_ud, numberOfBars)
+                Dim arc As New CircularArc3d(startPoint, secondPoint, endPoint)
+                Dim positions As List(Of Point3d) = GetPositionsOnArc(arc, offset_ud, FlagPath = Crosshairs.Path.Circular, mode, spacing_ud, numberOfBars)
                 If positions Is Nothing Then
                     doc.Editor.WriteMessage(vbLf & "The cover leaves no room inside the arc.")
                     Return
                 End If
                 ' Each bar is a section bar of its own, its crosshair turned to the centre.
-                Dim center As Point3d = New CircularArc3d(startPoint, secondPoint, endPoint).Center
                 For Each position In positions
-                    Dim bar As New SecBar(db, position, center.GetVectorTo(position), diameter_ud, isOverruling)
+                    Dim bar As New SecBar(db, position, arc.Center.GetVectorTo(position), diameter_ud, isOverruling)
                     bar.DrawMe()
                 Next
             End If
