@@ -84,6 +84,11 @@ Public Class CommandRebar
         ' A single radius derived from the diameter serves every bend and hook in this command.
         Dim radius As Double = Options.Current.Rebar.BendingRadius_ud(diam)
 
+        If IsOffset Then
+            RunOffset(doc, diam, overruling, mod_, includeLocalDimensions, hiddata, startEndType, endEndType)
+            Exit Sub
+        End If
+
         Dim res_vertice1 As PromptPointResult = EditorAutoRebar.GetVertice1()
         Select Case res_vertice1.Status
             Case PromptStatus.Cancel, PromptStatus.None
