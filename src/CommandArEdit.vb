@@ -72,7 +72,7 @@ Public Class CommandArEdit
                EditStirrupX(entId)
 
             Case Else
-               Dim commandX_Edit As New Commands.CommandX_Edit
+               Dim commandX_Edit As New zalranex.AutoRebarX.Commands.CommandX_Edit
                Select Case regAppName
                   Case "AReb.SecBar"
                      commandX_Edit.EditCrosshair(entId)

@@ -13,6 +13,18 @@ Public Class FormEditCall
         TextBoxScale.Text = xdc.Scale.ToString
     End Sub
 
+    ''' <summary>
+    ''' Writes the controls back to the callout, the inverse of PresetMe. The mark handle stays.
+    ''' </summary>
+    Friend Sub Write(xdc As XdataCall)
+        xdc.DisplayD = CheckBoxDisplayDforCalls.Checked
+        xdc.DisplayN = CheckBoxDisplayNforCalls.Checked
+        xdc.DisplayL = CheckBoxDisplayLforCalls.Checked
+        xdc.DisplayE = CheckBoxDisplayEforCalls.Checked
+        xdc.DisplayNotes = CheckBoxDisplayNotesForCalls.Checked
+        xdc.Scale = CDbl(TextBoxScale.Text)
+    End Sub
+
     Private Sub TextBoxScale_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBoxScale.KeyPress
         ' Any key that is not a numeric entry key goes to PerformEnterOKEscapeCancel and is then
         ' marked handled, so it never reaches the text box.

@@ -74,6 +74,28 @@ Partial Public Class FormEditMark
 
         TextBoxDescription.Text = xdata.Description
         TextBoxScale.Text = xdata.Scale.ToString
+        LabelExample.Text = GetExampleLabel(xdata)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the controls back to the mark, the inverse of PresetMe. In dimension mode the mark
+    ''' keeps the picked dimension's handle and its typed range stays as it was; the rebar handles
+    ''' and the variable flag are not on the form and stay too.
+    ''' </summary>
+    Friend Sub Write(ByVal xdata As XdataMark)
+        xdata.MarkNumber = CInt(TextBoxMarkNumber.Text)
+        xdata.n = CInt(TextBoxn.Text)
+        xdata.a = CInt(TextBoxa.Text)
+        xdata.b = CInt(TextBoxb.Text)
+        xdata.Spacing_ud = Units.Convert(CDbl(TextBoxSpacing_cu.Text), Options.Current.Units.SpacingUnit, Options.Current.Units.ModelUnit)
+        xdata.IsconnectedToDimension = RadioButtonDimension.Checked
+        If RadioButtonDimension.Checked Then
+            xdata.DimensionHandle = DimensionHandle
+        Else
+            xdata.Extension_ud = Units.Convert(CDbl(TextBoxExtension_cu.Text), Options.Current.Units.ExtensionUnit, Options.Current.Units.ModelUnit)
+        End If
+        xdata.Description = TextBoxDescription.Text
+        xdata.Scale = CDbl(TextBoxScale.Text)
     End Sub
 
     ''' <summary>

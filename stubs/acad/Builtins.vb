@@ -8,7 +8,10 @@ Module Builtins
     Public ReadOnly Commands As New Dictionary(Of String, Action(Of Transaction))(StringComparer.OrdinalIgnoreCase) From {
         {"LINE", AddressOf DoLine}, {"PLINE", AddressOf DoPline}, {"DIMLINEAR", AddressOf DoDimLinear},
         {"INSERT", AddressOf DoInsert}, {"MOVE", AddressOf DoMove}, {"COPY", AddressOf DoCopy},
-        {"ROTATE", AddressOf DoRotate}, {"ERASE", AddressOf DoErase}, {"LIST", AddressOf DoList}}
+        {"ROTATE", AddressOf DoRotate}, {"ERASE", AddressOf DoErase}, {"LIST", AddressOf DoList}, {"SELECT", AddressOf DoSelect}}
+
+    ''' <summary>What SELECT picked: the host makes it the pickfirst set of the next command.</summary>
+    Public Gripped As ObjectId()
 
     ReadOnly Property Doc As Document
         Get
@@ -181,6 +184,11 @@ Module Builtins
         For Each id In SelectObjects()
             tr.GetObject(id, OpenMode.ForWrite).Erase()
         Next
+    End Sub
+
+    ''' <summary>Stands for picking objects at the Command: prompt: they stay selected for the next command.</summary>
+    Sub DoSelect(tr As Transaction)
+        Gripped = SelectObjects()
     End Sub
 
     Sub DoList(tr As Transaction)

@@ -61,6 +61,8 @@ Public Module Host
                 Continue Do
             End If
             Guard(Sub() doc.RaiseCommandEnded(cmd.Name))
+            If Builtins.Gripped IsNot Nothing Then doc.Editor.SetImpliedSelection(Builtins.Gripped)
+            Builtins.Gripped = Nothing
         Loop
 
         PrintDrawing(doc.Database)
