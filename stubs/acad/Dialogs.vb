@@ -160,7 +160,7 @@ Public Module Dialogs
             Case TypeOf c Is ListControl
                 Dim list = CType(c, ListControl)
                 Dim items = If(TypeOf c Is ComboBox, CType(c, ComboBox).Items, CType(c, ListBox).Items)
-                Dim index = items.Cast(Of Object)().ToList().FindIndex(Function(i) String.Equals(list.GetItemText(i), value, StringComparison.OrdinalIgnoreCase))
+                Dim index = CType(items, IEnumerable).Cast(Of Object)().ToList().FindIndex(Function(i) String.Equals(list.GetItemText(i), value, StringComparison.OrdinalIgnoreCase))
                 If index >= 0 Then
                     list.SelectedIndex = index
                 ElseIf TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList Then
