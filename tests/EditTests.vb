@@ -37,8 +37,9 @@ Public Class EditTests
     <InlineData("TextBoxDiameter=0")>
     <InlineData("TextBoxScale=2.5")>
     <InlineData("ButtonCancel")>
-    Public Sub AWrongNumberKeepsOkDisabledAndCancelChangesNothing(answer As String)
-        Dim output = Script(Bar, "Watch", "Edit", "18", answer, "ButtonOk")
+    Public Sub APreselectedBarOpensItsFormWhereAWrongNumberKeepsOkDisabledAndCancelChangesNothing(answer As String)
+        Dim output = Script(Bar, "Watch", "SELECT", "18", "", "Edit", answer, "ButtonOk")
+        Assert.DoesNotContain("Select AutoRebar entity", output)
         If answer <> "ButtonCancel" Then Assert.Contains("Button ButtonOk is disabled", output)
         Assert.Contains(BarXdata & vbLf, output)
         Assert.DoesNotContain("Redrawn", output)
