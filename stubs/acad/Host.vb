@@ -63,6 +63,8 @@ Public Module Host
                 Continue Do
             End If
             Guard(Sub() doc.RaiseCommandEnded(cmd.Name))
+            If Builtins.Gripped IsNot Nothing Then doc.Editor.SetImpliedSelection(Builtins.Gripped)
+            Builtins.Gripped = Nothing
             Dialogs.PrintNewModeless()
         Loop
 
