@@ -42,6 +42,10 @@ Namespace Global.zalranex.AutoRebarX
             hiddenBars
             ''' <summary>The circle and crosshair lines of a section bar drawn as plain entities.</summary>
             invisible
+            ''' <summary>The lines TraceLinks draws between linked objects.</summary>
+            Links
+            ''' <summary>The circles TraceConflicts draws round marks whose number is used for different bars.</summary>
+            Conflicts
         End Enum
 
         ''' <summary>

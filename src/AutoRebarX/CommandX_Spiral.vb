@@ -1,0 +1,97 @@
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Geometry
+Imports zalranex.AutoRebar
+
+Namespace Global.zalranex.AutoRebarX.Commands
+
+    ''' <summary>
+    ''' SpiReb: a spiral drawn as its 2D side view. Asks for the diameter, the start and end points
+    ''' of the spiral's axis, its radius and its pitch; the settings' "Spirals" group gives the
+    ''' segmentation (straight segments per half turn: 1 draws a Z-shaped spiral), the extra turns
+    ''' at each end (closed turns, one bar diameter apart) and whether the top view loop is drawn.
+    ''' </summary>
+    Public Class CommandX_Spiral
+        Inherits CommandX
+
+        Protected Overrides ReadOnly Property CommandName As String
+            Get
+                Return "SpiReb"
+            End Get
+        End Property
+
+        Protected Overrides Sub Implementation()
+            Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+            Dim diameter_ud As Double
+            If Not CommandX_Loop.TryGetDiameter_ud(diameter_ud) Then Return
+
+            Dim resStart As PromptPointResult = EditorAutoRebar.GetVertice1()
+            If resStart.Status <> PromptStatus.OK Then Return
+            Dim resEnd As PromptPointResult = EditorAutoRebar.GetEndPoint(EditorAutoRebar.GetMyPromptPointOptions(resStart.Value))
+            If resEnd.Status <> PromptStatus.OK Then Return
+            Dim resRadius As PromptDoubleResult = CommandX_Loop.GetLength_ud("Specify radius")
+            If resRadius.Status <> PromptStatus.OK Then Return
+            Dim resPitch As PromptDoubleResult = CommandX_Loop.GetLength_ud("Specify pitch")
+            If resPitch.Status <> PromptStatus.OK Then Return
+
+            Dim start As Point3d = resStart.Value.ToGlobal(doc)
+            Dim [end] As Point3d = resEnd.Value.ToGlobal(doc)
+            Dim points As List(Of Point3d) = GetSideView(start, [end], resRadius.Value, resPitch.Value, diameter_ud,
+                CInt(Store.Get(Store.Item.Segmentation)), CDbl(Store.Get(Store.Item.ExtraTurns1)), CDbl(Store.Get(Store.Item.ExtraTurns2)))
+            Using bar As Rebar = CommandX_Loop.NewBar(doc.Database, New StraightSection(points(0), points(1)), diameter_ud)
+                For index As Integer = 2 To points.Count - 1
+                    bar.BuildMe(New NodeInput(points(index)))
+                Next
+                bar.DrawMe()
+                If bar.IsOverruling Then
+                    Dim xdata As New Xdata.XdataSpiralX
+                    CommandX_Loop.ReadBar(xdata, bar.PolylineObjectId)
+                    xdata.Write(bar.PolylineObjectId)
+                End If
+                If CBool(Store.Get(Store.Item.DrawLoop)) Then
+                    ' The top view: the circle of the spiral's axis, one radius past the end.
+                    Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
+                    Dim topView As New Circle([end] + 2 * resRadius.Value * axis, Vector3d.ZAxis, resRadius.Value)
+                    Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                        topView.LayerId = CType(tr.GetObject(bar.PolylineObjectId, OpenMode.ForRead), Entity).LayerId
+                        Dim space = CType(tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                        space.AppendEntity(topView)
+                        tr.AddNewlyCreatedDBObject(topView, True)
+                        tr.Commit()
+                    End Using
+                End If
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' The side view's vertices from start to end: the spiral's axis runs along the line, the
+        ''' turns swing radius_ud either side of it. The first extraTurns1 and the last extraTurns2
+        ''' turns advance one bar diameter each, the turns between share the rest of the length at
+        ''' pitch_ud (the last one may be partial). Each half turn is segmentation straight
+        ''' segments, whose ends lie on the projection of the 3D spiral.
+        ''' </summary>
+        Friend Shared Function GetSideView(start As Point3d, [end] As Point3d, radius_ud As Double, pitch_ud As Double, diameter_ud As Double,
+                                           segmentation As Integer, extraTurns1 As Double, extraTurns2 As Double) As List(Of Point3d)
+            Dim length_ud As Double = start.DistanceTo([end])
+            Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
+            Dim side As Vector3d = axis.GetPerpendicularVector()
+            Dim turns As Double = Math.Max(0, length_ud - (extraTurns1 + extraTurns2) * diameter_ud) / pitch_ud
+            Dim total_rad As Double = 2 * Math.PI * (extraTurns1 + turns + extraTurns2)
+            Dim count As Integer = CInt(Math.Ceiling(total_rad / (Math.PI / Math.Max(1, segmentation)) - 0.000001))
+            Dim points As New List(Of Point3d)
+            For index As Integer = 0 To count
+                Dim angle_rad As Double = Math.Min(total_rad, index * Math.PI / Math.Max(1, segmentation))
+                Dim turn As Double = angle_rad / (2 * Math.PI)
+                ' Along the axis: a diameter per extra turn, the pitch per turn between them.
+                Dim along_ud As Double = Math.Min(turn, extraTurns1) * diameter_ud +
+                    Math.Min(Math.Max(turn - extraTurns1, 0), turns) * pitch_ud +
+                    Math.Max(turn - extraTurns1 - turns, 0) * diameter_ud
+                points.Add(start + along_ud * axis + radius_ud * Math.Cos(angle_rad) * side)
+            Next
+            Return points
+        End Function
+
+    End Class
+
+End Namespace
