@@ -39,9 +39,23 @@ Namespace Global.zalranex.AutoRebarX.Commands
             Dim [end] As Point3d = resEnd.Value.ToGlobal(doc)
             Dim points As List(Of Point3d) = GetSideView(start, [end], resRadius.Value, resPitch.Value, diameter_ud,
                 CInt(Store.Get(Store.Item.Segmentation)), CDbl(Store.Get(Store.Item.ExtraTurns1)), CDbl(Store.Get(Store.Item.ExtraTurns2)))
-            Using bar As Rebar = CommandX_Loop.NewBar(doc.Database, New StraightSection(points(0), points(1)), diameter_ud)
+            ' Segmentation 1 joins the points with straight lines (the Z); a finer segmentation
+            ' with arcs, each one leaving the last along its end: a half turn starts at a crest,
+            ' along the axis, and so ends at the next one, along the axis too.
+            Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
+            Dim first As Section
+            If CInt(Store.Get(Store.Item.Segmentation)) <= 1 Then
+                first = New StraightSection(points(0), points(1))
+            Else
+                first = New CurvedSection(points(0), axis, points(1))
+            End If
+            Using bar As Rebar = CommandX_Loop.NewBar(doc.Database, first, diameter_ud)
                 For index As Integer = 2 To points.Count - 1
-                    bar.BuildMe(New NodeInput(points(index)))
+                    If TypeOf first Is StraightSection Then
+                        bar.BuildMe(New NodeInput(points(index)))
+                    Else
+                        bar.BuildMe(New SingleNodeCurvedSectionInput(points(index)))
+                    End If
                 Next
                 bar.DrawMe()
                 If bar.IsOverruling Then
@@ -51,7 +65,6 @@ Namespace Global.zalranex.AutoRebarX.Commands
                 End If
                 If CBool(Store.Get(Store.Item.DrawLoop)) Then
                     ' The top view: the circle of the spiral's axis, one radius past the end.
-                    Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
                     Dim topView As New Circle([end] + 2 * resRadius.Value * axis, Vector3d.ZAxis, resRadius.Value)
                     Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
                         topView.LayerId = CType(tr.GetObject(bar.PolylineObjectId, OpenMode.ForRead), Entity).LayerId
@@ -68,8 +81,8 @@ Namespace Global.zalranex.AutoRebarX.Commands
         ''' The side view's vertices from start to end: the spiral's axis runs along the line, the
         ''' turns swing radius_ud either side of it. The first extraTurns1 and the last extraTurns2
         ''' turns advance one bar diameter each, the turns between share the rest of the length at
-        ''' pitch_ud (the last one may be partial). Each half turn is segmentation straight
-        ''' segments, whose ends lie on the projection of the 3D spiral.
+        ''' pitch_ud (the last one may be partial). Each half turn is segmentation pieces, whose
+        ''' ends lie on the projection of the 3D spiral.
         ''' </summary>
         Friend Shared Function GetSideView(start As Point3d, [end] As Point3d, radius_ud As Double, pitch_ud As Double, diameter_ud As Double,
                                            segmentation As Integer, extraTurns1 As Double, extraTurns2 As Double) As List(Of Point3d)
