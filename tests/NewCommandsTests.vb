@@ -37,3 +37,114 @@ Public Class NewCommandsFixtures
     End Sub
 
 End Class
+
+''' <summary>
+''' Issue 12's commands through the host, by their Commands.vb names. In a new drawing the first
+''' object drawn gets handle 17.
+''' </summary>
+Public Class NewCommandsTests
+
+    Private Shared ReadOnly TwoMarkedBars As String() = {"Rebar", "16", "0,0", "1000,0", "", "Rebar", "16", "0,500", "1000,500", "",
+        "Mark", "17", "500,0", "500,300", "Mark", "18", "600,500", "600,800"}
+
+    <Fact>
+    Public Sub AutoRebarStartsThePlugInAndPrintsTheLabel()
+        Dim output = Session.Script("AutoRebar")
+        Assert.Contains("AutoRebar " & zalranex.AutoRebar.Version.CurrentRelease & " (", output)
+        Assert.True(IO.File.Exists(zalranex.AutoRebar.Files.OptionsFullPathFileName()))
+    End Sub
+
+    <Fact>
+    Public Sub WhileThePaletteIsShownRebarTakesItsDiameterAndEndsAndItsButtonStartsRebar()
+        Dim output = Session.Script("Palette", "BarSizeOrDiameter=True", "BarSize=No5", "RebarSpecialEndEnd=Coupler",
+                                    "ButtonRebar", "0,0", "1000,0", "")
+        Assert.Contains("  BarSize = No6 disabled", output)
+        Assert.Contains("  Section = 20 disabled", output)
+        Assert.DoesNotContain("Specify diameter", output)
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,0,0) (1000,0,0)" & vbLf & "    xdata AReb.Rebar: 15.875 2 1 50 (1,0,0) 0 0 0 0 3 ", output)
+    End Sub
+
+    <Theory>
+    <InlineData("0", "(200,0,0) bulge 0.359522 (37.8239,196.391,0)")>
+    <InlineData("4", "(104.289,35.3553,0) (157.322,-17.6777,0) bulge 0.668179 (200,0,0) bulge 0.359522")>
+    Public Sub ALoopRunsRoundWithTheLapAndEndsInTheTermination(termination As String, start As String)
+        ' Lap 40 x 10 = 400 (2 rad at radius 200): 8.28 rad in six arcs; a 135° hook is a bend of
+        ' radius 25 and a straight of 75.
+        Dim output = Session.Script("Setting", "Termination", termination, "Loop", "10", "0,0", "200")
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars " & start, output)
+        Assert.Matches("\(-83.2294,181.859,0\)" & If(termination = "0", vbLf, " bulge 0.668179 \(-81.5434,135.696,0\) \(-11.2512,109.543,0\)" & vbLf) &
+                       "    xdata AReb.Rebar: 10 2 1 50 \(1,0,0\) 0 0 0 0 0  0 0 0 0 0" & vbLf & "    xdata AReb.Loop: ", output)
+    End Sub
+
+    <Fact>
+    Public Sub ASpiralIsItsSideViewInArcsWithCloseExtraTurnsAndTheTopViewLoop()
+        Dim output = Session.Script("SpiReb", "10", "0,0", "1000,0", "150", "100")
+        ' Four arcs a half turn: the extra turn advances 10, the next turns 100.
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) bulge -0.971953 (1.25,106.066,0) bulge 0.955884 (2.5,0,0)", output)
+        Assert.Contains("(10,150,0) bulge -0.75517 (22.5,106.066,0) bulge 0.636547 (35,0,0)", output)
+        Assert.Contains("(1000,46.3525,0)" & vbLf & "    xdata AReb.Rebar: 10 ", output)
+        Assert.Contains("xdata AReb.Spiral: ", output)
+        Assert.Contains("AcDbCircle layer AutoRebar - Rebars center (1300,0,0) radius 150", output)
+    End Sub
+
+    <Fact>
+    Public Sub ASpiralOfSegmentationOneIsAZ()
+        Dim output = Session.Script("Setting", "Segmentation", "1", "Setting", "ExtraTurns1", "0", "Setting", "ExtraTurns2", "0",
+                                    "Setting", "DrawLoop", "False", "SpiReb", "10", "0,0", "200,0", "150", "100")
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) (50,-150,0) (100,150,0) (150,-150,0) (200,150,0)" & vbLf, output)
+        Assert.DoesNotContain("AcDbCircle", output)
+    End Sub
+
+    <Fact>
+    Public Sub AMarkOnALoopGivesTheLoopsLength()
+        Dim output = Session.Script("Setting", "Termination", "0", "Loop", "10", "0,0", "200", "Mark", "17", "200,0", "400,0")
+        ' 2 pi 200 + 400 = 1657.
+        Assert.Contains("text ""L=1657""", output)
+    End Sub
+
+    <Fact>
+    Public Sub TraceLinksDrawsEachLinkOnceAndHideLinksRemovesThem()
+        Dim output = Session.Script(TwoMarkedBars.Concat({"TraceLinks", "HideLinks"}).ToArray())
+        Assert.Contains("2 links traced.", output)
+        Assert.Contains("2 links hidden.", output)
+        Dim traced = Session.Script(TwoMarkedBars.Concat({"TraceLinks"}).ToArray())
+        Assert.Contains("AcDbLine layer AutoRebar - Links (500,0,0) (500,150,0)", traced)
+        Assert.Contains("AcDbLine layer AutoRebar - Links (500,500,0) (600,650,0)", traced)
+    End Sub
+
+    <Theory>
+    <InlineData("1C", "No conflicts of mark numbers.")>
+    <InlineData("1B", "Mark 1 is used for different bars: 1A (bar 17), 1B (bar 18)")>
+    Public Sub TraceConflictsListsAndCirclesMarksWhoseNumberHasDifferentBars(mark As String, message As String)
+        ' Mark 1 is on the first bar: number 1 given to the third mark (1C), on the first bar too, is
+        ' no conflict; given to the mark of the second bar (1B) it is.
+        Dim output = Session.Script(TwoMarkedBars.Concat({"Mark", "17", "700,0", "700,300", "MarkNumber", mark, "1",
+                                                          "TraceConflicts", "HideConflicts"}).ToArray())
+        Assert.Contains(message, output)
+        Assert.Contains(If(mark = "1C", "0", "2") & " conflicts hidden.", output)
+        If mark = "1B" Then
+            Dim traced = Session.Script(TwoMarkedBars.Concat({"MarkNumber", "1B", "1", "TraceConflicts"}).ToArray())
+            Assert.Contains("AcDbCircle layer AutoRebar - Conflicts center (600,650,0) radius 150", traced)
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub RemoveGapsRenumbersInOrderKeepingSharedNumbers()
+        ' Numbers 1, 2, 3 become 7, 2, 7: in order 2, 7, 7 -> 1, 2, 2.
+        Dim output = Session.Script(TwoMarkedBars.Concat({"Mark", "17", "700,0", "700,300", "MarkNumber", "1A", "7", "MarkNumber", "1C", "7",
+                                                          "RemoveGaps"}).ToArray())
+        Assert.Contains("3 marks renumbered.", output)
+        Assert.Contains("xdata AReb.Mark: 2 17 ", output)
+        Assert.Contains("xdata AReb.Mark: 1 18 ", output)
+        Assert.Equal(2, Regex.Matches(output, "xdata AReb.Mark: 2 ").Count)
+    End Sub
+
+    <Fact>
+    Public Sub UpgradeGivesABarOfTheOlderLayoutTheNewFieldsAndCountsEveryObject()
+        Dim output = Session.Script(TwoMarkedBars.Concat({"OldLayout", "17", "Upgrade"}).ToArray())
+        Assert.Contains("4 AutoRebar objects upgraded, 1 of them from an older layout.", output)
+        Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1A" & vbLf, output)
+        Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  0 0 0 0 0 1B" & vbLf, output)
+    End Sub
+
+End Class
