@@ -88,9 +88,8 @@ Public Class NewCommandsTests
     End Sub
 
     <Fact>
-    Public Sub ASpiralOfSegmentationOneIsAZ()
-        Dim output = Session.Script("Setting", "Segmentation", "1", "Setting", "ExtraTurns1", "0", "Setting", "ExtraTurns2", "0",
-                                    "Setting", "DrawLoop", "False", "SpiReb", "10", "0,0", "200,0", "150", "100")
+    Public Sub ASpiralOfSegmentationOneIsAZWhoseExtraTurnsKeepThePitch()
+        Dim output = Session.Script("Setting", "Segmentation", "1", "Setting", "DrawLoop", "False", "SpiReb", "10", "0,0", "200,0", "150", "100")
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) (50,-150,0) (100,150,0) (150,-150,0) (200,150,0)" & vbLf, output)
         Assert.DoesNotContain("AcDbCircle", output)
     End Sub

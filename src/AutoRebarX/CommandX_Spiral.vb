@@ -9,8 +9,8 @@ Namespace Global.zalranex.AutoRebarX.Commands
     ''' <summary>
     ''' SpiReb: a spiral drawn as its 2D side view. Asks for the diameter, the start and end points
     ''' of the spiral's axis, its radius and its pitch; the settings' "Spirals" group gives the
-    ''' segmentation (straight segments per half turn: 1 draws a Z-shaped spiral), the extra turns
-    ''' at each end (closed turns, one bar diameter apart) and whether the top view loop is drawn.
+    ''' segmentation (pieces per half turn: 1 draws a Z-shaped spiral), the extra turns at each
+    ''' end (closed turns, one bar diameter apart) and whether the top view loop is drawn.
     ''' </summary>
     Public Class CommandX_Spiral
         Inherits CommandX
@@ -37,14 +37,16 @@ Namespace Global.zalranex.AutoRebarX.Commands
 
             Dim start As Point3d = resStart.Value.ToGlobal(doc)
             Dim [end] As Point3d = resEnd.Value.ToGlobal(doc)
-            Dim points As List(Of Point3d) = GetSideView(start, [end], resRadius.Value, resPitch.Value, diameter_ud,
+            ' Segmentation 1 joins the points with straight lines (the Z), whose bends leave no
+            ' room for close turns: its extra turns advance by the pitch. A finer segmentation
+            ' joins them with arcs, each one leaving the last along its end: a half turn starts at
+            ' a crest, along the axis, and so ends at the next one, along the axis too.
+            Dim isZ As Boolean = CInt(Store.Get(Store.Item.Segmentation)) <= 1
+            Dim points As List(Of Point3d) = GetSideView(start, [end], resRadius.Value, resPitch.Value, If(isZ, resPitch.Value, diameter_ud),
                 CInt(Store.Get(Store.Item.Segmentation)), CDbl(Store.Get(Store.Item.ExtraTurns1)), CDbl(Store.Get(Store.Item.ExtraTurns2)))
-            ' Segmentation 1 joins the points with straight lines (the Z); a finer segmentation
-            ' with arcs, each one leaving the last along its end: a half turn starts at a crest,
-            ' along the axis, and so ends at the next one, along the axis too.
             Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
             Dim first As Section
-            If CInt(Store.Get(Store.Item.Segmentation)) <= 1 Then
+            If isZ Then
                 first = New StraightSection(points(0), points(1))
             Else
                 first = New CurvedSection(points(0), axis, points(1))
@@ -80,26 +82,26 @@ Namespace Global.zalranex.AutoRebarX.Commands
         ''' <summary>
         ''' The side view's vertices from start to end: the spiral's axis runs along the line, the
         ''' turns swing radius_ud either side of it. The first extraTurns1 and the last extraTurns2
-        ''' turns advance one bar diameter each, the turns between share the rest of the length at
+        ''' turns advance extraPitch_ud each, the turns between share the rest of the length at
         ''' pitch_ud (the last one may be partial). Each half turn is segmentation pieces, whose
         ''' ends lie on the projection of the 3D spiral.
         ''' </summary>
-        Friend Shared Function GetSideView(start As Point3d, [end] As Point3d, radius_ud As Double, pitch_ud As Double, diameter_ud As Double,
+        Friend Shared Function GetSideView(start As Point3d, [end] As Point3d, radius_ud As Double, pitch_ud As Double, extraPitch_ud As Double,
                                            segmentation As Integer, extraTurns1 As Double, extraTurns2 As Double) As List(Of Point3d)
             Dim length_ud As Double = start.DistanceTo([end])
             Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
             Dim side As Vector3d = axis.GetPerpendicularVector()
-            Dim turns As Double = Math.Max(0, length_ud - (extraTurns1 + extraTurns2) * diameter_ud) / pitch_ud
+            Dim turns As Double = Math.Max(0, length_ud - (extraTurns1 + extraTurns2) * extraPitch_ud) / pitch_ud
             Dim total_rad As Double = 2 * Math.PI * (extraTurns1 + turns + extraTurns2)
             Dim count As Integer = CInt(Math.Ceiling(total_rad / (Math.PI / Math.Max(1, segmentation)) - 0.000001))
             Dim points As New List(Of Point3d)
             For index As Integer = 0 To count
                 Dim angle_rad As Double = Math.Min(total_rad, index * Math.PI / Math.Max(1, segmentation))
                 Dim turn As Double = angle_rad / (2 * Math.PI)
-                ' Along the axis: a diameter per extra turn, the pitch per turn between them.
-                Dim along_ud As Double = Math.Min(turn, extraTurns1) * diameter_ud +
+                ' Along the axis: extraPitch_ud per extra turn, the pitch per turn between them.
+                Dim along_ud As Double = Math.Min(turn, extraTurns1) * extraPitch_ud +
                     Math.Min(Math.Max(turn - extraTurns1, 0), turns) * pitch_ud +
-                    Math.Max(turn - extraTurns1 - turns, 0) * diameter_ud
+                    Math.Max(turn - extraTurns1 - turns, 0) * extraPitch_ud
                 points.Add(start + along_ud * axis + radius_ud * Math.Cos(angle_rad) * side)
             Next
             Return points
