@@ -55,13 +55,14 @@ Public Class NewCommandsTests
     End Sub
 
     <Fact>
-    Public Sub WhileThePaletteIsShownRebarTakesItsDiameterAndEndsAndItsButtonStartsRebar()
-        Dim output = Session.Script("Palette", "BarSizeOrDiameter=True", "BarSize=No5", "RebarSpecialEndEnd=Coupler",
-                                    "ButtonRebar", "0,0", "1000,0", "")
+    Public Sub WhileThePaletteIsShownRebarAndPolRebarTakeItsDiameterAndItsButtonsStartThem()
+        Dim output = Session.Script("PLINE", "0,500", "500,500", "", "Palette", "BarSizeOrDiameter=True", "BarSize=No5", "RebarSpecialEndEnd=Coupler",
+                                    "ButtonRebar", "0,0", "1000,0", "", "ButtonPolRebar", "E")
         Assert.Contains("  BarSize = No6 disabled", output)
         Assert.Contains("  Section = 20 disabled", output)
         Assert.DoesNotContain("Specify diameter", output)
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,0,0) (1000,0,0)" & vbLf & "    xdata AReb.Rebar: 15.875 2 1 50 (1,0,0) 0 0 0 0 3 ", output)
+        Assert.Contains("E AcDbPolyline layer AutoRebar - Rebars (0,500,0) (500,500,0)" & vbLf & "    xdata AReb.Rebar: 15.875 ", output)
     End Sub
 
     <Theory>
