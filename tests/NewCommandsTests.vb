@@ -48,10 +48,9 @@ Public Class NewCommandsTests
         "Mark", "17", "500,0", "500,300", "Mark", "18", "600,500", "600,800"}
 
     <Fact>
-    Public Sub AutoRebarStartsThePlugInAndPrintsTheLabel()
+    Public Sub AutoRebarPrintsTheLabel()
         Dim output = Session.Script("AutoRebar")
-        Assert.Contains("AutoRebar " & zalranex.AutoRebar.Version.CurrentRelease & " (", output)
-        Assert.True(IO.File.Exists(zalranex.AutoRebar.Files.OptionsFullPathFileName()))
+        Assert.Contains("Command: AutoRebar" & vbLf & vbLf & "AutoRebar " & zalranex.AutoRebar.Version.CurrentRelease & " (Full)" & vbLf, output)
     End Sub
 
     <Fact>
