@@ -31,6 +31,7 @@ Public Class CommandOptions
             If form.UnitsChanged Then
                zalranex.AutoRebarX.Store.Restore_Default_UnitsDependentItems()
             End If
+            Files.WriteOptionsToFile()
 
             ' The palette refreshes only if it has been started. Regen redraws with the new
             ' settings.

@@ -59,11 +59,12 @@ Partial Public Class FormOptions
     ''' change handlers.
     ''' </summary>
     Private Sub FormOptions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' ReadStore then selects the tab the command asked for (Last.FormOptionsSelectedTabIndex).
+        TabControl1.SelectedIndex = _lastTab
         ReadStore()
         LoadKeeper()
         Register_Events(True, True)
         LinkFormatter()
-        TabControl1.SelectedIndex = _lastTab
     End Sub
 
     ''' <summary>

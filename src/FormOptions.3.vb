@@ -10,42 +10,41 @@ Partial Public Class FormOptions
     ''' ComboBoxDefaultType has a selection, because its index picks every per-system default below.
     ''' </summary>
     Public Sub ReadDefaults()
-        With Options.Defaults
             ' Units and digits (table)
             Dim _unitsSystem = CType(ComboBoxDefaultType.SelectedIndex, Options.UnitsCulture)
 
             ' Units are selected by the text of the enum name, so each units combo must list the
             ' names exactly as ToString produces them.
-            ComboBoxModelUnits.SelectedItem = .Units.ModelUnit(_unitsSystem).ToString()
-            ComboBoxlayoutUnits.SelectedItem = .Units.LayoutUnit(_unitsSystem).ToString()
-            ComboBoxLocalDimensionUnits.SelectedItem = .Units.LocalDimensionUnit(_unitsSystem).ToString()
-            ComboBoxRebarDiameterUnits.SelectedItem = .Units.RebarDiameterUnit(_unitsSystem).ToString()
-            ComboBoxRebarTotalLengthUnit.SelectedItem = .Units.RebarTotalLengthUnit(_unitsSystem).ToString()
-            ComboBoxSpacingUnits.SelectedItem = .Units.SpacingUnit(_unitsSystem).ToString()
-            ComboBoxRangeUnits.SelectedItem = .Units.RangeUnit(_unitsSystem).ToString()
-            ComboBoxUnitsOfMass.SelectedItem = .Units.UnitOfMass(_unitsSystem).ToString()
+            ComboBoxModelUnits.SelectedItem = Options.Defaults.Units.ModelUnit(_unitsSystem).ToString()
+            ComboBoxlayoutUnits.SelectedItem = Options.Defaults.Units.LayoutUnit(_unitsSystem).ToString()
+            ComboBoxLocalDimensionUnits.SelectedItem = Options.Defaults.Units.LocalDimensionUnit(_unitsSystem).ToString()
+            ComboBoxRebarDiameterUnits.SelectedItem = Options.Defaults.Units.RebarDiameterUnit(_unitsSystem).ToString()
+            ComboBoxRebarTotalLengthUnit.SelectedItem = Options.Defaults.Units.RebarTotalLengthUnit(_unitsSystem).ToString()
+            ComboBoxSpacingUnits.SelectedItem = Options.Defaults.Units.SpacingUnit(_unitsSystem).ToString()
+            ComboBoxRangeUnits.SelectedItem = Options.Defaults.Units.RangeUnit(_unitsSystem).ToString()
+            ComboBoxUnitsOfMass.SelectedItem = Options.Defaults.Units.UnitOfMass(_unitsSystem).ToString()
 
-            ' The concrete cover unit comes from Store rather than .Units. The cast to
+            ' The concrete cover unit comes from Store rather than Options.Defaults.Units. The cast to
             ' UnitsX.Length makes ToString give the enum name the combo lists, instead of a
             ' number.
             ComboBox_ConcreteCover_units.SelectedItem = CType(Store.GetDefault(Store.Item.ConcreteCover_Units, _unitsSystem), UnitsX.Length).ToString()
 
-            CheckBoxUseImperialBarSizes.Checked = .Units.UseImperialBarSizes(_unitsSystem)
+            CheckBoxUseImperialBarSizes.Checked = Options.Defaults.Units.UseImperialBarSizes(_unitsSystem)
 
-            CheckBoxDisplayImperialLocalDimensions.Checked = .Units.DisplayImperialLocalDimensions(_unitsSystem)
-            CheckBoxDisplayImperialTotalLength.Checked = .Units.DisplayImperialTotalLength(_unitsSystem)
-            CheckBoxDisplayImperialSpacing.Checked = .Units.DisplayImperialSpacing(_unitsSystem)
-            CheckBoxDisplayImperialRange.Checked = .Units.DisplayImperialRange(_unitsSystem)
+            CheckBoxDisplayImperialLocalDimensions.Checked = Options.Defaults.Units.DisplayImperialLocalDimensions(_unitsSystem)
+            CheckBoxDisplayImperialTotalLength.Checked = Options.Defaults.Units.DisplayImperialTotalLength(_unitsSystem)
+            CheckBoxDisplayImperialSpacing.Checked = Options.Defaults.Units.DisplayImperialSpacing(_unitsSystem)
+            CheckBoxDisplayImperialRange.Checked = Options.Defaults.Units.DisplayImperialRange(_unitsSystem)
 
             ' Digit counts are used directly as indexes, so item n must mean n decimal places. A
             ' count past the last item makes the SelectedIndex setter throw
             ' ArgumentOutOfRangeException.
-            ComboBoxRebarDimensionDigits.SelectedIndex = .Digits.LocalDimensionDigits(_unitsSystem)
-            ComboBoxRebarDiameterDigits.SelectedIndex = .Digits.RebarDiameterDigits(_unitsSystem)
-            ComboBoxRebarTotalLengthDigits.SelectedIndex = .Digits.RebarTotalLengthDigits(_unitsSystem)
-            ComboBoxSpacingDigits.SelectedIndex = .Digits.SpacingDigits(_unitsSystem)
-            ComboBoxRangeDigits.SelectedIndex = .Digits.RangeDigits(_unitsSystem)
-            ComboBoxSingleRebarMassDigits.SelectedIndex = .Digits.SingleRebarMassDigits(_unitsSystem)
+            ComboBoxRebarDimensionDigits.SelectedIndex = Options.Defaults.Digits.LocalDimensionDigits(_unitsSystem)
+            ComboBoxRebarDiameterDigits.SelectedIndex = Options.Defaults.Digits.RebarDiameterDigits(_unitsSystem)
+            ComboBoxRebarTotalLengthDigits.SelectedIndex = Options.Defaults.Digits.RebarTotalLengthDigits(_unitsSystem)
+            ComboBoxSpacingDigits.SelectedIndex = Options.Defaults.Digits.SpacingDigits(_unitsSystem)
+            ComboBoxRangeDigits.SelectedIndex = Options.Defaults.Digits.RangeDigits(_unitsSystem)
+            ComboBoxSingleRebarMassDigits.SelectedIndex = Options.Defaults.Digits.SingleRebarMassDigits(_unitsSystem)
 
             ' DirectCast needs the stored default to be a boxed Integer; any other boxed type
             ' throws InvalidCastException.
@@ -83,39 +82,39 @@ Partial Public Class FormOptions
             CheckBoxTrimEnd1.Checked = Convert.ToBoolean(Store.GetDefault(Store.Item.TrimEnd1))
             CheckBoxTrimEnd2.Checked = Convert.ToBoolean(Store.GetDefault(Store.Item.TrimEnd2))
             ' Crosshairs, bend lines, bend angles, half bend angles, perpendicular bend lines
-            ComboBoxCrossHairs.SelectedIndex = .SecBars.CrossHairs
+            ComboBoxCrossHairs.SelectedIndex = Options.Defaults.SecBars.CrossHairs
             ' Multipliers 1 and 2 and limit in millimeters from which to add a factor of increase of the design bends
-            TextBoxDiameterMultiplier1.Text = .Rebar.BendingDiameterMultiplier1.ToString()
-            TextBoxDiameterMultiplier2.Text = .Rebar.BendingDiameterMultiplier2.ToString()
-            TextBoxDiameterLimit_mm.Text = .Rebar.DiameterLimit_mm.ToString()
+            TextBoxDiameterMultiplier1.Text = Options.Defaults.Rebar.BendingDiameterMultiplier1.ToString()
+            TextBoxDiameterMultiplier2.Text = Options.Defaults.Rebar.BendingDiameterMultiplier2.ToString()
+            TextBoxDiameterLimit_mm.Text = Options.Defaults.Rebar.DiameterLimit_mm.ToString()
             ' Local dimensions
-            CheckBoxLocalDimension.Checked = .Rebar.IncludeLocalDimensions
+            CheckBoxLocalDimension.Checked = Options.Defaults.Rebar.IncludeLocalDimensions
             ' Only the paper text height depends on the unit system; the offset and the hide flags
             ' are shared by all systems.
-            TextBoxDimensionsPaperTextHeight.Text = .LocalDimension.TextHeight_pa(_unitsSystem).ToString()
-            TextBoxUnitarOffset.Text = .LocalDimension.UnitarOffset.ToString()
-            CheckBoxHide45.Checked = .LocalDimension.Hide45
-            CheckBoxHide90.Checked = .LocalDimension.Hide90
-            CheckBoxHide135.Checked = .LocalDimension.Hide135
-            ' Hide180 is read from Store, while the other hide flags come from .LocalDimension.
+            TextBoxDimensionsPaperTextHeight.Text = Options.Defaults.LocalDimension.TextHeight_pa(_unitsSystem).ToString()
+            TextBoxUnitarOffset.Text = Options.Defaults.LocalDimension.UnitarOffset.ToString()
+            CheckBoxHide45.Checked = Options.Defaults.LocalDimension.Hide45
+            CheckBoxHide90.Checked = Options.Defaults.LocalDimension.Hide90
+            CheckBoxHide135.Checked = Options.Defaults.LocalDimension.Hide135
+            ' Hide180 is read from Store, while the other hide flags come from Options.Defaults.LocalDimension.
             CheckBoxHide180.Checked = Convert.ToBoolean(Store.GetDefault(Store.Item.LocalDimensions_Hide180))
-            CheckBoxIncludeThickness.Checked = .LocalDimension.IncludeThickness
+            CheckBoxIncludeThickness.Checked = Options.Defaults.LocalDimension.IncludeThickness
             ' Length calculation: include projected length
             RadioButtonAddProjectedLength.Checked = Convert.ToBoolean(Store.GetDefault(Store.Item.LocalDimensions_IncludeProjectedLength))
             ' Both buttons are set explicitly, so exactly one of the two is checked whatever the
             ' default is.
             RadioButtonStraightPartOnly.Checked = Not RadioButtonAddProjectedLength.Checked
             ' Crosstie hook type
-            ComboBoxCrosstieHookAngle1.SelectedIndex = .Rebar.CrosstieHookAngle1
+            ComboBoxCrosstieHookAngle1.SelectedIndex = Options.Defaults.Rebar.CrosstieHookAngle1
             ' The hook angle default is used as the combo index, so the items must follow the
             ' order of those values.
-            ComboBoxCrosstieHookAngle2.SelectedIndex = .Rebar.CrosstieHookAngle2
+            ComboBoxCrosstieHookAngle2.SelectedIndex = Options.Defaults.Rebar.CrosstieHookAngle2
             ' Hook minimum net length in millimeters
-            TextBoxHookMinimumNetLength_mm.Text = .Rebar.HookMinimumNetLength_mm.ToString()
+            TextBoxHookMinimumNetLength_mm.Text = Options.Defaults.Rebar.HookMinimumNetLength_mm.ToString()
             ' Hook minimum net length diameter multiplier
-            TextBoxHookMinimumNetLengthDiameterMultiplier.Text = .Rebar.HookMinimumNetLengthDiameterMultiplier.ToString()
+            TextBoxHookMinimumNetLengthDiameterMultiplier.Text = Options.Defaults.Rebar.HookMinimumNetLengthDiameterMultiplier.ToString()
             ' Hook minimum total length in millimeters
-            TextBoxHookMinimumTotalLength_mm.Text = .Rebar.HookMinimumTotalLength_mm.ToString()
+            TextBoxHookMinimumTotalLength_mm.Text = Options.Defaults.Rebar.HookMinimumTotalLength_mm.ToString()
             ' Helicoid
             textBoxSegmentation.Text = Store.GetDefault(Store.Item.Helicoid_Segmentation, _unitsSystem).ToString()
             ' Extra turns and loop drawing have separate defaults for each unit system.
@@ -189,7 +188,6 @@ Partial Public Class FormOptions
             ' Dictionary
             DictionaryControl1.ReadDefaults()
 
-        End With
 
     End Sub
 End Class

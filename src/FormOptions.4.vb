@@ -64,7 +64,7 @@ Partial Public Class FormOptions
 			Options.Current.Font.Bold = FontBold
 			Options.Current.Font.Italic = FontItalic
 
-			Styles.TextStyle.UpdateTextStyle()
+			Styles.TextStyle.Update()
 		End If
 
 		Store.Set(Store.Item.TypeOfSteel, TextBoxTypeOfSteel.Text)

@@ -26,6 +26,8 @@ Namespace Global.zalranex.AutoRebarX
             Scale = 2
             ScaleForBendingSchedule = 3
             BbsScale = ScaleForBendingSchedule
+            ''' <summary>The annotation scales the Scale tab lists, as "20;50;100".</summary>
+            ScaleList = 4
 
             ' Units. ModelUnit is also the unit the palette's diameter is given in and the
             ' document unit of the link command.
@@ -338,6 +340,7 @@ Namespace Global.zalranex.AutoRebarX
             Define(Item.UnitsCulture, SrcOptions.UnitsCulture.Metric)
             Define(Item.Scale, 50.0)
             Define(Item.ScaleForBendingSchedule, 50.0)
+            Define(Item.ScaleList, "1;2;5;10;20;25;50;100;200;500")
 
             ' Units
             Define(Item.ModelUnit, mm, inch)
