@@ -95,7 +95,7 @@ Namespace Global.zalranex.AutoRebarX.Controls
 
         ''' <summary>
         ''' Writes the sample mark's label, in the order a mark shows its parts (MarkStrings):
-        ''' number, diameter and spacing, type of steel, N, L, E, note.
+        ''' number, diameter followed by spacing, type of steel, N, L, E, note.
         ''' </summary>
         Private Sub UpdatePreview()
             If mInput Is Nothing Then Return
@@ -107,8 +107,9 @@ Namespace Global.zalranex.AutoRebarX.Controls
                 Else
                     diameter &= .DiameterSymbol.Text & Length(16, .DiameterUnits, .DiameterDigits, Nothing)
                 End If
-                If .DisplayDia.Checked Then parts.Add(diameter)
-                If .DisplayS.Checked Then parts.Add(.SpacingSymbol.Text & Length(200, .RebarSpacingUnits, .SpacingDigits, .ImperialSpacing))
+                Dim spacing = .SpacingSymbol.Text & Length(200, .RebarSpacingUnits, .SpacingDigits, .ImperialSpacing)
+                Dim bar = If(.DisplayDia.Checked, diameter, "") & If(.DisplayS.Checked, spacing, "")
+                If bar <> "" Then parts.Add(bar)
                 If .DisplayTypeOfSteel.Checked Then parts.Add(.TypeOfSteel.Text)
                 If .DisplayN.Checked Then parts.Add(.TotalNumberSymbol.Text & "10")
                 If .DisplayL.Checked Then parts.Add(.RebarLengthSymbol.Text & Length(6000, .TotalLengthUnits, .TotalLengthDigits, .ImperialTotalLength))

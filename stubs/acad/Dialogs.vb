@@ -159,7 +159,7 @@ Public Module Dialogs
                 CType(c, NumericUpDown).Value = Decimal.Parse(value, Globalization.CultureInfo.InvariantCulture)
             Case TypeOf c Is ListControl
                 Dim list = CType(c, ListControl)
-                Dim items = If(TypeOf c Is ComboBox, CType(c, ComboBox).Items, CType(c, ListBox).Items)
+                Dim items As IList = If(TypeOf c Is ComboBox, CType(CType(c, ComboBox).Items, IList), CType(c, ListBox).Items)
                 Dim index = items.Cast(Of Object)().ToList().FindIndex(Function(i) String.Equals(list.GetItemText(i), value, StringComparison.OrdinalIgnoreCase))
                 If index >= 0 Then
                     list.SelectedIndex = index
