@@ -153,6 +153,7 @@ Partial Public Class FormOptions
         TextBoxTypeOfSteel.Text = Store.Get(Store.Item.DefaultSteelType).ToString
         ' Modality values start at 1, so value 1 selects index 0.
         ComboBoxModality.SelectedIndex = CInt(Options.Current.Rebar.Modality) - 1
+        CheckBoxIsOverruling.Checked = Options.Current.Rebar.IsOverruling
         ComboBoxSnapMode.SelectedIndex = CInt(Store.Get(Store.Item.SnapMode))
         CheckBoxSwitchSnapMode.Checked = Convert.ToBoolean(Store.Get(Store.Item.SwitchSnapMode))
         CheckBoxDrawConcreteEdge.Checked = Convert.ToBoolean(Store.Get(Store.Item.DrawConcreteEdge))

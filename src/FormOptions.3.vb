@@ -74,6 +74,7 @@ Partial Public Class FormOptions
 
             ' Modality (letters/numbers/ambidirectional)
             ComboBoxModality.SelectedIndex = Convert.ToInt32(Store.GetDefault(Store.Item.Marks_ModalitxDownward)) - 1
+            CheckBoxIsOverruling.Checked = Options.Defaults.Rebar.IsOverruling
             ' Snap modality at startup
             ComboBoxSnapMode.SelectedIndex = Convert.ToInt32(Store.GetDefault(Store.Item.SnapModeAtStartup))
             ' Snap and drawing flags take no unit system.

@@ -8,6 +8,7 @@ Partial Class FormOptions
     Friend WithEvents ComboBoxSnapMode As ComboBox
     Friend WithEvents Label4 As Label
     Friend WithEvents ComboBoxModality As ComboBox
+    Friend WithEvents CheckBoxIsOverruling As CheckBox
     Friend WithEvents TabPageLayers As TabPage
     Friend WithEvents Label46 As Label
     Friend WithEvents CheckBoxDifferentiateColors As CheckBox

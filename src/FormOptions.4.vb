@@ -71,6 +71,7 @@ Partial Public Class FormOptions
 		' The stored modality is one-based while the combo index is zero-based. Index 0 is saved
 		' as 1.
 		Store.Set(Store.Item.RebarModality, ComboBoxModality.SelectedIndex + 1)
+		Options.Current.Rebar.IsOverruling = CheckBoxIsOverruling.Checked
 		Store.Set(Store.Item.SnapMode, ComboBoxSnapMode.SelectedIndex)
 		Store.Set(Store.Item.SwitchSnapMode, CheckBoxSwitchSnapMode.Checked)
 		Store.Set(Store.Item.DrawConcreteEdge, CheckBoxDrawConcreteEdge.Checked)

@@ -176,6 +176,7 @@ Partial Class FormOptions
         Me.ComboBoxSnapMode = New System.Windows.Forms.ComboBox()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.ComboBoxModality = New System.Windows.Forms.ComboBox()
+        Me.CheckBoxIsOverruling = New System.Windows.Forms.CheckBox()
         Me.TabPageLayers = New System.Windows.Forms.TabPage()
         Me.Label46 = New System.Windows.Forms.Label()
         Me.CheckBoxDifferentiateColors = New System.Windows.Forms.CheckBox()
@@ -1931,6 +1932,7 @@ Partial Class FormOptions
         Me.GroupBox3.Controls.Add(Me.ComboBoxSnapMode)
         Me.GroupBox3.Controls.Add(Me.Label4)
         Me.GroupBox3.Controls.Add(Me.ComboBoxModality)
+        Me.GroupBox3.Controls.Add(Me.CheckBoxIsOverruling)
         Me.GroupBox3.Dock = System.Windows.Forms.DockStyle.Top
         Me.GroupBox3.Location = New System.Drawing.Point(3, 3)
         Me.GroupBox3.Margin = New System.Windows.Forms.Padding(2)
@@ -2057,6 +2059,16 @@ Partial Class FormOptions
         Me.ComboBoxModality.Name = "ComboBoxModality"
         Me.ComboBoxModality.Size = New System.Drawing.Size(176, 21)
         Me.ComboBoxModality.TabIndex = 4
+        '
+        'CheckBoxIsOverruling
+        '
+        Me.CheckBoxIsOverruling.AutoSize = True
+        Me.CheckBoxIsOverruling.Location = New System.Drawing.Point(290, 55)
+        Me.CheckBoxIsOverruling.Name = "CheckBoxIsOverruling"
+        Me.CheckBoxIsOverruling.Size = New System.Drawing.Size(270, 17)
+        Me.CheckBoxIsOverruling.TabIndex = 14
+        Me.CheckBoxIsOverruling.Text = "Editable Rebars (unchecked: plain outlines and texts)"
+        Me.CheckBoxIsOverruling.UseVisualStyleBackColor = True
         '
         'TabPageLayers
         '

@@ -14,22 +14,28 @@ Public Module Dialogs
         Ticker.Start()
     End Sub
 
-    ''' <summary>Ticks only while a dialog's message loop runs: the topmost modal dialog takes the next script line.</summary>
+    ''' <summary>
+    ''' Ticks only while a dialog's message loop runs: the topmost modal dialog takes the next script line. The line is
+    ''' answered after the tick, so a dialog that the answer opens (a message box, a sub-dialog) ticks too.
+    ''' </summary>
     Private Sub Ticker_Tick(sender As Object, e As EventArgs) Handles Ticker.Tick
         Dim form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
         If form Is Nothing OrElse Answering.Contains(form) Then Return
         Answering.Add(form)
-        Try
-            If Printed.Add(form) Then Print(form)
-            Dim line = Editor.ReadAnswer()
-            If line Is Nothing Then
-                form.DialogResult = DialogResult.Cancel
-            Else
-                Answer(form, line.Trim())
-            End If
-        Finally
-            Answering.Remove(form)
-        End Try
+        If Printed.Add(form) Then Print(form)
+        Dim line = Editor.ReadAnswer()
+        form.BeginInvoke(New Action(
+            Sub()
+                Try
+                    If line Is Nothing Then
+                        form.DialogResult = DialogResult.Cancel
+                    Else
+                        Answer(form, line.Trim())
+                    End If
+                Finally
+                    Answering.Remove(form)
+                End Try
+            End Sub))
     End Sub
 
     ''' <summary>Prints the modeless windows (the palette) that showed since the last look.</summary>
