@@ -105,16 +105,16 @@ Namespace Global.zalranex.AutoRebarX.Controls
                 If .ImperialBarSizes.Checked Then
                     diameter &= "#" & Units.ConvertToImperialBarSize_imp(16)
                 Else
-                    diameter &= .DiameterSymbol.Text & Length(16, .DiameterUnits, .DiameterDigits, Nothing)
+                    diameter &= .DiameterSymbol.Text & Length(16, .DiameterUnits, .DiameterDigits, Nothing, Nothing)
                 End If
-                Dim spacing = .SpacingSymbol.Text & Length(200, .RebarSpacingUnits, .SpacingDigits, .ImperialSpacing)
+                Dim spacing = .SpacingSymbol.Text & Length(200, .RebarSpacingUnits, .SpacingDigits, .ImperialSpacing, Options.Current.Digits.ImperialSpacingPrecision)
                 Dim bar = If(.DisplayDia.Checked, diameter, "") & If(.DisplayS.Checked, spacing, "")
                 If bar <> "" Then parts.Add(bar)
                 If .DisplayTypeOfSteel.Checked Then parts.Add(.TypeOfSteel.Text)
                 If .DisplayN.Checked Then parts.Add(.TotalNumberSymbol.Text & "10")
-                If .DisplayL.Checked Then parts.Add(.RebarLengthSymbol.Text & Length(6000, .TotalLengthUnits, .TotalLengthDigits, .ImperialTotalLength))
+                If .DisplayL.Checked Then parts.Add(.RebarLengthSymbol.Text & Length(6000, .TotalLengthUnits, .TotalLengthDigits, .ImperialTotalLength, Options.Current.Digits.ImperialTotalLengthPrecision))
                 If .DisplayE.Checked Then
-                    parts.Add(.RangeSymbol.Text & Length(2000, .RangeUnits, .RangeDigits, .ImperialRange) &
+                    parts.Add(.RangeSymbol.Text & Length(2000, .RangeUnits, .RangeDigits, .ImperialRange, Options.Current.Digits.ImperialExtensionPrecision) &
                               If(.ImperialRange.Checked, "", UnitsX.GetShortName(UnitsX.Parse(CStr(.RangeUnits.SelectedItem)))))
                 End If
                 If .DisplayNote.Checked Then parts.Add("Note")
@@ -123,12 +123,12 @@ Namespace Global.zalranex.AutoRebarX.Controls
         End Sub
 
         ''' <summary>
-        ''' A length given in millimetres, in feet and inches when imperial is checked, else in the
-        ''' unit and to the digits the combos show.
+        ''' A length given in millimetres, in feet and inches to the saved precision when imperial
+        ''' is checked, else in the unit and to the digits the combos show.
         ''' </summary>
-        Private Shared Function Length(value_mm As Double, unit As ComboBox, digits As ComboBox, imperial As CheckBox) As String
+        Private Shared Function Length(value_mm As Double, unit As ComboBox, digits As ComboBox, imperial As CheckBox, precision As ImperialDimension.PrecisionEnum) As String
             If imperial IsNot Nothing AndAlso imperial.Checked Then
-                Return New ImperialDimension(value_mm, UnitsValue.Millimeters, Options.Current.Digits.ImperialTotalLengthPrecision).Text
+                Return New ImperialDimension(value_mm, UnitsValue.Millimeters, precision).Text
             End If
             Dim toUnit = CType(UnitsX.Parse(CStr(unit.SelectedItem)), UnitsValue)
             Return Math.Round(Units.Convert(value_mm, UnitsValue.Millimeters, toUnit), Math.Max(digits.SelectedIndex, 0)).ToString()
