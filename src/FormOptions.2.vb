@@ -59,11 +59,12 @@ Partial Public Class FormOptions
     ''' change handlers.
     ''' </summary>
     Private Sub FormOptions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' ReadStore then selects the tab the command asked for (Last.FormOptionsSelectedTabIndex).
+        TabControl1.SelectedIndex = _lastTab
         ReadStore()
         LoadKeeper()
         Register_Events(True, True)
         LinkFormatter()
-        TabControl1.SelectedIndex = _lastTab
     End Sub
 
     ''' <summary>
@@ -152,6 +153,7 @@ Partial Public Class FormOptions
         TextBoxTypeOfSteel.Text = Store.Get(Store.Item.DefaultSteelType).ToString
         ' Modality values start at 1, so value 1 selects index 0.
         ComboBoxModality.SelectedIndex = CInt(Options.Current.Rebar.Modality) - 1
+        CheckBoxIsOverruling.Checked = Options.Current.Rebar.IsOverruling
         ComboBoxSnapMode.SelectedIndex = CInt(Store.Get(Store.Item.SnapMode))
         CheckBoxSwitchSnapMode.Checked = Convert.ToBoolean(Store.Get(Store.Item.SwitchSnapMode))
         CheckBoxDrawConcreteEdge.Checked = Convert.ToBoolean(Store.Get(Store.Item.DrawConcreteEdge))

@@ -64,13 +64,14 @@ Partial Public Class FormOptions
 			Options.Current.Font.Bold = FontBold
 			Options.Current.Font.Italic = FontItalic
 
-			Styles.TextStyle.UpdateTextStyle()
+			Styles.TextStyle.Update()
 		End If
 
 		Store.Set(Store.Item.TypeOfSteel, TextBoxTypeOfSteel.Text)
 		' The stored modality is one-based while the combo index is zero-based. Index 0 is saved
 		' as 1.
 		Store.Set(Store.Item.RebarModality, ComboBoxModality.SelectedIndex + 1)
+		Options.Current.Rebar.IsOverruling = CheckBoxIsOverruling.Checked
 		Store.Set(Store.Item.SnapMode, ComboBoxSnapMode.SelectedIndex)
 		Store.Set(Store.Item.SwitchSnapMode, CheckBoxSwitchSnapMode.Checked)
 		Store.Set(Store.Item.DrawConcreteEdge, CheckBoxDrawConcreteEdge.Checked)
