@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-Imports Autodesk.AutoCAD.Runtime
 
 ''' <summary>
 ''' The licence check: arLicense (CommandLicenseX) and the three commands that call Version.IsOk
@@ -53,34 +51,6 @@ Public Class LicenceTests
         Assert.Contains("Mark successfully linked to dimension. Range = 1000 mm", output)
         Assert.Contains("xdata AReb.Mark: 1 18 0 0  50 1 1 0 0 1 0 1D 1C", output)
         Assert.Contains("xdata AReb.Dimension: 1A", output)
-    End Sub
-
-End Class
-
-''' <summary>
-''' Test commands for the host: the licence-checked commands, run through the classes their lines in
-''' Commands.vb run. The host answers their dialogs from the script.
-''' </summary>
-Public Class LicenceCommands
-
-    <CommandMethod("arLicense")>
-    Public Sub ArLicense()
-        Call New zalranex.AutoRebarX.CommandLicenseX().Run()
-    End Sub
-
-    <CommandMethod("Callout", CommandFlags.UsePickSet)>
-    Public Sub Callout()
-        zalranex.AutoRebar.CommandCall.Run()
-    End Sub
-
-    <CommandMethod("LinkDimension", CommandFlags.UsePickSet)>
-    Public Sub LinkDimension()
-        Call New zalranex.AutoRebar.CommandLink().Run()
-    End Sub
-
-    <CommandMethod("ExplodeAll")>
-    Public Sub ExplodeAll()
-        Call New zalranex.AutoRebar.CommandExplodeAll().Run()
     End Sub
 
 End Class

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
@@ -6,28 +5,10 @@ Imports zalranex.AutoRebarX
 Imports zalranex.AutoRebarX.Commands
 
 ''' <summary>
-''' The entry points the drawing-core tests run through the host until src/Commands.vb joins the
-''' build. Each does what its Commands.vb line will do (DESIGN.md "The joins").
+''' Test commands for the host beside the plug-in's own: the code of the licence-checked
+''' commands that runs after their check, and Watch.
 ''' </summary>
 Public Class TestCommands
-
-    ''' <summary>Rebar: a bar by vertices.</summary>
-    <CommandMethod("Rebar")>
-    Public Sub Rebar()
-        Call New CommandRebar().Run()
-    End Sub
-
-    ''' <summary>Append: a vertex at the nearer end of a bar.</summary>
-    <CommandMethod("Append", CommandFlags.UsePickSet)>
-    Public Sub Append()
-        Call New CommandAppend().Run()
-    End Sub
-
-    ''' <summary>Mark: a mark on a bar.</summary>
-    <CommandMethod("Mark", CommandFlags.UsePickSet)>
-    Public Sub Mark()
-        Call New CommandMark().Run()
-    End Sub
 
     ''' <summary>Setting: stands for arSettings and the palette, which write the settings; see SettingCommand.</summary>
     <CommandMethod("Setting")>
