@@ -25,3 +25,18 @@ Public Class Session
         End Try
     End Function
 End Class
+
+''' <summary>
+''' The base of the test classes whose scripts change the settings in the settings dialog: OK writes
+''' the options file that every later session reads, so each test puts it back as it found it.
+''' </summary>
+Public MustInherit Class SettingsRestored
+    Implements IDisposable
+
+    Private ReadOnly _path As String = Files.OptionsFullPathFileName()
+    Private ReadOnly _saved As Byte() = If(IO.File.Exists(_path), IO.File.ReadAllBytes(_path), Nothing)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _saved Is Nothing Then IO.File.Delete(_path) Else IO.File.WriteAllBytes(_path, _saved)
+    End Sub
+End Class

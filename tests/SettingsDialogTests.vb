@@ -4,15 +4,9 @@
 ''' options file back as it found it, since OK writes it and every later session reads it.
 ''' </summary>
 Public Class SettingsDialogTests
-    Implements IDisposable
+    Inherits SettingsRestored
 
     Private Shared ReadOnly Bar As String() = {"Rebar", "16", "0,0", "1000,0", "1000,500", ""}
-    Private ReadOnly _path As String = Files.OptionsFullPathFileName()
-    Private ReadOnly _saved As Byte() = If(IO.File.Exists(_path), IO.File.ReadAllBytes(_path), Nothing)
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If _saved Is Nothing Then IO.File.Delete(_path) Else IO.File.WriteAllBytes(_path, _saved)
-    End Sub
 
     ''' <summary>What the host printed for the dialog the last time it showed.</summary>
     Private Shared Function LastDialog(output As String) As String
