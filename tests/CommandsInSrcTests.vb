@@ -2,7 +2,6 @@ Imports System.Globalization
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 
@@ -12,13 +11,14 @@ Imports Autodesk.AutoCAD.Runtime
 ''' the first bar, 1A.
 ''' </summary>
 Public Class CommandsInSrcTests
+    Inherits SettingsRestored
 
     Private Shared ReadOnly Bar As String() = {"Rebar", "16", "0,0", "1000,0", "1000,500", ""}
     Private Shared ReadOnly MarkedBar As String() = Bar.Concat({"Mark", "18 500,0", "500,100", "900,100"}).ToArray()
 
     <Fact>
     Public Sub RebarUndoInStaticModeTakesBackTheLastVertexAndItsBend()
-        Dim output = Session.Script({"Setting", "IsOverruling", "False"}.Concat(Bar.Take(5)).Concat({"Undo", ""}).ToArray())
+        Dim output = Session.Script({"arSettings", "CheckBoxIsOverruling=False", "ButtonOk"}.Concat(Bar.Take(5)).Concat({"Undo", ""}).ToArray())
         Assert.DoesNotContain("*Error*", output)
         Assert.Contains("AcDbPolyline layer AutoRebar - exploded Rebars (0,0,0) (1000,0,0)" & vbLf, output)
         Assert.Contains("AcDbText layer 0 ""1000""", output)
@@ -34,7 +34,7 @@ Public Class CommandsInSrcTests
     <InlineData("1030,500", "True")>
     <InlineData("1030,500", "False")>
     Public Sub RebarRefusesANodeItCannotBendTo(node As String, overruling As String)
-        Dim output = Session.Script({"Setting", "IsOverruling", overruling}.Concat(Bar.Take(5)).Concat({node, "Undo", ""}).ToArray())
+        Dim output = Session.Script({"arSettings", "CheckBoxIsOverruling=" & overruling, "ButtonOk"}.Concat(Bar.Take(5)).Concat({node, "Undo", ""}).ToArray())
         Assert.Matches("AcDbPolyline layer AutoRebar - (exploded )?Rebars \(0,0,0\) \(1000,0,0\)" & vbLf, output)
     End Sub
 
@@ -82,7 +82,7 @@ Public Class CommandsInSrcTests
 
     <Fact>
     Public Sub ALinkedMarkCountsItsBarsAlongTheDimension()
-        Dim output = Session.Script(MarkedBar.Concat({"EditMark", "1A", "Spacing_ud", "200", "DIMLINEAR", "0,0", "1000,0", "500,-300",
+        Dim output = Session.Script(MarkedBar.Concat({"Edit", "1A", "TextBoxSpacing_cu=200", "ButtonOk", "DIMLINEAR", "0,0", "1000,0", "500,-300",
                                                       "LinkMarkToDimension", "1A", "1B"}).ToArray())
         Assert.Contains("Range = 1000 mm", output)
         Assert.Contains("text ""N=6""", output)
@@ -116,7 +116,7 @@ Public Class CommandsInSrcTests
     <Fact>
     Public Sub BBSSumsMarksOfOneBarAndWarnsOfANumberOnTwoBars()
         Dim output = Session.Script(MarkedBar.Concat({"COPY", "1A", "0,0", "0,300", "Rebar", "12", "0,1000", "2000,1000", "",
-                                                      "Mark", "1C 500,1000", "500,1100", "900,1100", "EditMark", "1D", "MarkNumber", "1",
+                                                      "Mark", "1C 500,1000", "500,1100", "900,1100", "Edit", "1D", "TextBoxMarkNumber=1", "ButtonOk",
                                                       "BBS", "5000,0"}).ToArray())
         Assert.Contains("WARNING: a conflit of Mark numbers has been detected. Two Marks share the same position n. 1", output)
         Dim table = output.Substring(output.IndexOf("Block AutoRebar_BBS:"))
@@ -204,26 +204,10 @@ Public Class CommandsInSrcTests
 End Class
 
 ''' <summary>
-''' Test commands for the host: EditMark stands for Edit's mark dialog (another issue) and sets one
-''' member of a mark's xdata; ExplodeAllObjects runs ExplodeAll behind its licence check; Culture sets
+''' Test commands for the host: ExplodeAllObjects runs ExplodeAll behind its licence check; Culture sets
 ''' the culture, and optionally its list separator, that the commands run in afterwards.
 ''' </summary>
 Public Class CommandsInSrcCommands
-
-    <CommandMethod("EditMark")>
-    Public Sub EditMark()
-        Dim doc = Application.DocumentManager.MdiActiveDocument
-        Dim mark = doc.Editor.GetEntity(New PromptEntityOptions("Mark"))
-        Dim member = doc.Editor.GetString(New PromptStringOptions("Member")).StringResult
-        Dim value = doc.Editor.GetString(New PromptStringOptions("Value")).StringResult
-        Dim xdata = Activator.CreateInstance(GetType(XdataMark), True)
-        Using tr = doc.TransactionManager.StartTransaction()
-            xdata.Read(tr.GetObject(mark.ObjectId, OpenMode.ForRead))
-            Interaction.CallByName(xdata, member, CallType.Let, value)
-            xdata.Write(doc.Database, mark.ObjectId)
-            tr.Commit()
-        End Using
-    End Sub
 
     ''' <summary>The code of ExplodeAll that runs after its licence check.</summary>
     <CommandMethod("ExplodeAllObjects")>

@@ -9,6 +9,7 @@ Imports zalranex.AutoRebarX
 ''' bar drawn first gets handle 18 and the mark on it 1A.
 ''' </summary>
 Public Class DrawingCoreTests
+    Inherits SettingsRestored
 
     Private Shared ReadOnly Bar As String() = {"Rebar", "16", "0,0", "1000,0", "1000,500", ""}
     Private Shared ReadOnly MarkedBar As String() = Bar.Concat({"Mark", "18 500,0", "500,100", "900,100"}).ToArray()
@@ -23,9 +24,10 @@ Public Class DrawingCoreTests
 
     <Fact>
     Public Sub InStaticModeABarIsItsOutlineDimensionTextsAndEndDetails()
-        ' Ends from the palette: a cross section at the start (1), a coupler at the end (3).
-        Dim output = Session.Script({"Setting", "IsOverruling", "False", "Setting", "RebarSpecialEndStart", "1",
-                                     "Setting", "RebarSpecialEndEnd", "3"}.Concat(Bar).ToArray())
+        ' Ends from the palette: a cross section at the start, a coupler at the end; while it is shown
+        ' the bar takes the palette's diameter, so Rebar does not ask for it.
+        Dim output = Session.Script("arSettings", "CheckBoxIsOverruling=False", "ButtonOk", "Palette", "Section=16",
+                                     "RebarSpecialEndStart=Section", "RebarSpecialEndEnd=Coupler", "Rebar", "0,0", "1000,0", "1000,500", "")
         ' One outline: the one drawn for the first section was erased when the second was added.
         Assert.Single(Regex.Matches(output, "AcDbPolyline layer AutoRebar - exploded Rebars"))
         Assert.Contains("AcDbPolyline layer AutoRebar - exploded Rebars (0,0,0) (960,0,0) bulge 0.414214 (1000,40,0) (1000,500,0)", output)
