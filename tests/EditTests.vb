@@ -1,11 +1,3 @@
-Imports System.Reflection
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.Runtime
-Imports zalranex.AutoRebar
-
 ''' <summary>
 ''' Edit (J17): each AutoRebar object opens its editor, OK writes the edited values to it and it is
 ''' redrawn with them; anything else goes to AutoCAD's own commands.
@@ -15,6 +7,8 @@ Public Class EditTests
     Private Shared ReadOnly Bar As String() = {"Rebar", "16", "0,0", "1000,0", "1000,500", ""}
     Private Shared ReadOnly MarkedBar As String() = Bar.Concat({"Mark", "18 500,0", "500,100", "900,100"}).ToArray()
     Private Const BarXdata As String = "xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  0 0 0 0 0"
+    ''' <summary>A section bar of 16 at 0,0 (F) and a row of them by 200 from 0,100 to 1000,100 (17).</summary>
+    Private Shared ReadOnly SectionBars As String() = {"Crosshair", "16", "0,0", "linCrosshairs", "16", "0,100", "1000,100", "200"}
 
     Private Shared Function Script(first As String(), ParamArray more As String()) As String
         Return Session.Script(first.Concat(more).ToArray())
@@ -47,7 +41,7 @@ Public Class EditTests
 
     <Fact>
     Public Sub AStirrupHasTheFormTitledEditStirrupWithItsEndsNeverTrimmed()
-        Dim output = Script(Bar, "TagAs", "18", "AReb.Stirrup", "Edit", "18", "CheckBox_Cover=True", "TextBox_Cover=x", "ButtonOk")
+        Dim output = Session.Script("Stirrup", "10", "0,500", "300,0", "Edit", "17", "CheckBox_Cover=True", "TextBox_Cover=x", "ButtonOk")
         Assert.Contains("Dialog ""Edit Stirrup"":", output)
         Assert.Contains("Button ButtonOk is disabled", output)
         Assert.Contains("  CheckBoxDrawConcreteEdge = False" & vbLf, output)
@@ -55,10 +49,10 @@ Public Class EditTests
     End Sub
 
     <Theory>
-    <InlineData("AReb.Loop")>
-    <InlineData("AReb.Spiral")>
-    Public Sub LoopsAndSpiralsAreEditedAsBars(appName As String)
-        Dim output = Script(Bar, "TagAs", "18", appName, "Edit", "18", "TextBoxDiameter=12", "ButtonOk")
+    <InlineData("AReb.Loop", "Loop", "10", "0,0", "200")>
+    <InlineData("AReb.Spiral", "SpiReb", "10", "0,0", "1000,0", "150", "100")>
+    Public Sub LoopsAndSpiralsAreEditedAsBars(appName As String, ParamArray drawing As String())
+        Dim output = Script(drawing, "Edit", "17", "TextBoxDiameter=12", "ButtonOk")
         Assert.Contains("Dialog ""Edit Rebar"":", output)
         Assert.Contains("xdata AReb.Rebar: 12 2 1 50", output)
         Assert.Contains("xdata " & appName & ": 2.1", output)
@@ -111,14 +105,14 @@ Public Class EditTests
 
     <Fact>
     Public Sub ASectionBarGetsTheDiameterTyped()
-        Dim output = Session.Script("TestSecBars", "Edit", "F", "20")
+        Dim output = Script(SectionBars, "Edit", "F", "20")
         Assert.Contains("Specify diameter (Millimeters) <16.0000>: 20", output)
         Assert.Contains("xdata AReb.SecBar: (1,0,0) 20", output)
     End Sub
 
     <Fact>
     Public Sub ARowOfSectionBarsKeptBySpacingCanBeKeptByNumber()
-        Dim output = Session.Script("TestSecBars", "Edit", "17", "", "Number of bars", "7")
+        Dim output = Script(SectionBars, "Edit", "17", "", "Number of bars", "7")
         Assert.Contains("xdata AReb.SecBars: 16 1 200 7", output)
     End Sub
 
@@ -135,55 +129,6 @@ Public Class EditTests
         Dim output = Session.Script("LINE", "0,0", "100,0", "", "Edit", "E", "*Cancel*")
         Assert.Contains("The selected object is not an AutoRebar entity.", output)
         Assert.DoesNotContain("Command: _.", output)
-    End Sub
-
-End Class
-
-''' <summary>
-''' The objects Edit is tested on whose commands are not in this branch.
-''' </summary>
-Public Class EditTestCommands
-
-    ''' <summary>
-    ''' A section bar of 16 at 0,0 and a row of them by 200 from 0,100 to 1000,100, in the overrule
-    ''' mode, made by SecBar and SecBars as the Crosshair commands will make them.
-    ''' </summary>
-    <CommandMethod("TestSecBars")>
-    Public Sub TestSecBars()
-        Dim db = HostApplicationServices.WorkingDatabase
-        Using tr = db.TransactionManager.StartTransaction()
-            Using bar As New SecBar(db, Point3d.Origin, Vector3d.XAxis, 16, True)
-                bar.DrawMe()
-            End Using
-            Using row = CType(Activator.CreateInstance(GetType(SecBars), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing,
-                    {db, New Point3d(0, 100, 0), New Point3d(1000, 100, 0), 16.0, 200.0, True}, Nothing), SecBars)
-                row.DrawMe()
-            End Using
-            tr.Commit()
-        End Using
-    End Sub
-
-    ''' <summary>
-    ''' Gives an object xdata under an application name of its own, as a loop or a spiral carries
-    ''' "AReb.Loop" or "AReb.Spiral" beside the bar's xdata.
-    ''' </summary>
-    <CommandMethod("TagAs")>
-    Public Sub TagAs()
-        Dim doc = Application.DocumentManager.MdiActiveDocument
-        Dim ent = doc.Editor.GetEntity(New PromptEntityOptions("Select object"))
-        Dim name = doc.Editor.GetString(New PromptStringOptions("Application name"))
-        If ent.Status <> PromptStatus.OK OrElse name.Status <> PromptStatus.OK Then Return
-        Using tr = doc.Database.TransactionManager.StartTransaction()
-            Dim apps = CType(tr.GetObject(doc.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable)
-            If Not apps.Has(name.StringResult) Then
-                Dim app As New RegAppTableRecord With {.Name = name.StringResult}
-                apps.Add(app)
-                tr.AddNewlyCreatedDBObject(app, True)
-            End If
-            tr.GetObject(ent.ObjectId, OpenMode.ForWrite).XData = New ResultBuffer(
-                New TypedValue(DxfCode.ExtendedDataRegAppName, name.StringResult), New TypedValue(DxfCode.ExtendedDataAsciiString, "2.1"))
-            tr.Commit()
-        End Using
     End Sub
 
 End Class

@@ -2,9 +2,10 @@
 ''' Issue 11's bars from the model classes, run through the host by their Commands.vb names:
 ''' offRebar, Stirrup, offStirrup, Crosstie, Crosshair, the Crosshairs rows and LinkCrosshairs;
 ''' then the rules they rest on. Marks are made by "Mark" (Select rebar, insertion point, end
-''' point), schedules by "BBS".
+''' point), schedules by "BBS"; settings are changed in arSettings.
 ''' </summary>
 Public Class ModelBarTests
+    Inherits SettingsRestored
 
     Private Shared Function Lines(text As String) As String()
         Return If(text = "", {}, text.Split("|"c))
@@ -22,7 +23,7 @@ Public Class ModelBarTests
     <Theory>
     <InlineData("", "0,0|1000,0", "(0,38,0) (1000,38,0)", "38 0 0 0 0")>
     <InlineData("", "1000,0|0,0", "(1000,-38,0) (0,-38,0)", "38 0 0 0 0")>
-    <InlineData("Setting|TrimEnd2|True|Setting|DrawConcreteEdge|True", "0,0|1000,0", "(0,38,0) (970,38,0)", "38 1 0 1 0")>
+    <InlineData("arSettings|CheckBoxTrimEnd2=True|CheckBoxDrawConcreteEdge=True|ButtonOk", "0,0|1000,0", "(0,38,0) (970,38,0)", "38 1 0 1 0")>
     Public Sub AnOffsetBarLiesLeftOfTheEdgeAsDrawnAndATrimmedEndOneCoverIn(settings As String, edge As String, nodes As String, xdata As String)
         Dim output = Session.Script(Lines(settings).Concat({"offRebar", "16", "30"}).Concat(Lines(edge)).Concat({""}).ToArray())
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars " & nodes & vbLf & "    xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  " & xdata & vbLf, output)
@@ -74,7 +75,7 @@ Public Class ModelBarTests
 
     <Fact>
     Public Sub TheCrosstieHookAnglesComeFromTheSettings()
-        Dim output = Session.Script("Setting", "CrosstieHookAngle1", "3", "Setting", "CrosstieHookAngle2", "0",
+        Dim output = Session.Script("arSettings", "ComboBoxCrosstieHookAngle1=180°", "ComboBoxCrosstieHookAngle2=90°", "ButtonOk",
                                     "Crosstie", "10", "20", "20", "0,0", "300,0")
         ' A half turn around bar 1, a right angle at bar 2.
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (85,-25,0) (10,-25,0) bulge -1 (10,25,0) (315,25,0) (315,-75,0)", output)
@@ -82,7 +83,7 @@ Public Class ModelBarTests
 
     <Fact>
     Public Sub CrosshairIsOneSectionBarWithTheCrosshairTheSettingsChoose()
-        Dim output = Session.Script("Crosshair", "16", "100,100", "Setting", "IsOverruling", "False", "Setting", "CrossHairsSymbol", "3",
+        Dim output = Session.Script("Crosshair", "16", "100,100", "arSettings", "CheckBoxIsOverruling=False", "ComboBoxCrossHairs=internal +", "ButtonOk",
                                     "Crosshair", "16", "0,1000")
         Assert.Contains("AcDbPoint layer AutoRebar - SecBars (100,100,0)" & vbLf & "    xdata AReb.SecBar: (1,0,0) 16", output)
         ' Static, an internal plus: the circle and two lines across it.
@@ -114,7 +115,7 @@ Public Class ModelBarTests
     <InlineData("200", "(0,0,0)|(200,0,0)|(400,0,0)|(600,0,0)|(800,0,0)|(1000,0,0)")>
     <InlineData("Number of bars|5", "(0,0,0)|(250,0,0)|(500,0,0)|(750,0,0)|(1000,0,0)")>
     Public Sub ARowTakesASpacingOrANumberOfBars(answers As String, centers As String)
-        Dim output = Session.Script({"Setting", "IsOverruling", "False", "linCrosshairs", "16", "0,0", "1000,0"}.Concat(Lines(answers)).ToArray())
+        Dim output = Session.Script({"arSettings", "CheckBoxIsOverruling=False", "ButtonOk", "linCrosshairs", "16", "0,0", "1000,0"}.Concat(Lines(answers)).ToArray())
         Dim drawn = Text.RegularExpressions.Regex.Matches(output, "AcDbCircle layer AutoRebar - invisible center (\S+) radius 8").
             Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value)
         Assert.Equal(Lines(centers), drawn)

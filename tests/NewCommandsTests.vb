@@ -5,24 +5,10 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 
 ''' <summary>
-''' What the scripts of NewCommandsTests need that no command of the plug-in does yet: a mark's
-''' number changed (as the mark editor of Edit will change it) and a bar as the first release wrote
-''' it (its xdata without the last six fields, as a drawing saved then holds it).
+''' What the scripts of NewCommandsTests need that no command of the plug-in does: a bar as the
+''' first release wrote it (its xdata without the last six fields, as a drawing saved then holds it).
 ''' </summary>
 Public Class NewCommandsFixtures
-
-    <CommandMethod("MarkNumber")>
-    Public Sub MarkNumber()
-        Dim doc = Application.DocumentManager.MdiActiveDocument
-        Dim mark = doc.Editor.GetEntity(New PromptEntityOptions("Select mark"))
-        Dim number = doc.Editor.GetInteger(New PromptIntegerOptions("Number"))
-        Using tr = doc.Database.TransactionManager.StartTransaction()
-            Dim values = tr.GetObject(mark.ObjectId, OpenMode.ForWrite).GetXDataForApplication("AReb.Mark").AsArray()
-            values(1) = New TypedValue(1071, number.Value)
-            tr.GetObject(mark.ObjectId, OpenMode.ForWrite).XData = New ResultBuffer(values)
-            tr.Commit()
-        End Using
-    End Sub
 
     <CommandMethod("OldLayout")>
     Public Sub OldLayout()
@@ -40,9 +26,10 @@ End Class
 
 ''' <summary>
 ''' Issue 12's commands through the host, by their Commands.vb names. In a new drawing the first
-''' object drawn gets handle 17.
+''' object drawn gets handle 17. Settings are changed in arSettings, marks' numbers in Edit.
 ''' </summary>
 Public Class NewCommandsTests
+    Inherits SettingsRestored
 
     Private Shared ReadOnly TwoMarkedBars As String() = {"Rebar", "16", "0,0", "1000,0", "", "Rebar", "16", "0,500", "1000,500", "",
         "Mark", "17", "500,0", "500,300", "Mark", "18", "600,500", "600,800"}
@@ -65,14 +52,14 @@ Public Class NewCommandsTests
     End Sub
 
     <Theory>
-    <InlineData("0", "(200,0,0) bulge 0.359522 (37.8239,196.391,0)")>
-    <InlineData("4", "(104.289,35.3553,0) (157.322,-17.6777,0) bulge 0.668179 (200,0,0) bulge 0.359522")>
+    <InlineData("none", "(200,0,0) bulge 0.359522 (37.8239,196.391,0)")>
+    <InlineData("135° hook", "(104.289,35.3553,0) (157.322,-17.6777,0) bulge 0.668179 (200,0,0) bulge 0.359522")>
     Public Sub ALoopRunsRoundWithTheLapAndEndsInTheTermination(termination As String, start As String)
         ' Lap 40 x 10 = 400 (2 rad at radius 200): 8.28 rad in six arcs; a 135° hook is a bend of
         ' radius 25 and a straight of 75.
-        Dim output = Session.Script("Setting", "Termination", termination, "Loop", "10", "0,0", "200")
+        Dim output = Session.Script("arSettings", "comboBoxTermination=" & termination, "ButtonOk", "Loop", "10", "0,0", "200")
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars " & start, output)
-        Assert.Matches("\(-83.2294,181.859,0\)" & If(termination = "0", vbLf, " bulge 0.668179 \(-81.5434,135.696,0\) \(-11.2512,109.543,0\)" & vbLf) &
+        Assert.Matches("\(-83.2294,181.859,0\)" & If(termination = "none", vbLf, " bulge 0.668179 \(-81.5434,135.696,0\) \(-11.2512,109.543,0\)" & vbLf) &
                        "    xdata AReb.Rebar: 10 2 1 50 \(1,0,0\) 0 0 0 0 0  0 0 0 0 0" & vbLf & "    xdata AReb.Loop: ", output)
     End Sub
 
@@ -89,14 +76,14 @@ Public Class NewCommandsTests
 
     <Fact>
     Public Sub ASpiralOfSegmentationOneIsAZWhoseExtraTurnsKeepThePitch()
-        Dim output = Session.Script("Setting", "Segmentation", "1", "Setting", "DrawLoop", "False", "SpiReb", "10", "0,0", "200,0", "150", "100")
+        Dim output = Session.Script("arSettings", "textBoxSegmentation=1", "checkBoxDrawLoop=False", "ButtonOk", "SpiReb", "10", "0,0", "200,0", "150", "100")
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) (50,-150,0) (100,150,0) (150,-150,0) (200,150,0)" & vbLf, output)
         Assert.DoesNotContain("AcDbCircle", output)
     End Sub
 
     <Fact>
     Public Sub AMarkOnALoopGivesTheLoopsLength()
-        Dim output = Session.Script("Setting", "Termination", "0", "Loop", "10", "0,0", "200", "Mark", "17", "200,0", "400,0")
+        Dim output = Session.Script("arSettings", "comboBoxTermination=none", "ButtonOk", "Loop", "10", "0,0", "200", "Mark", "17", "200,0", "400,0")
         ' 2 pi 200 + 400 = 1657.
         Assert.Contains("text ""L=1657""", output)
     End Sub
@@ -117,12 +104,12 @@ Public Class NewCommandsTests
     Public Sub TraceConflictsListsAndCirclesMarksWhoseNumberHasDifferentBars(mark As String, message As String)
         ' Mark 1 is on the first bar: number 1 given to the third mark (1C), on the first bar too, is
         ' no conflict; given to the mark of the second bar (1B) it is.
-        Dim output = Session.Script(TwoMarkedBars.Concat({"Mark", "17", "700,0", "700,300", "MarkNumber", mark, "1",
+        Dim output = Session.Script(TwoMarkedBars.Concat({"Mark", "17", "700,0", "700,300", "Edit", mark, "TextBoxMarkNumber=1", "ButtonOk",
                                                           "TraceConflicts", "HideConflicts"}).ToArray())
         Assert.Contains(message, output)
         Assert.Contains(If(mark = "1C", "0", "2") & " conflicts hidden.", output)
         If mark = "1B" Then
-            Dim traced = Session.Script(TwoMarkedBars.Concat({"MarkNumber", "1B", "1", "TraceConflicts"}).ToArray())
+            Dim traced = Session.Script(TwoMarkedBars.Concat({"Edit", "1B", "TextBoxMarkNumber=1", "ButtonOk", "TraceConflicts"}).ToArray())
             Assert.Contains("AcDbCircle layer AutoRebar - Conflicts center (600,650,0) radius 150", traced)
         End If
     End Sub
@@ -130,7 +117,8 @@ Public Class NewCommandsTests
     <Fact>
     Public Sub RemoveGapsRenumbersInOrderKeepingSharedNumbers()
         ' Numbers 1, 2, 3 become 7, 2, 7: in order 2, 7, 7 -> 1, 2, 2.
-        Dim output = Session.Script(TwoMarkedBars.Concat({"Mark", "17", "700,0", "700,300", "MarkNumber", "1A", "7", "MarkNumber", "1C", "7",
+        Dim output = Session.Script(TwoMarkedBars.Concat({"Mark", "17", "700,0", "700,300", "Edit", "1A", "TextBoxMarkNumber=7", "ButtonOk",
+                                                          "Edit", "1C", "TextBoxMarkNumber=7", "ButtonOk",
                                                           "RemoveGaps"}).ToArray())
         Assert.Contains("3 marks renumbered.", output)
         Assert.Contains("xdata AReb.Mark: 2 17 ", output)
