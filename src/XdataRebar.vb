@@ -24,7 +24,10 @@ Public Class XdataRebar
     Property Hide135 As Boolean
     Property SpecialEnd1Type As SpecialEnd.SpecialEndType
     Property SpecialEnd2Type As SpecialEnd.SpecialEndType
-    Property TypeOfSteel As String = ""
+    ''' <summary>
+    ''' A new bar takes the type of steel the settings give new bars.
+    ''' </summary>
+    Property TypeOfSteel As String = CStr(zalranex.AutoRebarX.Store.Get(zalranex.AutoRebarX.Store.Item.DefaultSteelType))
     Property Offset_ud As Double
     Property DrawConcreteEdge As Boolean
     Property TrimEnd1 As Boolean

@@ -13,7 +13,7 @@ Public Class DrawingCoreTests
 
     Private Shared ReadOnly Bar As String() = {"Rebar", "16", "0,0", "1000,0", "1000,500", ""}
     Private Shared ReadOnly MarkedBar As String() = Bar.Concat({"Mark", "18 500,0", "500,100", "900,100"}).ToArray()
-    Private Const BarXdata As String = "    xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  0 0 0 0 0"
+    Private Const BarXdata As String = "    xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0"
 
     <Fact>
     Public Sub InOverruleModeABarIsOnePolylineWithBarXdata()

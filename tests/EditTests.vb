@@ -6,7 +6,7 @@ Public Class EditTests
 
     Private Shared ReadOnly Bar As String() = {"Rebar", "16", "0,0", "1000,0", "1000,500", ""}
     Private Shared ReadOnly MarkedBar As String() = Bar.Concat({"Mark", "18 500,0", "500,100", "900,100"}).ToArray()
-    Private Const BarXdata As String = "xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  0 0 0 0 0"
+    Private Const BarXdata As String = "xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0"
     ''' <summary>A section bar of 16 at 0,0 (F) and a row of them by 200 from 0,100 to 1000,100 (17).</summary>
     Private Shared ReadOnly SectionBars As String() = {"Crosshair", "16", "0,0", "linCrosshairs", "16", "0,100", "1000,100", "200"}
 
@@ -21,6 +21,7 @@ Public Class EditTests
                             "ComboBoxModality=Thin", "ComboBoxSpecialEnd2=Coupler", "TextBoxScale=20", "ButtonOk")
         Assert.Contains("Dialog ""Edit Rebar"":", output)
         Assert.Contains("  TextBoxDiameter = 16" & vbLf, output)
+        Assert.Contains("  TextBoxTypeOfSteel = B450C" & vbLf, output)
         ' The offset is the cover plus half the diameter.
         Assert.Contains("xdata AReb.Rebar: 20 1 1 20 (1,0,0) 0 0 0 0 3 B500B 40 0 1 0 1 1A", output)
         Assert.Contains("Redrawn 18", output)

@@ -16,7 +16,7 @@ Public Class ModelBarTests
         Dim output = Session.Script("offRebar", "16", "30", "0,0", "1000,0", "1000,500", "", "Mark", "18 500,38", "500,100", "900,100")
         ' The axis 30 + 16 / 2 = 38 from both sides; the offset is kept in the bar's xdata.
         Assert.Contains("18 AcDbPolyline layer AutoRebar - Rebars (0,38,0) (962,38,0) (962,500,0)" & vbLf &
-                        "    xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  38 0 0 0 0 ", output)
+                        "    xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 38 0 0 0 0 ", output)
         Assert.Contains("text ""L=1407""", output)
     End Sub
 
@@ -26,7 +26,7 @@ Public Class ModelBarTests
     <InlineData("arSettings|CheckBoxTrimEnd2=True|CheckBoxDrawConcreteEdge=True|ButtonOk", "0,0|1000,0", "(0,38,0) (970,38,0)", "38 1 0 1 0")>
     Public Sub AnOffsetBarLiesLeftOfTheEdgeAsDrawnAndATrimmedEndOneCoverIn(settings As String, edge As String, nodes As String, xdata As String)
         Dim output = Session.Script(Lines(settings).Concat({"offRebar", "16", "30"}).Concat(Lines(edge)).Concat({""}).ToArray())
-        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars " & nodes & vbLf & "    xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  " & xdata & vbLf, output)
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars " & nodes & vbLf & "    xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C " & xdata & vbLf, output)
         Assert.Equal(settings.Contains("DrawConcreteEdge"), output.Contains("AcDbPolyline layer 0 (0,0,0) (1000,0,0)"))
     End Sub
 
@@ -35,7 +35,7 @@ Public Class ModelBarTests
         Dim output = Session.Script("Stirrup", "10", "0,500", "300,0", "Mark", "17 295,200", "400,200", "600,200", "BBS", "1000,0")
         ' The corners are the stirrup's outer faces: its axis 5 inside them, both hooks at the top left.
         Assert.Contains("17 AcDbPolyline layer AutoRebar - Rebars (65.3553,399.289,0) (-30.3553,495,0) (295,495,0) (295,5,0) (5,5,0) (5,530.355,0) (100.711,434.645,0)" & vbLf &
-                        "    xdata AReb.Rebar: 10 2 1 50 (1,0,0) 0 0 0 0 0  0 0 0 0 0 ", output)
+                        "    xdata AReb.Rebar: 10 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 ", output)
         Assert.Contains("    xdata AReb.Stirrup: ", output)
         Assert.Contains("AcDbText layer AutoRebar - BBS ""300"" ", output)
         Assert.Contains("AcDbText layer AutoRebar - BBS ""500"" ", output)
@@ -47,7 +47,7 @@ Public Class ModelBarTests
     Public Sub OffStirrupLiesAtTheCoverInsideTheConcreteAndKeepsItsOffset()
         Dim output = Session.Script("offStirrup", "10", "30", "0,500", "300,0", "Mark", "17 265,200", "400,200", "600,200")
         Assert.Contains("17 AcDbPolyline layer AutoRebar - Rebars (95.3553,369.289,0) (-0.355339,465,0) (265,465,0) (265,35,0) (35,35,0) (35,500.355,0) (130.711,404.645,0)" & vbLf &
-                        "    xdata AReb.Rebar: 10 2 1 50 (1,0,0) 0 0 0 0 0  35 0 0 0 0 ", output)
+                        "    xdata AReb.Rebar: 10 2 1 50 (1,0,0) 0 0 0 0 0 B450C 35 0 0 0 0 ", output)
         Assert.Contains("text ""L=1506""", output)
     End Sub
 
@@ -69,7 +69,7 @@ Public Class ModelBarTests
         Dim output = Session.Script("Crosstie", "10", "20", "20", "0,0", "300,0", "Mark", "17 100,25", "100,100", "400,100")
         ' A 135 degree hook around bar 1 and a 90 degree hook at bar 2, the settings' angles.
         Assert.Contains("17 AcDbPolyline layer AutoRebar - Rebars (45.3553,-70.7107,0) (-50.3553,25,0) (315,25,0) (315,-75,0)" & vbLf &
-                        "    xdata AReb.Rebar: 10 2 1 50 (1,0,0) 0 0 0 0 0  0 0 0 0 0 ", output)
+                        "    xdata AReb.Rebar: 10 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 ", output)
         Assert.Contains("text ""L=528""", output)
     End Sub
 

@@ -60,7 +60,7 @@ Public Class NewCommandsTests
         Dim output = Session.Script("arSettings", "comboBoxTermination=" & termination, "ButtonOk", "Loop", "10", "0,0", "200")
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars " & start, output)
         Assert.Matches("\(-83.2294,181.859,0\)" & If(termination = "none", vbLf, " bulge 0.668179 \(-81.5434,135.696,0\) \(-11.2512,109.543,0\)" & vbLf) &
-                       "    xdata AReb.Rebar: 10 2 1 50 \(1,0,0\) 0 0 0 0 0  0 0 0 0 0" & vbLf & "    xdata AReb.Loop: ", output)
+                       "    xdata AReb.Rebar: 10 2 1 50 \(1,0,0\) 0 0 0 0 0 B450C 0 0 0 0 0" & vbLf & "    xdata AReb.Loop: ", output)
     End Sub
 
     <Fact>
@@ -131,7 +131,7 @@ Public Class NewCommandsTests
         Dim output = Session.Script(TwoMarkedBars.Concat({"OldLayout", "17", "Upgrade"}).ToArray())
         Assert.Contains("4 AutoRebar objects upgraded, 1 of them from an older layout.", output)
         Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1A" & vbLf, output)
-        Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0  0 0 0 0 0 1B" & vbLf, output)
+        Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1B" & vbLf, output)
     End Sub
 
 End Class
