@@ -27,7 +27,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
             If resPoint.Status <> PromptStatus.OK Then Return
 
             Dim bar As New SecBar(doc.Database, resPoint.Value.ToGlobal(doc), Rebar.DefaultDirection,
-                                  CommandX_Crosshairs.DiameterToModelUnits(resDiameter.Value), Options.Current.Rebar.IsOverruling)
+                                  DiameterToModelUnits(resDiameter.Value), Options.Current.Rebar.IsOverruling)
             bar.DrawMe()
         End Sub
 

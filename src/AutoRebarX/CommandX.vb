@@ -64,6 +64,17 @@ Namespace Global.zalranex.AutoRebarX.Commands
         End Sub
 
         ''' <summary>
+        ''' A diameter as the prompts give it (rebar diameter unit, or bar size number), in model
+        ''' units.
+        ''' </summary>
+        Friend Shared Function DiameterToModelUnits(value As Double) As Double
+            If Not Options.Current.Units.UseImperialBarSizes Then
+                Return Units.Convert(value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
+            End If
+            Return Units.Convert(Units.ConvertFromImperialBarSize_mm(value), UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
+        End Function
+
+        ''' <summary>
         ''' Sets the plug-in going, once per session: reads the saved settings (the default file is
         ''' made when there is none), registers the overrules and attaches the events that refresh
         ''' linked marks. Initialization does nothing at load, so every AutoRebar command calls this

@@ -34,9 +34,9 @@ Namespace Global.zalranex.AutoRebarX.Commands
             Dim resCenter2 As PromptPointResult = EditorAutoRebar.GetHookedBarCenter2(resCenter1.Value)
             If resCenter2.Status <> PromptStatus.OK Then Return
 
-            Dim diameter_ud As Double = ToModelUnits(resDiameter.Value)
+            Dim diameter_ud As Double = DiameterToModelUnits(resDiameter.Value)
             Dim hideData As New HideData(Options.Current.LocalDimension.Hide45, Options.Current.LocalDimension.Hide90, Options.Current.LocalDimension.Hide135)
-            Dim myCrosstie As New Crosstie(doc.Database, diameter_ud, ToModelUnits(resHooked1.Value), ToModelUnits(resHooked2.Value),
+            Dim myCrosstie As New Crosstie(doc.Database, diameter_ud, DiameterToModelUnits(resHooked1.Value), DiameterToModelUnits(resHooked2.Value),
                                            resCenter1.Value.ToGlobal(doc), resCenter2.Value.ToGlobal(doc),
                                            Options.Current.Rebar.CrosstieHookAngle1, Options.Current.Rebar.CrosstieHookAngle2, Rebar.DefaultDirection,
                                            Options.Current.Rebar.IsOverruling, Options.Current.Rebar.Modality, Options.Current.Scale, hideData,
@@ -48,17 +48,6 @@ Namespace Global.zalranex.AutoRebarX.Commands
             End If
             myCrosstie.DrawMe()
         End Sub
-
-        ''' <summary>
-        ''' A diameter as the prompts give it (rebar diameter unit, or bar size number), in model
-        ''' units.
-        ''' </summary>
-        Private Shared Function ToModelUnits(value As Double) As Double
-            If Not Options.Current.Units.UseImperialBarSizes Then
-                Return Units.Convert(value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
-            End If
-            Return Units.Convert(Units.ConvertFromImperialBarSize_mm(value), UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
-        End Function
 
     End Class
 

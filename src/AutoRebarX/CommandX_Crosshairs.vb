@@ -170,17 +170,6 @@ Namespace Global.zalranex.AutoRebarX.Commands
             Return positions
         End Function
 
-        ''' <summary>
-        ''' A diameter as the prompts give it (rebar diameter unit, or bar size number), in model
-        ''' units.
-        ''' </summary>
-        Friend Shared Function DiameterToModelUnits(value As Double) As Double
-            If Not Options.Current.Units.UseImperialBarSizes Then
-                Return Units.Convert(value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
-            End If
-            Return Units.Convert(Units.ConvertFromImperialBarSize_mm(value), UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
-        End Function
-
     End Class
 
 End Namespace

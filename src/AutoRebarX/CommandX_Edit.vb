@@ -155,11 +155,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
             If result.Status <> PromptStatus.OK Then Return False
 
             ' As FormEditRebar.Write reads its diameter box.
-            If Not Options.Current.Units.UseImperialBarSizes Then
-                diameter_ud = Units.Convert(result.Value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
-            Else
-                diameter_ud = Units.Convert(Units.ConvertFromImperialBarSize_mm(result.Value), UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
-            End If
+            diameter_ud = CommandX.DiameterToModelUnits(result.Value)
             Return True
         End Function
 

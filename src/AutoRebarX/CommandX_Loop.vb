@@ -104,11 +104,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
         Friend Shared Function TryGetDiameter_ud(ByRef diameter_ud As Double) As Boolean
             Dim res As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnitOrSize(Utility.RebarType.Stirrup)
             If res.Status <> PromptStatus.OK Then Return False
-            If Options.Current.Units.UseImperialBarSizes = False Then
-                diameter_ud = Units.Convert(res.Value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
-            Else
-                diameter_ud = Units.Convert(Units.ConvertFromImperialBarSize_mm(res.Value), UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
-            End If
+            diameter_ud = DiameterToModelUnits(res.Value)
             Return True
         End Function
 

@@ -36,12 +36,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
 
             Dim resDiameter As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnitOrSize(Utility.RebarType.Stirrup)
             If resDiameter.Status <> PromptStatus.OK Then Return
-            Dim diameter_ud As Double
-            If Not Options.Current.Units.UseImperialBarSizes Then
-                diameter_ud = Units.Convert(resDiameter.Value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
-            Else
-                diameter_ud = Units.Convert(Units.ConvertFromImperialBarSize_mm(resDiameter.Value), UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
-            End If
+            Dim diameter_ud As Double = DiameterToModelUnits(resDiameter.Value)
 
             ' Without the cover the corners picked are the stirrup's outer faces.
             Dim cover_ud As Double = 0

@@ -33,10 +33,17 @@ Namespace Global.zalranex.AutoRebarX.Xdata
         ''' </summary>
         Public Overloads Sub Write(id As ObjectId)
             MyBase.Write(id)
-            Register(id.Database, XdataAppNameStirrup)
+            WriteAppName(id, XdataAppNameStirrup)
+        End Sub
+
+        ''' <summary>
+        ''' Registers appName and adds to the object its xdata, the release, leaving its other xdata alone.
+        ''' </summary>
+        Friend Shared Sub WriteAppName(id As ObjectId, appName As String)
+            Register(id.Database, appName)
             Using t = id.Database.TransactionManager.StartTransaction
                 Dim values(1) As TypedValue
-                values(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, XdataAppNameStirrup)
+                values(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, appName)
                 values(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, SrcVersion.CurrentRelease)
                 t.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer(values)
                 t.Commit()

@@ -1,6 +1,5 @@
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports zalranex.AutoRebar
-Imports SrcVersion = zalranex.AutoRebar.Version
 
 Namespace Global.zalranex.AutoRebarX.Xdata
 
@@ -19,21 +18,7 @@ Namespace Global.zalranex.AutoRebarX.Xdata
         ''' </summary>
         Public Overloads Sub Write(id As ObjectId)
             MyBase.Write(id)
-            WriteAppName(id, XdataAppNameLoop)
-        End Sub
-
-        ''' <summary>
-        ''' Adds to the object the xdata appName with the release, leaving its other xdata alone.
-        ''' </summary>
-        Friend Shared Sub WriteAppName(id As ObjectId, appName As String)
-            Register(id.Database, appName)
-            Using t = id.Database.TransactionManager.StartTransaction
-                Dim values(1) As TypedValue
-                values(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, appName)
-                values(1) = New TypedValue(DxfCode.ExtendedDataAsciiString, SrcVersion.CurrentRelease)
-                t.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer(values)
-                t.Commit()
-            End Using
+            XdataStirrupX.WriteAppName(id, XdataAppNameLoop)
         End Sub
 
     End Class
@@ -48,7 +33,7 @@ Namespace Global.zalranex.AutoRebarX.Xdata
 
         Public Overloads Sub Write(id As ObjectId)
             MyBase.Write(id)
-            XdataLoopX.WriteAppName(id, XdataAppNameSpiral)
+            XdataStirrupX.WriteAppName(id, XdataAppNameSpiral)
         End Sub
 
     End Class
