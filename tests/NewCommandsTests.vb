@@ -51,6 +51,17 @@ Public Class NewCommandsTests
         Assert.Contains("E AcDbPolyline layer AutoRebar - Rebars (0,500,0) (500,500,0)" & vbLf & "    xdata AReb.Rebar: 15.875 ", output)
     End Sub
 
+    <Fact>
+    Public Sub ArSettingsRefreshesThePalette()
+        ' A change of units puts the units' defaults back, and the palette shows them.
+        Dim output = Session.Script("Palette", "Section=12", "UnitSection=Centimeters", "Rebar", "0,0", "1000,0", "",
+                                    "arSettings", "ComboBoxModelUnits=Meters", "ButtonOk")
+        Dim palette = output.Substring(output.LastIndexOf("Dialog ""AutoRebar"":"))
+        Assert.Contains("  Section = 12" & vbLf & "  UnitSection = Centimeters", output)
+        Assert.Contains("  Section = 20" & vbLf & "  UnitSection = Millimeters", palette)
+        Assert.True(output.IndexOf("Command: arSettings") < output.LastIndexOf("Dialog ""AutoRebar"":"))
+    End Sub
+
     <Theory>
     <InlineData("none", "(200,0,0) bulge 0.359522 (37.8239,196.391,0)")>
     <InlineData("135° hook", "(104.289,35.3553,0) (157.322,-17.6777,0) bulge 0.668179 (200,0,0) bulge 0.359522")>

@@ -7,6 +7,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Public Module Dialogs
     ReadOnly Printed As New HashSet(Of Form)
     ReadOnly Answering As New HashSet(Of Form)
+    ReadOnly LastShown As New Dictionary(Of Form, String)
     WithEvents Ticker As New Timer With {.Interval = 10}
 
     ''' <summary>From now on every modal dialog (a form or a message box) is answered from the script while it shows.</summary>
@@ -38,11 +39,17 @@ Public Module Dialogs
             End Sub))
     End Sub
 
-    ''' <summary>Prints the modeless windows (the palette) that showed since the last look.</summary>
+    ''' <summary>After a command: prints each shown modeless window (the palette) when it shows, and again when what it shows has changed since.</summary>
     Sub PrintNewModeless()
         Printed.RemoveWhere(Function(f) Not f.Visible)
+        For Each form In LastShown.Keys.Where(Function(f) Not f.Visible).ToList()
+            LastShown.Remove(form)
+        Next
         For Each form In Application.OpenForms.Cast(Of Form)().Where(Function(f) Not f.Modal AndAlso f.Visible).ToList()
-            If Printed.Add(form) Then Print(form)
+            Dim text = Shown(form)
+            Dim last As String = Nothing
+            If Not LastShown.TryGetValue(form, last) OrElse last <> text Then Host.Say(text)
+            LastShown(form) = text
         Next
     End Sub
 
@@ -59,17 +66,23 @@ Public Module Dialogs
     End Function
 
     Sub Print(form As Form)
-        Host.Say("Dialog """ & form.Text & """:")
-        Dim message = form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-        If message IsNot Nothing Then Host.Say("  " & CStr(message.GetValue(form)).Replace(vbCrLf, " ").Replace(vbLf, " "))
-        PrintControls(form)
+        Host.Say(Shown(form))
     End Sub
 
-    Sub PrintControls(parent As Control)
+    ''' <summary>What a dialog shows: its title, then a line per named control with its value and a line per button.</summary>
+    Function Shown(form As Form) As String
+        Dim lines As New List(Of String) From {"Dialog """ & form.Text & """:"}
+        Dim message = form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+        If message IsNot Nothing Then lines.Add("  " & CStr(message.GetValue(form)).Replace(vbCrLf, " ").Replace(vbLf, " "))
+        AddControls(form, lines)
+        Return String.Join(vbLf, lines)
+    End Function
+
+    Sub AddControls(parent As Control, lines As List(Of String))
         For Each c As Control In parent.Controls
             Dim text = Describe(c)
-            If text IsNot Nothing Then Host.Say("  " & text & If(c.Enabled, "", " disabled"))
-            If Not TypeOf c Is DataGridView Then PrintControls(c)
+            If text IsNot Nothing Then lines.Add("  " & text & If(c.Enabled, "", " disabled"))
+            If Not TypeOf c Is DataGridView Then AddControls(c, lines)
         Next
     End Sub
 
