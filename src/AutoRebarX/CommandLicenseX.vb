@@ -15,6 +15,7 @@ Namespace Global.zalranex.AutoRebarX
     Public Class CommandLicenseX
 
         Public Sub Run()
+            Commands.CommandX.Start()
             Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
 
             Dim licenseKey As String = LicenseOfficer.RegistryLicense
