@@ -46,13 +46,17 @@ Public Class CommandBBS
 
       End If
 
-      ' Cleared so that content from a previous run does not remain.
-      ClearBTR(db, btrName)
-
       Dim myBBS As BBS
       Dim myBBSInputList As List(Of BBSInput)
 
       myBBSInputList = GetBBSInputs(doc)
+      ' A cancelled selection (selBBS) ends the command before anything is cleared, as a
+      ' cancelled point does.
+      If mSelectionCancelled Then Return
+
+      ' Cleared so that content from a previous run does not remain.
+      ClearBTR(db, btrName)
+
       ' Drawn at the origin with no rotation inside the block. Placement and rotation come from
       ' the block reference.
       myBBS = New BBS(db, myBBSInputList, New Point3d(0.0, 0.0, 0.0), 0.0)
@@ -101,9 +105,12 @@ Public Class CommandBBS
          Dim filter As New SelectionFilter({New TypedValue(DxfCode.Start, "LINE"), New TypedValue(1001, "AReb.Mark")})
          res = doc.Editor.GetSelection(New PromptSelectionOptions With {.MessageForAdding = "Select marks"}, filter)
       End If
+      mSelectionCancelled = res.Status = PromptStatus.Cancel
       If res.Status <> PromptStatus.OK Then Return New ObjectId() {}
       Return res.Value.GetObjectIds
    End Function
+
+   Private mSelectionCancelled As Boolean
 
    Private Sub AddToDictionary(ByRef myDictionary As Dictionary(Of Integer, BBSInput), myMark As Mark, db As Database)
       ' If a mark with the same number points to the same pair of rebars, in either order, its bar

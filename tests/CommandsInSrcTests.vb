@@ -127,8 +127,10 @@ Public Class CommandsInSrcTests
     <Fact>
     Public Sub SelBBSTabulatesOnlyTheSelectedMarks()
         Dim output = Session.Script(MarkedBar.Concat({"Rebar", "12", "0,1000", "2000,1000", "",
-                                                      "Mark", "1B 500,1000", "500,1100", "900,1100", "selBBS", "5000,0", "1C"}).ToArray())
+                                                      "Mark", "1B 500,1000", "500,1100", "900,1100", "selBBS", "5000,0", "1C",
+                                                      "selBBS", "*Cancel*"}).ToArray())
         Assert.Contains("Select marks: 1C", output)
+        ' The cancelled selection leaves the table as it was.
         Dim table = output.Substring(output.IndexOf("Block AutoRebar_BBS:"))
         Assert.Contains("""∅12""", table)
         Assert.DoesNotContain("∅16", table)
