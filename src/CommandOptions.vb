@@ -32,6 +32,7 @@ Public Class CommandOptions
                zalranex.AutoRebarX.Store.Restore_Default_UnitsDependentItems()
             End If
             Files.WriteOptionsToFile()
+            zalranex.AutoRebarX.Store.Save()
 
             ' The palette refreshes only if it has been started. Regen redraws with the new
             ' settings.

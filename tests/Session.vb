@@ -28,15 +28,18 @@ End Class
 
 ''' <summary>
 ''' The base of the test classes whose scripts change the settings in the settings dialog: OK writes
-''' the options file that every later session reads, so each test puts it back as it found it.
+''' the options file and the Store's file beside it, that every later session reads, so each test
+''' puts them back as it found them.
 ''' </summary>
 Public MustInherit Class SettingsRestored
     Implements IDisposable
 
-    Private ReadOnly _path As String = Files.OptionsFullPathFileName()
-    Private ReadOnly _saved As Byte() = If(IO.File.Exists(_path), IO.File.ReadAllBytes(_path), Nothing)
+    Private ReadOnly _paths As String() = {Files.OptionsFullPathFileName(), zalranex.AutoRebarX.Store.FullPathFileName()}
+    Private ReadOnly _saved As Byte()() = _paths.Select(Function(path) If(IO.File.Exists(path), IO.File.ReadAllBytes(path), Nothing)).ToArray()
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _saved Is Nothing Then IO.File.Delete(_path) Else IO.File.WriteAllBytes(_path, _saved)
+        For i = 0 To _paths.Length - 1
+            If _saved(i) Is Nothing Then IO.File.Delete(_paths(i)) Else IO.File.WriteAllBytes(_paths(i), _saved(i))
+        Next
     End Sub
 End Class

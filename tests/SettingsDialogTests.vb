@@ -95,4 +95,16 @@ Public Class SettingsDialogTests
         Assert.Contains("18 AcDbPolyline layer Bars (0,0,0)", output)
     End Sub
 
+    ''' <summary>
+    ''' Settings the options file does not hold: the Store's own file brings them back.
+    ''' </summary>
+    <Fact>
+    Public Sub OkSavesTheSettingsAndLayersTheOptionsFileLacksForTheNextStart()
+        Session.Script("arSettings", "TextBoxTypeOfSteel=B500B", "TextBoxBbsScale=20", "DataGridViewLayers[0,1]=Bars", "ButtonOk")
+        Dim output = Session.Script({"arSettings", "*Cancel*"}.Concat(Bar).ToArray())
+        Assert.Contains("  TextBoxBbsScale = 20" & vbLf, output)
+        Assert.Contains("18 AcDbPolyline layer Bars (0,0,0)", output)
+        Assert.Contains(" B500B ", output)
+    End Sub
+
 End Class

@@ -85,6 +85,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
             If mStarted Then Return
 
             Files.ReadOptionsFromFile()
+            Store.Load()
             AutoRebarOverrules.RegisterAllOverrules()
             mEvents = New AutoRebarEvents()
 

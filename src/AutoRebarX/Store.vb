@@ -10,7 +10,8 @@ Namespace Global.zalranex.AutoRebarX
     ''' setting (one for Metric and one for Imperial). Options.Current is a typed face over Get and
     ''' Set, Options.Defaults over GetDefault, and the settings dialog reads and writes the same
     ''' values under the names of its own tabs. Files.vb saves and loads what Options.Current
-    ''' exposes.
+    ''' exposes; Save and Load keep every setting, and AutoRebarLayers' names and colours, in a
+    ''' file beside it.
     ''' </summary>
     Public NotInheritable Class Store
 
@@ -560,6 +561,55 @@ Namespace Global.zalranex.AutoRebarX
                     Return UnitsX.Convert(diameter_mm, UnitsX.Length.Millimeters, diameterUnit)
             End Select
         End Function
+
+        ''' <summary>
+        ''' The file of Save and Load: Settings, in the AutoRebar folder of the options file.
+        ''' </summary>
+        Public Shared Function FullPathFileName() As String
+            Return IO.Path.Combine(IO.Path.GetDirectoryName(Global.zalranex.AutoRebar.Files.OptionsFullPathFileName()), "Settings")
+        End Function
+
+        ''' <summary>
+        ''' Writes every setting, then every AutoRebarLayers field ("BarreDinamiche.Name"), one
+        ''' "name=value" a line, culture-invariant. Run when the settings dialog's OK saves the
+        ''' options file.
+        ''' </summary>
+        Public Shared Sub Save()
+            Dim lines = _values.Select(Function(v) v.Key.ToString() & "=" & System.Convert.ToString(v.Value, CultureInfo.InvariantCulture)).ToList()
+            For Each layer In GetType(Global.zalranex.AutoRebar.AutoRebarLayers).GetNestedTypes()
+                For Each field In layer.GetFields()
+                    lines.Add(layer.Name & "." & field.Name & "=" & System.Convert.ToString(field.GetValue(Nothing), CultureInfo.InvariantCulture))
+                Next
+            Next
+            IO.File.WriteAllLines(FullPathFileName(), lines)
+        End Sub
+
+        ''' <summary>
+        ''' Reads back what Save wrote, at the start after Files.ReadOptionsFromFile. Every line is
+        ''' converted before any is set, so a missing or unreadable file leaves the settings as
+        ''' they are.
+        ''' </summary>
+        Public Shared Sub Load()
+            Dim assignments As New List(Of Action)
+            Try
+                For Each line In IO.File.ReadAllLines(FullPathFileName())
+                    Dim pair = line.Split({"="c}, 2)
+                    Dim names = pair(0).Split("."c)
+                    If names.Length = 1 Then
+                        Dim key = CType([Enum].Parse(GetType(Item), names(0)), Item)
+                        Dim value = ToItemType(pair(1), _types(key))
+                        assignments.Add(Sub() _values(key) = value)
+                    Else
+                        Dim field = GetType(Global.zalranex.AutoRebar.AutoRebarLayers).GetNestedType(names(0)).GetField(names(1))
+                        Dim value = System.Convert.ChangeType(pair(1), field.FieldType, CultureInfo.InvariantCulture)
+                        assignments.Add(Sub() field.SetValue(Nothing, value))
+                    End If
+                Next
+            Catch ex As Exception
+                Return
+            End Try
+            assignments.ForEach(Sub(assign) assign())
+        End Sub
 
         Private Shared Function ToItemType(value As Object, type As Type) As Object
             If value Is Nothing OrElse type.IsInstanceOfType(value) Then
