@@ -647,7 +647,7 @@ Public Class Rebar
             ' The bend needs trim length on both sides of the corner. If that would use up the
             ' current straight or the leg to the new node, the node is refused before anything is
             ' changed.
-            If trim >= lunghezzaTrattoCorrente Or trim >= remainingLength Then
+            If trim >= lunghezzaTrattoCorrenteOverruled Or trim >= remainingLength Then
                 Return False
 
             End If
