@@ -57,6 +57,8 @@ Public Class CommandAppend
                     ' Bulge 0 and widths 0 make the new segment straight with no width. To2d drops
                     ' Z after the conversion to world coordinates.
                     pline.AddVertexAt(indiceDaForzare, Utility.To2d(Utility.ToGlobal(puntoAggiunto, doc)), 0, 0, 0)
+                    ' At the end the new segment takes the old last vertex's bulge, so that is set to 0 too.
+                    If indiceDaForzare > 0 Then pline.SetBulgeAt(indiceDaForzare - 1, 0)
                     trans.Commit()
                 End Using
             End If
