@@ -62,11 +62,11 @@ Public Class FormEditRebar
 		Me.TextBox_Cover.Enabled = showOffset
 
 		Dim uCover As UnitsX.Length = Store.Get(Store.Item.Units_Length_Dimensions)
-		Dim uDia As UnitsX.Length = Store.Get(Store.Item.Units_Length_RebarDiameter)
+		Dim uModel As UnitsX.Length = Store.Get(Store.Item.ModelUnit)
 
-		' The offset arrives in rebar-diameter units and is shown in dimension units. Write
+		' The offset arrives in model units and is shown in dimension units. Write
 		' converts it back the other way.
-		Me.TextBox_Cover.Text = CStr(UnitsX.Convert(offset, uDia, uCover))
+		Me.TextBox_Cover.Text = CStr(UnitsX.Convert(offset, uModel, uCover))
 		Me.Label_CoverUnits.Text = UnitsX.GetShortName(uCover).ToString
 
 		Me.CheckBoxDrawConcreteEdge.Checked = xd.DrawConcreteEdge
@@ -125,9 +125,9 @@ Public Class FormEditRebar
 		xd.Modality = CInt(Me.ComboBoxModality.SelectedIndex) + 1
 		If Me.CheckBox_Cover.Checked Then
 			Dim uCover As UnitsX.Length = Store.Get(Store.Item.Units_Length_Dimensions)
-			Dim uDia As UnitsX.Length = Store.Get(Store.Item.Units_Length_RebarDiameter)
+			Dim uModel As UnitsX.Length = Store.Get(Store.Item.ModelUnit)
 
-			Dim offset As Double = UnitsX.Convert(CDbl(Me.TextBox_Cover.Text), uCover, uDia)
+			Dim offset As Double = UnitsX.Convert(CDbl(Me.TextBox_Cover.Text), uCover, uModel)
 
 			xd.Offset_ud = Tools.GetOffset_u(offset, xd.Diameter_ud)
 		Else
