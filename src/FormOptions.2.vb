@@ -34,7 +34,7 @@ Partial Public Class FormOptions
         _keeper.PositiveReal_Boxes.Add(TextBoxHookMinimumNetLength_mm)
         _keeper.PositiveReal_Boxes.Add(TextBoxHookMinimumNetLengthDiameterMultiplier)
         _keeper.PositiveReal_Boxes.Add(TextBoxHookMinimumTotalLength_mm)
-        _keeper.PositiveReal_Boxes.Add(TextBoxLapLength)
+        _keeper.PositiveInteger_Boxes.Add(TextBoxLapLength)
         ' Segmentation must be a positive whole number, while the extra turns below may also be
         ' zero.
         _keeper.PositiveInteger_Boxes.Add(TextBoxSegmentation)
