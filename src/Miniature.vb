@@ -235,12 +235,14 @@ Public Class Miniature
     Private Function GetExtents(myDBObjectCollection As DBObjectCollection) As Extents3d
 
         Dim myExtents As New Extents3d()
+        Dim isFirst As Boolean = True
 
         For Each dbObj As DBObject In myDBObjectCollection
             If TypeOf dbObj Is Entity Then
                 Dim myEntity As Entity = dbObj
                 Try
-                    myExtents.AddExtents(myEntity.GeometricExtents)
+                    If isFirst Then myExtents = myEntity.GeometricExtents Else myExtents.AddExtents(myEntity.GeometricExtents)
+                    isFirst = False
                 Catch
                 End Try
             End If
