@@ -203,6 +203,38 @@ Public Class CommandsInSrcTests
         Assert.DoesNotContain("AcDbPolyline", output)
     End Sub
 
+    ''' <summary>
+    ''' In the default (overruled) mode too, a node is refused when its bend would use up the
+    ''' straight before it: 500,0 to 500,70 keeps 30 after the first bend, the second needs 40.
+    ''' </summary>
+    <Fact>
+    Public Sub RebarRefusesANodeWhoseBendUsesUpTheStraightBefore()
+        Dim output = Session.Script("Rebar", "16", "0,0", "500,0", "500,70", "0,70", "")
+        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,0,0) (500,0,0) (500,70,0)" & vbLf, output)
+    End Sub
+
+    ''' <summary>
+    ''' After Remove took the hook off, the vertex Append adds at that end is reached by a straight.
+    ''' </summary>
+    <Fact>
+    Public Sub AppendAfterARemovedHookAddsAStraight()
+        Dim output = Session.Script("Rebar", "12", "0,0", "1000,0", "Bending", "90", "1030,500", "Hook", "Right", "",
+                                    "Remove", "1A 1090,500", "Append", "1A 1030,500", "1030,800")
+        Assert.Contains("(1030,30,0) (1030,500,0) (1030,800,0)" & vbLf, output)
+    End Sub
+
+    ''' <summary>
+    ''' Equal bars have equal shapes in the schedule, wherever they lie in the drawing.
+    ''' </summary>
+    <Fact>
+    Public Sub BBSDrawsEqualBarsWithEqualShapesAwayFromTheOrigin()
+        Dim output = Session.Script("Rebar", "16", "0,0", "2000,0", "", "Rebar", "16", "20000,20000", "22000,20000", "",
+                                    "Mark", "17 1000,0", "1000,200", "1500,200", "Mark", "18 21000,20000", "21000,20200", "21500,20200",
+                                    "BBS", "3000,-5000")
+        Dim table = output.Substring(output.IndexOf("Block AutoRebar_BBS:"))
+        Assert.Equal(2, Regex.Matches(table, "AcDbPolyline layer AutoRebar - BBS \(1016.67,(-[\d.]+),0\) \(3100,\1,0\)" & vbLf).Count)
+    End Sub
+
 End Class
 
 ''' <summary>

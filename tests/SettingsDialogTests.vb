@@ -95,4 +95,23 @@ Public Class SettingsDialogTests
         Assert.Contains("18 AcDbPolyline layer Bars (0,0,0)", output)
     End Sub
 
+    <Fact>
+    Public Sub ALapLengthWithDecimalsKeepsOkDisabled()
+        Dim output = Session.Script("arSettings", "textBoxLapLength=40.5", "ButtonOk", "*Cancel*")
+        Assert.Contains("Button ButtonOk is disabled", output)
+        Assert.DoesNotContain("*Error*", output)
+    End Sub
+
+    ''' <summary>
+    ''' The bar editor shows and saves the cover in its own unit (mm) whatever the diameter unit:
+    ''' 30 for a 3 cm cover, and a cover of 25 is an offset of 25 + 16 / 2.
+    ''' </summary>
+    <Fact>
+    Public Sub TheBarEditorsCoverDoesNotFollowTheDiameterUnit()
+        Dim output = Session.Script("arSettings", "ComboBoxRebarDiameterUnits=Centimeters", "ButtonOk", "offRebar", "1.6", "3", "0,0", "1000,0", "1000,500", "",
+                                    "Edit", "18", "TextBox_Cover=25", "ButtonOk")
+        Assert.Contains("  TextBox_Cover = 30" & vbLf, output)
+        Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 33 ", output)
+    End Sub
+
 End Class
