@@ -50,9 +50,9 @@ Public Class CommandBBS
       Dim myBBSInputList As List(Of BBSInput)
 
       myBBSInputList = GetBBSInputs(doc)
-      ' A cancelled selection (selBBS) ends the command before anything is cleared, as a
-      ' cancelled point does.
-      If mSelectionCancelled Then Return
+      ' A cancelled or empty selection (selBBS) ends the command before anything is cleared, as
+      ' a cancelled point does.
+      If SelectionCancelled Then Return
 
       ' Cleared so that content from a previous run does not remain.
       ClearBTR(db, btrName)
@@ -96,7 +96,7 @@ Public Class CommandBBS
 
    ''' <summary>
    ''' With Include.Selection, the pick-first set or, when there is none, the marks the user
-   ''' selects; Nothing with Include.All. A cancelled selection holds no mark.
+   ''' selects; Nothing with Include.All. A cancelled or empty selection holds no mark.
    ''' </summary>
    Private Function GetSelectedIds(ByVal doc As Document) As ObjectId()
       If Inclusion = Include.All Then Return Nothing
@@ -105,12 +105,15 @@ Public Class CommandBBS
          Dim filter As New SelectionFilter({New TypedValue(DxfCode.Start, "LINE"), New TypedValue(1001, "AReb.Mark")})
          res = doc.Editor.GetSelection(New PromptSelectionOptions With {.MessageForAdding = "Select marks"}, filter)
       End If
-      mSelectionCancelled = res.Status = PromptStatus.Cancel
+      SelectionCancelled = res.Status <> PromptStatus.OK
       If res.Status <> PromptStatus.OK Then Return New ObjectId() {}
       Return res.Value.GetObjectIds
    End Function
 
-   Private mSelectionCancelled As Boolean
+   ''' <summary>
+   ''' Whether GetBBSInputs met a cancelled or empty selection (selBBS, selBarList).
+   ''' </summary>
+   Friend Property SelectionCancelled As Boolean
 
    Private Sub AddToDictionary(ByRef myDictionary As Dictionary(Of Integer, BBSInput), myMark As Mark, db As Database)
       ' If a mark with the same number points to the same pair of rebars, in either order, its bar

@@ -28,6 +28,8 @@ Public Class CommandBarList
 
         Dim cmdBBS As New CommandBBS With {.Inclusion = Inclusion}
         Dim bbsInputs = cmdBBS.GetBBSInputs(doc)
+        ' A cancelled or empty selection ends the command before the file is asked for.
+        If cmdBBS.SelectionCancelled Then Return
         Dim bbsIngenious = New BBS(HostApplicationServices.WorkingDatabase, bbsInputs, New Geometry.Point3d(0, 0, 0), 0)
 
         Dim linecnt As Integer = bbsIngenious.strLineDatas.Count

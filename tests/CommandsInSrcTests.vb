@@ -203,6 +203,17 @@ Public Class CommandsInSrcTests
         Assert.DoesNotContain("AcDbPolyline", output)
     End Sub
 
+    ''' <summary>
+    ''' Enter at selBBS's "Select marks" leaves the table as it was; a cancel at selBarList's ends
+    ''' it before the file is asked for.
+    ''' </summary>
+    <Fact>
+    Public Sub SelBBSAndSelBarListEndOnAnEmptyOrCancelledSelection()
+        Dim output = Session.Script(MarkedBar.Concat({"BBS", "5000,0", "selBBS", "", "selBarList", "*Cancel*"}).ToArray())
+        Assert.Contains("""∅16""", output.Substring(output.IndexOf("Block AutoRebar_BBS:")))
+        Assert.DoesNotContain("Export Bar List", output)
+    End Sub
+
 End Class
 
 ''' <summary>
