@@ -76,11 +76,14 @@ Public Class NewCommandsTests
 
     <Fact>
     Public Sub ASpiralIsItsSideViewInArcsWithCloseExtraTurnsAndTheTopViewLoop()
-        Dim output = Session.Script("SpiReb", "10", "0,0", "1000,0", "150", "100")
-        ' Four arcs a half turn: the extra turn advances 10, the next turns 100.
+        Dim output = Session.Script("SpiReb", "10", "0,0", "0,0", "SpiReb", "10", "0,0", "1000,0", "150", "100")
+        ' An end point at the start ends the command there.
+        Assert.Contains("Specify end point: 0,0" & vbLf & "Command: SpiReb", output)
+        ' Four arcs a half turn: the extra turn advances 10, the turns between fill the 980 left
+        ' in whole half turns, the pitch refitted to 98, so the last extra turn ends at a crest.
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) bulge -0.971953 (1.25,106.066,0) bulge 0.955884 (2.5,0,0)", output)
-        Assert.Contains("(10,150,0) bulge -0.75517 (22.5,106.066,0) bulge 0.636547 (35,0,0)", output)
-        Assert.Contains("(1000,46.3525,0)" & vbLf & "    xdata AReb.Rebar: 10 ", output)
+        Assert.Contains("(10,150,0) bulge -0.759317 (22.25,106.066,0) bulge 0.642337 (34.5,0,0)", output)
+        Assert.Contains("(1000,150,0)" & vbLf & "    xdata AReb.Rebar: 10 ", output)
         Assert.Contains("xdata AReb.Spiral: ", output)
         Assert.Contains("AcDbCircle layer AutoRebar - Rebars center (1300,0,0) radius 150", output)
     End Sub

@@ -30,6 +30,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
             If resStart.Status <> PromptStatus.OK Then Return
             Dim resEnd As PromptPointResult = EditorAutoRebar.GetEndPoint(EditorAutoRebar.GetMyPromptPointOptions(resStart.Value))
             If resEnd.Status <> PromptStatus.OK Then Return
+            If resEnd.Value.IsEqualTo(resStart.Value) Then Return
             Dim resRadius As PromptDoubleResult = CommandX_Loop.GetLength_ud("Specify radius")
             If resRadius.Status <> PromptStatus.OK Then Return
             Dim resPitch As PromptDoubleResult = CommandX_Loop.GetLength_ud("Specify pitch")
@@ -82,16 +83,18 @@ Namespace Global.zalranex.AutoRebarX.Commands
         ''' <summary>
         ''' The side view's vertices from start to end: the spiral's axis runs along the line, the
         ''' turns swing radius_ud either side of it. The first extraTurns1 and the last extraTurns2
-        ''' turns advance extraPitch_ud each, the turns between share the rest of the length at
-        ''' pitch_ud (the last one may be partial). Each half turn is segmentation pieces, whose
-        ''' ends lie on the projection of the 3D spiral.
+        ''' turns advance extraPitch_ud each, the turns between fill the rest of the length in whole
+        ''' half turns, the fewest whose refitted pitch is not over pitch_ud. Each half turn is
+        ''' segmentation pieces, whose ends lie on the projection of the 3D spiral.
         ''' </summary>
         Friend Shared Function GetSideView(start As Point3d, [end] As Point3d, radius_ud As Double, pitch_ud As Double, extraPitch_ud As Double,
                                            segmentation As Integer, extraTurns1 As Double, extraTurns2 As Double) As List(Of Point3d)
             Dim length_ud As Double = start.DistanceTo([end])
             Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
             Dim side As Vector3d = axis.GetPerpendicularVector()
-            Dim turns As Double = Math.Max(0, length_ud - (extraTurns1 + extraTurns2) * extraPitch_ud) / pitch_ud
+            Dim rest_ud As Double = Math.Max(0, length_ud - (extraTurns1 + extraTurns2) * extraPitch_ud)
+            Dim turns As Double = Math.Ceiling(2 * rest_ud / pitch_ud - 0.000001) / 2
+            If turns > 0 Then pitch_ud = rest_ud / turns
             Dim total_rad As Double = 2 * Math.PI * (extraTurns1 + turns + extraTurns2)
             Dim count As Integer = CInt(Math.Ceiling(total_rad / (Math.PI / Math.Max(1, segmentation)) - 0.000001))
             Dim points As New List(Of Point3d)
