@@ -82,20 +82,26 @@ Public Class XdataRebar
         Me.Hide135 = resultArray(8).Value
         Me.SpecialEnd1Type = resultArray(9).Value
         Me.SpecialEnd2Type = resultArray(10).Value
-        Me.TypeOfSteel = resultArray(11).Value
-        Me.Offset_ud = resultArray(12).Value
-        Me.DrawConcreteEdge = resultArray(13).Value
-        Me.TrimEnd1 = resultArray(14).Value
-        Me.TrimEnd2 = resultArray(15).Value
-        Me.Hide180 = resultArray(16).Value
+        ' The older layout (what Upgrade converts) has its linked handles, or nothing, at index 11:
+        ' the six fields after SpecialEnd2Type are read only when the bar holds them.
+        Dim fixedFields As Integer = 10
+        If resultArray.Count > 11 AndAlso resultArray(11).TypeCode <> DxfCode.ExtendedDataHandle Then
+            Me.TypeOfSteel = resultArray(11).Value
+            Me.Offset_ud = resultArray(12).Value
+            Me.DrawConcreteEdge = resultArray(13).Value
+            Me.TrimEnd1 = resultArray(14).Value
+            Me.TrimEnd2 = resultArray(15).Value
+            Me.Hide180 = resultArray(16).Value
+            fixedFields = numOfFixedFields
+        End If
 
         ' Entries past the fixed fields are handles. For example, 19 entries give 19 - 16 - 1 = 2
         ' linked handles, at indices 17 and 18.
-        Dim numLinkedPlines As Integer = resultArray.Count - numOfFixedFields - 1
+        Dim numLinkedPlines As Integer = resultArray.Count - fixedFields - 1
         ' Emptied first so that reading twice does not pile up handles.
         Me.LinkedHandles.Clear()
         For index As Integer = 1 To numLinkedPlines
-            Me.LinkedHandles.Add(GetHandle(resultArray(numOfFixedFields + index).Value.ToString))
+            Me.LinkedHandles.Add(GetHandle(resultArray(fixedFields + index).Value.ToString))
         Next
 
         Return True

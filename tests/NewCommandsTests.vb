@@ -148,4 +148,15 @@ Public Class NewCommandsTests
         Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1B" & vbLf, output)
     End Sub
 
+    ''' <summary>
+    ''' A bar of the older layout reads as the first release wrote it: a new mark on it is linked
+    ''' after the mark it already had, and nothing fails on the way.
+    ''' </summary>
+    <Fact>
+    Public Sub ABarOfTheOlderLayoutIsMarkedKeepingItsLinkedMark()
+        Dim output = Session.Script(TwoMarkedBars.Concat({"OldLayout", "17", "Mark", "17", "700,0", "700,-300"}).ToArray())
+        Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1A 1C" & vbLf, output)
+        Assert.DoesNotContain("*Error*", output)
+    End Sub
+
 End Class
