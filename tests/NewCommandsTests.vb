@@ -76,11 +76,14 @@ Public Class NewCommandsTests
 
     <Fact>
     Public Sub ASpiralIsItsSideViewInArcsWithCloseExtraTurnsAndTheTopViewLoop()
-        Dim output = Session.Script("SpiReb", "10", "0,0", "1000,0", "150", "100")
-        ' Four arcs a half turn: the extra turn advances 10, the next turns 100.
+        Dim output = Session.Script("SpiReb", "10", "0,0", "0,0", "SpiReb", "10", "0,0", "1000,0", "150", "100")
+        ' An end point at the start ends the command there.
+        Assert.Contains("Specify end point: 0,0" & vbLf & "Command: SpiReb", output)
+        ' Four arcs a half turn: the extra turn advances 10, the turns between fill the 980 left
+        ' in whole half turns, the pitch refitted to 98, so the last extra turn ends at a crest.
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) bulge -0.971953 (1.25,106.066,0) bulge 0.955884 (2.5,0,0)", output)
-        Assert.Contains("(10,150,0) bulge -0.75517 (22.5,106.066,0) bulge 0.636547 (35,0,0)", output)
-        Assert.Contains("(1000,46.3525,0)" & vbLf & "    xdata AReb.Rebar: 10 ", output)
+        Assert.Contains("(10,150,0) bulge -0.759317 (22.25,106.066,0) bulge 0.642337 (34.5,0,0)", output)
+        Assert.Contains("(1000,150,0)" & vbLf & "    xdata AReb.Rebar: 10 ", output)
         Assert.Contains("xdata AReb.Spiral: ", output)
         Assert.Contains("AcDbCircle layer AutoRebar - Rebars center (1300,0,0) radius 150", output)
     End Sub
@@ -143,6 +146,17 @@ Public Class NewCommandsTests
         Assert.Contains("4 AutoRebar objects upgraded, 1 of them from an older layout.", output)
         Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1A" & vbLf, output)
         Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1B" & vbLf, output)
+    End Sub
+
+    ''' <summary>
+    ''' A bar of the older layout reads as the first release wrote it: a new mark on it is linked
+    ''' after the mark it already had, and nothing fails on the way.
+    ''' </summary>
+    <Fact>
+    Public Sub ABarOfTheOlderLayoutIsMarkedKeepingItsLinkedMark()
+        Dim output = Session.Script(TwoMarkedBars.Concat({"OldLayout", "17", "Mark", "17", "700,0", "700,-300"}).ToArray())
+        Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1A 1C" & vbLf, output)
+        Assert.DoesNotContain("*Error*", output)
     End Sub
 
 End Class
