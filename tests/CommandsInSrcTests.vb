@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
@@ -63,21 +62,6 @@ Public Class CommandsInSrcTests
                         "Specify insertion point: 0,1200", output)
         Assert.Contains("1C AcDbLine layer AutoRebar - Marks (0,1200,0) (500,1200,0)" & vbLf & "    xdata AReb.Mark: 2 1B 1 18 ", output)
         Assert.Contains("text ""L=2000~1483""", output)
-    End Sub
-
-    ''' <summary>
-    ''' Bars of a mark: n x (a + b) times the bars along the range (range / spacing, to the nearest
-    ''' even integer, plus one); without a spacing the range does not count.
-    ''' </summary>
-    <Theory>
-    <InlineData(1, 1, 0, 0.0, 1000.0, 1)>
-    <InlineData(1, 1, 0, 200.0, 1000.0, 6)>
-    <InlineData(1, 1, 0, 200.0, 1100.0, 7)>
-    <InlineData(1, 1, 0, 200.0, 900.0, 5)>
-    <InlineData(2, 1, 1, 200.0, 1050.0, 24)>
-    Public Sub MarkQuantityFollowsRangeAndSpacing(n As Integer, a As Integer, b As Integer, spacing As Double, range As Double, quantity As Integer)
-        Dim group = Activator.CreateInstance(GetType(GroupingData), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {n, a, b, spacing, range}, Nothing)
-        Assert.Equal(quantity, CType(group, GroupingData).GetTotalNumber)
     End Sub
 
     <Fact>

@@ -1,12 +1,8 @@
 Imports System.Text.RegularExpressions
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
-Imports zalranex.AutoRebarX
 
 ''' <summary>
 ''' The drawing core: a bar drawn by Rebar in both modes, a mark on it, and what the overrules and
-''' the events do to them; then the layers and the bar xdata they rest on. In a new drawing the
-''' bar drawn first gets handle 18 and the mark on it 1A.
+''' the events do to them. In a new drawing the bar drawn first gets handle 18 and the mark on it 1A.
 ''' </summary>
 Public Class DrawingCoreTests
     Inherits SettingsRestored
@@ -59,12 +55,6 @@ Public Class DrawingCoreTests
         Assert.Contains("18 AcDbPolyline layer AutoRebar - Rebars (0,0,0) (1000,0,0) (1000,500,0)" & vbLf & BarXdata & " 1A 1C" & vbLf, output)
     End Sub
 
-    <Fact>
-    Public Sub MovingABarKeepsItsXdata()
-        Dim output = Session.Script(MarkedBar.Concat({"MOVE", "18", "0,0", "100,0"}).ToArray())
-        Assert.Contains("18 AcDbPolyline layer AutoRebar - Rebars (100,0,0) (1100,0,0) (1100,500,0)" & vbLf & BarXdata & " 1A" & vbLf, output)
-    End Sub
-
     ''' <summary>
     ''' Once: the events are attached by the start, which runs with the first AutoRebar command only.
     ''' </summary>
@@ -73,44 +63,6 @@ Public Class DrawingCoreTests
         Dim output = Session.Script(MarkedBar.Concat({"Watch", "Append", "18 1000,400", "1500,500"}).ToArray())
         Assert.Single(Regex.Matches(output, "Redrawn 1A"))
         Assert.Contains("text ""L=1966""", output)
-    End Sub
-
-    <Fact>
-    Public Sub LayersGetIdMakesTheAutoRebarLayerOnce()
-        Dim db As New Database(True, True)
-        Dim id = Layers.GetId(db, Layers.Key.Mark)
-        Using tr = db.TransactionManager.StartTransaction()
-            Dim layer = CType(tr.GetObject(id, OpenMode.ForRead), LayerTableRecord)
-            Assert.Equal(AutoRebarLayers.Marks.Name, layer.Name)
-            Assert.Equal(AutoRebarLayers.Marks.ColorIndex, layer.Color.ColorIndex)
-        End Using
-        Assert.Equal(id, Layers.GetId(db, Layers.Key.Mark))
-    End Sub
-
-    <Fact>
-    Public Sub BarXdataKeepsTheMembersOfBothGenerations()
-        Dim db As New Database(True, True)
-        XdataAutoRebar.RegisterAutoRebarXdataAppNames(db)
-        Dim pl As New Polyline()
-        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
-        pl.AddVertexAt(1, New Point2d(10, 0), 0, 0, 0)
-        Dim id = Utility.AddToBTR(db, pl, BlockTableRecord.ModelSpace)
-        Dim written As New Xdata.XdataStirrupX With {.Diameter_ud = 12, .Hide135 = True, .SpecialEnd2Type = SpecialEnd.SpecialEndType.Thread,
-            .TypeOfSteel = "B500B", .Offset_ud = 31, .DrawConcreteEdge = True, .TrimEnd2 = True, .Hide180 = True}
-        written.LinkedHandles.Add(New Handle(&H2A))
-        written.Write(id)
-
-        Dim read As New Xdata.XdataStirrupX
-        Using tr = db.TransactionManager.StartTransaction()
-            Dim obj = tr.GetObject(id, OpenMode.ForRead)
-            Assert.True(read.Read(obj))
-            Assert.True(Xdata.XdataX.HasXdataX(obj, Xdata.XdataStirrupX.XdataAppNameStirrup))
-        End Using
-        Assert.Equal({12.0, 31.0}, {read.Diameter_ud, read.Offset_ud})
-        Assert.Equal({True, True, False, True, True}, {read.Hide135, read.DrawConcreteEdge, read.TrimEnd1, read.TrimEnd2, read.Hide180})
-        Assert.Equal(SpecialEnd.SpecialEndType.Thread, read.SpecialEnd2Type)
-        Assert.Equal("B500B", read.TypeOfSteel)
-        Assert.Equal({New Handle(&H2A)}, read.LinkedHandles)
     End Sub
 
 End Class

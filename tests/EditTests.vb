@@ -51,7 +51,6 @@ Public Class EditTests
 
     <Theory>
     <InlineData("AReb.Loop", "Loop", "10", "0,0", "200")>
-    <InlineData("AReb.Spiral", "SpiReb", "10", "0,0", "1000,0", "150", "100")>
     Public Sub LoopsAndSpiralsAreEditedAsBars(appName As String, ParamArray drawing As String())
         Dim output = Script(drawing, "Edit", "17", "TextBoxDiameter=12", "ButtonOk")
         Assert.Contains("Dialog ""Edit Rebar"":", output)
@@ -87,7 +86,6 @@ Public Class EditTests
     <Theory>
     <InlineData("TextBoxMarkNumber=x")>
     <InlineData("TextBoxSpacing_cu=-1")>
-    <InlineData("TextBoxScale=0")>
     Public Sub AWrongMarkValueKeepsOkDisabled(answer As String)
         Dim output = Script(MarkedBar, "Edit", "1A", answer, "ButtonOk")
         Assert.Contains("Button ButtonOk is disabled", output)

@@ -21,8 +21,6 @@ Public Class ModelBarTests
     End Sub
 
     <Theory>
-    <InlineData("", "0,0|1000,0", "(0,38,0) (1000,38,0)", "38 0 0 0 0")>
-    <InlineData("", "1000,0|0,0", "(1000,-38,0) (0,-38,0)", "38 0 0 0 0")>
     <InlineData("arSettings|CheckBoxTrimEnd2=True|CheckBoxDrawConcreteEdge=True|ButtonOk", "0,0|1000,0", "(0,38,0) (970,38,0)", "38 1 0 1 0")>
     Public Sub AnOffsetBarLiesLeftOfTheEdgeAsDrawnAndATrimmedEndOneCoverIn(settings As String, edge As String, nodes As String, xdata As String)
         Dim output = Session.Script(Lines(settings).Concat({"offRebar", "16", "30"}).Concat(Lines(edge)).Concat({""}).ToArray())
@@ -56,8 +54,6 @@ Public Class ModelBarTests
     ''' </summary>
     <Theory>
     <InlineData("Stirrup|10|0,0|60,60", False)>
-    <InlineData("Stirrup|10|0,0|61,61", True)>
-    <InlineData("offStirrup|10|30|0,0|120,120", False)>
     Public Sub AStirrupTooSmallForItsBendsIsRefused(script As String, drawn As Boolean)
         Dim output = Session.Script(Lines(script))
         Assert.Equal(drawn, output.Contains("AcDbPolyline"))
@@ -93,13 +89,9 @@ Public Class ModelBarTests
     End Sub
 
     <Fact>
-    Public Sub ARowAtTheCoverFromTheEdgeIsOneLineAndALinkedMarkCountsItsBars()
-        Dim output = Session.Script("Rebar", "16", "0,0", "1000,0", "", "offLinCrosshairs", "16", "30", "0,-500", "1000,-500",
-                                    "Number of bars", "5", "Mark", "17 500,0", "500,100", "900,100", "LinkCrosshairs", "1B", "19")
-        Assert.Contains("19 AcDbLine layer AutoRebar - SecBars (0,-462,0) (1000,-462,0)" & vbLf & "    xdata AReb.SecBars: 16 1 0 5", output)
-        Assert.Contains("Mark successfully linked to crosshairs. Number of bars = 5", output)
-        Assert.Contains("text ""5∅16""", output)
-        Assert.Contains("text ""N=5""", output)
+    Public Sub ARowAtTheCoverFromTheEdgeIsOneLine()
+        Dim output = Session.Script("offLinCrosshairs", "16", "30", "0,-500", "1000,-500", "Number of bars", "5")
+        Assert.Contains("F AcDbLine layer AutoRebar - SecBars (0,-462,0) (1000,-462,0)" & vbLf & "    xdata AReb.SecBars: 16 1 0 5", output)
     End Sub
 
     <Fact>

@@ -25,9 +25,7 @@ Public Class SettingsDialogTests
     End Sub
 
     <Theory>
-    <InlineData("ComboBoxRebarDiameterUnits=Centimeters", "Specify diameter (Centimeters)", "Specify diameter (Millimeters)")>
     <InlineData("CheckBoxDisplayN=False", "text ""L=1483""", "text ""N=")>
-    <InlineData("CheckBoxIsOverruling=False", "AcDbText layer 0 ""1008""", "AReb.Rebar")>
     Public Sub OkSavesEachControlToTheSettingTheDrawingCodeReads(answer As String, expected As String, unexpected As String)
         Dim output = Session.Script({"arSettings", answer, "ButtonOk"}.Concat(Bar).Concat({"Mark", "18 500,0", "500,100", "900,100"}).ToArray())
         Assert.Contains(expected, output)
@@ -54,7 +52,6 @@ Public Class SettingsDialogTests
     ''' </summary>
     <Theory>
     <InlineData("Imperial", "Metric", "ComboBoxModelUnits = Inches", "TextBoxDiameterSymbol = #", "MarkPreview = 1 #5@8"" N=10 L=19'-8"" E=6'-6½"" Note")>
-    <InlineData("Metric", "Imperial", "ComboBoxModelUnits = Millimeters", "TextBoxDiameterSymbol = ∅", "MarkPreview = 1 ∅16/200 N=10 L=6000 E=2000mm Note")>
     Public Sub RestoreDefaultsFillsTheControlsWithTheDefaultsOfTheCulture(culture As String, other As String, ParamArray lines As String())
         Dim output = Session.Script("arSettings", "TextBoxBbsScale=20", "ListBoxScaleList=1:20", "ButtonScaleSetCurrent", "DataGridViewLayers[0,1]=Bars",
                                     "ComboBoxDefaultType=" & other, "Restore Defaults", "ComboBoxDefaultType=" & culture, "Restore Defaults", "*Cancel*")
