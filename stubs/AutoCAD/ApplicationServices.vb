@@ -17,10 +17,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
 
     Public Class CommandEventArgs
         Inherits EventArgs
-        Friend Sub New(globalCommandName As String)
-            Me.GlobalCommandName = globalCommandName
-        End Sub
-        Public ReadOnly Property GlobalCommandName As String
     End Class
 
     Public NotInheritable Class Application
@@ -54,21 +50,11 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             SystemVariables.TryGetValue(name, value)
             Return value
         End Function
-
-        Public Shared Function GetSystemVariable(name As String) As Object
-            If Not SystemVariables.ContainsKey(name) Then Throw New Runtime.Exception(ErrorStatus.InvalidInput)
-            Return SystemVariables(name)
-        End Function
-
-        Public Shared Sub SetSystemVariable(name As String, value As Object)
-            SystemVariables(name) = value
-        End Sub
     End Class
 
     ''' <summary>The open documents: one drawing, made at first use.</summary>
     Public NotInheritable Class DocumentCollection
         Inherits DisposableWrapper
-        Implements IEnumerable
         Private mActive As Document
 
         Friend Sub New()
@@ -86,10 +72,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         End Property
 
         Public Event DocumentCreated As DocumentCollectionEventHandler
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New Document() {MdiActiveDocument}.GetEnumerator()
-        End Function
     End Class
 
     Public Class Document
@@ -124,9 +106,9 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Event CommandEnded As CommandEventHandler
 
         ''' <summary>Stand-in hook: raises CommandEnded after a command, then clears the pickfirst set and ends an open output line.</summary>
-        Public Sub RaiseCommandEnded(globalName As String)
+        Public Sub RaiseCommandEnded()
             Try
-                RaiseEvent CommandEnded(Me, New CommandEventArgs(globalName))
+                RaiseEvent CommandEnded(Me, New CommandEventArgs())
             Finally
                 Editor.SetImpliedSelection(New ObjectId() {})
                 EditorInput.Editor.EndLine()

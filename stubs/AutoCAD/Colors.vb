@@ -9,26 +9,18 @@ Namespace Autodesk.AutoCAD.Colors
     End Enum
 
     Public NotInheritable Class Color
-        Private ReadOnly mMethod As ColorMethod
         Private ReadOnly mIndex As Short
 
-        Private Sub New(method As ColorMethod, index As Short)
-            mMethod = method
+        Private Sub New(index As Short)
             mIndex = index
         End Sub
 
         ''' <summary>An ACI colour; index 0 is ByBlock and 256 ByLayer, as are the ByBlock and ByLayer methods.</summary>
         Public Shared Function FromColorIndex(colorMethod As ColorMethod, colorIndex As Short) As Color
-            If colorMethod = ColorMethod.ByLayer OrElse colorIndex = 256 Then Return New Color(ColorMethod.ByLayer, 256)
-            If colorMethod = ColorMethod.ByBlock OrElse colorIndex = 0 Then Return New Color(ColorMethod.ByBlock, 0)
-            Return New Color(ColorMethod.ByAci, colorIndex)
+            If colorMethod = ColorMethod.ByLayer OrElse colorIndex = 256 Then Return New Color(256)
+            If colorMethod = ColorMethod.ByBlock OrElse colorIndex = 0 Then Return New Color(0)
+            Return New Color(colorIndex)
         End Function
-
-        Public ReadOnly Property ColorMethod As ColorMethod
-            Get
-                Return mMethod
-            End Get
-        End Property
         Public ReadOnly Property ColorIndex As Short
             Get
                 Return mIndex

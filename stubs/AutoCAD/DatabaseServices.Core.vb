@@ -12,104 +12,46 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Enum OpenMode
         ForRead = 0
         ForWrite = 1
-        ForNotify = 2
     End Enum
 
     Public Enum DxfCode
         [Operator] = -4
         Start = 0
-        Text = 1
-        LayerName = 8
         ExtendedDataAsciiString = 1000
         ExtendedDataRegAppName = 1001
-        ExtendedDataControlString = 1002
-        ExtendedDataLayerName = 1003
-        ExtendedDataBinaryChunk = 1004
         ExtendedDataHandle = 1005
         ExtendedDataXCoordinate = 1010
         ExtendedDataReal = 1040
-        ExtendedDataDist = 1041
-        ExtendedDataScale = 1042
-        ExtendedDataInteger16 = 1070
         ExtendedDataInteger32 = 1071
     End Enum
 
     Public Enum UnitsValue
-        Undefined = 0
         Inches = 1
         Feet = 2
-        Miles = 3
         Millimeters = 4
         Centimeters = 5
         Meters = 6
-        Kilometers = 7
-        Microinches = 8
-        Mils = 9
-        Yards = 10
-        Angstroms = 11
-        Nanometers = 12
-        Microns = 13
-        Decimeters = 14
-        Dekameters = 15
-        Hectometers = 16
-        Gigameters = 17
-        Astronomical = 18
-        LightYears = 19
-        Parsecs = 20
     End Enum
 
     Public Enum AnnotativeStates
         [False] = 0
-        [True] = 1
-        NotApplicable = 2
     End Enum
 
     Public Enum DuplicateRecordCloning
-        NotApplicable = 0
         Ignore = 1
         Replace = 2
     End Enum
 
     Public Enum DwgVersion
-        AC1032 = 33
         Current = 33
     End Enum
 
     Public Enum FileOpenMode
-        OpenForReadAndReadShare = 1
-        OpenForReadAndWriteNoShare = 2
         OpenForReadAndAllShare = 3
-        OpenTryForReadShare = 4
     End Enum
 
     Public Enum LineWeight
         ByLineWeightDefault = -3
-        ByBlock = -2
-        ByLayer = -1
-        LineWeight000 = 0
-        LineWeight005 = 5
-        LineWeight009 = 9
-        LineWeight013 = 13
-        LineWeight015 = 15
-        LineWeight018 = 18
-        LineWeight020 = 20
-        LineWeight025 = 25
-        LineWeight030 = 30
-        LineWeight035 = 35
-        LineWeight040 = 40
-        LineWeight050 = 50
-        LineWeight053 = 53
-        LineWeight060 = 60
-        LineWeight070 = 70
-        LineWeight080 = 80
-        LineWeight090 = 90
-        LineWeight100 = 100
-        LineWeight106 = 106
-        LineWeight120 = 120
-        LineWeight140 = 140
-        LineWeight158 = 158
-        LineWeight200 = 200
-        LineWeight211 = 211
     End Enum
 
     <Flags>
@@ -119,10 +61,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ModeCenter = 4
         ModeNode = 8
         ModeQuad = 16
-        ModeIntersection = 32
         ModeIns = 64
-        ModePerpendicular = 128
-        ModeTangent = 256
         ModeNear = 512
     End Enum
 
@@ -258,13 +197,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Implements IEnumerable
         Private ReadOnly mValues As New List(Of TypedValue)
 
-        Public Sub New()
-        End Sub
         Public Sub New(ParamArray values As TypedValue())
             If values IsNot Nothing Then mValues.AddRange(values)
-        End Sub
-        Public Sub Add(value As TypedValue)
-            mValues.Add(value)
         End Sub
         Public Function AsArray() As TypedValue()
             Return mValues.ToArray()
@@ -315,9 +249,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function Contains(value As T) As Boolean
             Return mItems.Contains(value)
         End Function
-        Public Sub Remove(value As T)
-            mItems.Remove(value)
-        End Sub
         Public ReadOnly Property Count As Integer
             Get
                 Return mItems.Count
@@ -339,26 +270,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class ObjectIdCollection
         Inherits ItemCollection(Of ObjectId)
-        Public Sub New()
-        End Sub
-        Public Sub New(values As ObjectId())
-            mItems.AddRange(values)
-        End Sub
     End Class
 
     Public Structure IdPair
-        Public Sub New(key As ObjectId, value As ObjectId, isCloned As Boolean, isPrimary As Boolean, isOwnerXlated As Boolean)
+        Public Sub New(key As ObjectId, value As ObjectId)
             Me.Key = key
             Me.Value = value
-            Me.IsCloned = isCloned
-            Me.IsPrimary = isPrimary
-            Me.IsOwnerXlated = isOwnerXlated
         End Sub
         Public ReadOnly Property Key As ObjectId
         Public ReadOnly Property Value As ObjectId
-        Public ReadOnly Property IsCloned As Boolean
-        Public ReadOnly Property IsPrimary As Boolean
-        Public ReadOnly Property IsOwnerXlated As Boolean
     End Structure
 
     Public Class IdMapping
@@ -471,11 +391,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return Id
             End Get
         End Property
-        Public ReadOnly Property OwnerId As ObjectId
-            Get
-                Return If(mOwner Is Nothing, ObjectId.Null, mOwner.Id)
-            End Get
-        End Property
         Friend ReadOnly Property Owner As DBObject
             Get
                 Return mOwner
@@ -574,7 +489,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Protected Friend Overridable Function SubDeepClone(ownerObject As DBObject, idMap As IdMapping, isPrimary As Boolean) As DBObject
             Dim copy = DirectCast(Clone(), DBObject)
             ownerObject?.AddOwned(copy)
-            idMap?.Add(New IdPair(Id, copy.Id, True, isPrimary, ownerObject IsNot Nothing))
+            idMap?.Add(New IdPair(Id, copy.Id))
             Return copy
         End Function
 
@@ -657,11 +572,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Sub New(manager As TransactionManager)
             mManager = manager
         End Sub
-        Public ReadOnly Property TransactionManager As TransactionManager
-            Get
-                Return mManager
-            End Get
-        End Property
 
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
             Return GetObject(id, mode, False)
@@ -688,9 +598,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Sub Commit()
             mManager.EndTransaction(Me, True)
-        End Sub
-        Public Sub Abort()
-            mManager.EndTransaction(Me, False)
         End Sub
         Protected Overrides Sub Dispose(disposing As Boolean)
             If Not mEnded Then mManager.EndTransaction(Me, False)
@@ -737,11 +644,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public ReadOnly Property TopTransaction As Transaction
             Get
                 Return If(mStack.Count = 0, Nothing, mStack(mStack.Count - 1))
-            End Get
-        End Property
-        Public ReadOnly Property NumberOfActiveTransactions As Integer
-            Get
-                Return mStack.Count
             End Get
         End Property
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
@@ -911,8 +813,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         ''' <summary>There is no DWG reader here: always throws a Runtime.Exception.</summary>
         Public Sub ReadDwgFile(fileName As String, mode As FileOpenMode, allowCPConversion As Boolean, password As String)
-            If Not File.Exists(fileName) Then Throw New Runtime.Exception(ErrorStatus.FileNotFound, "eFileNotFound: " & fileName)
-            Throw New Runtime.Exception(ErrorStatus.NotImplementedYet, "The AutoCAD stand-in cannot read DWG files: " & fileName)
+            If Not File.Exists(fileName) Then Throw New Runtime.Exception("eFileNotFound: " & fileName)
+            Throw New Runtime.Exception("The AutoCAD stand-in cannot read DWG files: " & fileName)
         End Sub
 
         ''' <summary>Writes a plain text listing of the drawing (there is no DWG writer here).</summary>
@@ -973,7 +875,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 owner = table
                 Dim existing = table.Find(record.Name)
                 If existing IsNot Nothing Then
-                    map.Add(New IdPair(src.Id, existing.Id, False, isPrimary, True))
+                    map.Add(New IdPair(src.Id, existing.Id))
                     If cloning = DuplicateRecordCloning.Replace Then
                         If TypeOf existing Is BlockTableRecord Then
                             For Each entId As ObjectId In DirectCast(existing, BlockTableRecord)
@@ -991,7 +893,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim copy = DirectCast(src.Clone(), DBObject)
             TranslateReferences(copy, map, cloning)
             owner.AddOwned(copy)
-            map.Add(New IdPair(src.Id, copy.Id, True, isPrimary, True))
+            map.Add(New IdPair(src.Id, copy.Id))
             CloneContents(src, copy, map, cloning)
             Return copy
         End Function
@@ -1177,7 +1079,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Color As Color = Color.FromColorIndex(ColorMethod.ByAci, 7)
         Public Property IsFrozen As Boolean
         Public Property IsLocked As Boolean
-        Public Property IsOff As Boolean
         Public Property LinetypeObjectId As ObjectId
         Public Property LineWeight As LineWeight = LineWeight.ByLineWeightDefault
 
@@ -1191,7 +1092,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Color = o.Color
             IsFrozen = o.IsFrozen
             IsLocked = o.IsLocked
-            IsOff = o.IsOff
             LinetypeObjectId = o.LinetypeObjectId
             LineWeight = o.LineWeight
         End Sub

@@ -7,26 +7,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Enum TextHorizontalMode
         TextLeft = 0
-        TextCenter = 1
-        TextRight = 2
-        TextAlign = 3
         TextMid = 4
-        TextFit = 5
     End Enum
 
     Public Enum TextVerticalMode
         TextBase = 0
-        TextBottom = 1
         TextVerticalMid = 2
-        TextTop = 3
-    End Enum
-
-    Public Enum SegmentType
-        Line = 0
-        Arc = 1
-        Coincident = 2
-        Point = 3
-        Empty = 4
     End Enum
 
     Public MustInherit Class Entity
@@ -117,22 +103,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             output.WriteLine("                  Handle = " & Handle.ToString())
         End Sub
 
-        Public Sub GetObjectSnapPoints(snapMode As ObjectSnapModes, gsSelectionMark As IntPtr, pickPoint As Point3d, lastPoint As Point3d, viewTransform As Matrix3d, snapPoints As Point3dCollection, geometryIds As IntegerCollection)
-            Dim ov = Overrule.First(Of OsnapOverrule)(Me)
-            If ov IsNot Nothing Then
-                ov.GetObjectSnapPoints(Me, snapMode, gsSelectionMark, pickPoint, lastPoint, viewTransform, snapPoints, geometryIds)
-            Else
-                SubGetObjectSnapPoints(snapMode, pickPoint, lastPoint, snapPoints)
-            End If
-        End Sub
-        Public Sub GetObjectSnapPoints(snapMode As ObjectSnapModes, gsSelectionMark As IntPtr, pickPoint As Point3d, lastPoint As Point3d, viewTransform As Matrix3d, snapPoints As Point3dCollection, geometryIds As IntegerCollection, insertionMat As Matrix3d)
-            Dim ov = Overrule.First(Of OsnapOverrule)(Me)
-            If ov IsNot Nothing Then
-                ov.GetObjectSnapPoints(Me, snapMode, gsSelectionMark, pickPoint, lastPoint, viewTransform, snapPoints, geometryIds, insertionMat)
-            Else
-                SubGetObjectSnapPoints(snapMode, pickPoint, lastPoint, snapPoints)
-            End If
-        End Sub
         ''' <summary>The entity's own snap points for the modes asked.</summary>
         Protected Friend Overridable Sub SubGetObjectSnapPoints(snapMode As ObjectSnapModes, pickPoint As Point3d, lastPoint As Point3d, snapPoints As Point3dCollection)
         End Sub
@@ -197,8 +167,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Curve
         Private mStart, mEnd As Point3d
 
-        Public Sub New()
-        End Sub
         Public Sub New(pointer1 As Point3d, pointer2 As Point3d)
             mStart = pointer1
             mEnd = pointer2
@@ -320,21 +288,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function GetBulgeAt(index As Integer) As Double
             CheckIndex(index)
             Return mVertices(index).Bulge
-        End Function
-        Public Sub SetBulgeAt(index As Integer, bulge As Double)
-            CheckIndex(index)
-            Dim v = mVertices(index)
-            v.Bulge = bulge
-            mVertices(index) = v
-        End Sub
-        Public Function GetSegmentType(index As Integer) As SegmentType
-            If index < 0 OrElse index >= SegmentCount Then Return If(mVertices.Count = 1 AndAlso index = 0, SegmentType.Point, SegmentType.Empty)
-            If SegmentStart(index).IsEqualTo(SegmentEnd(index)) Then Return SegmentType.Coincident
-            Return If(mVertices(index).Bulge = 0, SegmentType.Line, SegmentType.Arc)
-        End Function
-        Public Function GetLineSegmentAt(index As Integer) As LineSegment3d
-            CheckSegment(index)
-            Return New LineSegment3d(GetPoint3dAt(index), GetPoint3dAt((index + 1) Mod mVertices.Count))
         End Function
         ''' <summary>The arc of a segment with a bulge (its start at vertex index); Runtime.Exception for a straight one.</summary>
         Public Function GetArcSegmentAt(index As Integer) As CircularArc3d
@@ -526,8 +479,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Curve
         Private mNormal As Vector3d = Vector3d.ZAxis
 
-        Public Sub New()
-        End Sub
         Public Sub New(center As Point3d, normal As Vector3d, radius As Double)
             Me.Center = center
             mNormal = normal.GetNormal()
@@ -593,8 +544,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class DBPoint
         Inherits Entity
 
-        Public Sub New()
-        End Sub
         Public Sub New(position As Point3d)
             Me.Position = position
         End Sub
@@ -706,16 +655,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If IsDefaultAlignment Then Return mPosition
             Dim dx = 0.0, dy = 0.0
             Select Case HorizontalMode
-                Case TextHorizontalMode.TextCenter, TextHorizontalMode.TextMid
+                Case TextHorizontalMode.TextMid
                     dx = Width / 2
-                Case TextHorizontalMode.TextRight
-                    dx = Width
             End Select
             Select Case VerticalMode
                 Case TextVerticalMode.TextVerticalMid
                     dy = Height / 2
-                Case TextVerticalMode.TextTop
-                    dy = Height
                 Case Else
                     If HorizontalMode = TextHorizontalMode.TextMid Then dy = Height / 2
             End Select
@@ -768,7 +713,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub New()
         End Sub
         Public Property Tag As String = ""
-        Public Property Prompt As String = ""
 
         ''' <summary>A definition shows its tag.</summary>
         Friend Overrides Function DrawnText() As String
@@ -986,8 +930,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class RotatedDimension
         Inherits Dimension
 
-        Public Sub New()
-        End Sub
         Public Sub New(rotation As Double, line1Point As Point3d, line2Point As Point3d, dimLinePoint As Point3d, dimText As String, dimStyle As ObjectId)
             Me.Rotation = rotation
             XLine1Point = line1Point

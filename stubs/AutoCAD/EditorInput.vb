@@ -313,9 +313,7 @@ Namespace Autodesk.AutoCAD.EditorInput
 
         ''' <summary>Answers queued by Document.SendStringToExecute; read first.</summary>
         Public Shared ReadOnly Sent As New Queue(Of String)
-        ''' <summary>Answers queued by tests; read after Sent.</summary>
-        Public Shared ReadOnly Answers As New Queue(Of String)
-        ''' <summary>Read after both queues (the host sets Console.In); Nothing by default.</summary>
+        ''' <summary>Read after Sent (the host sets Console.In); Nothing by default.</summary>
         Public Shared Property Input As TextReader
 
         ''' <summary>Where prompts and messages go; Console.Out unless set.</summary>
@@ -329,10 +327,9 @@ Namespace Autodesk.AutoCAD.EditorInput
             End Set
         End Property
 
-        ''' <summary>The next answer line (from Sent, then Answers, then Input), or Nothing at the end of input.</summary>
+        ''' <summary>The next answer line (from Sent, then Input), or Nothing at the end of input.</summary>
         Public Shared Function ReadAnswer() As String
             If Sent.Count > 0 Then Return Sent.Dequeue()
-            If Answers.Count > 0 Then Return Answers.Dequeue()
             If Input IsNot Nothing Then Return Input.ReadLine()
             Return Nothing
         End Function
@@ -540,8 +537,6 @@ Namespace Autodesk.AutoCAD.EditorInput
             End While
             Select Case op
                 Case "OR" : Return results.Any(Function(r) r)
-                Case "XOR" : Return results.Where(Function(r) r).Count() = 1
-                Case "NOT" : Return Not results.All(Function(r) r)
                 Case Else : Return results.All(Function(r) r)
             End Select
         End Function
@@ -550,7 +545,6 @@ Namespace Autodesk.AutoCAD.EditorInput
             Dim patterns = CStr(tv.Value).Split(","c).Select(Function(s) s.Trim().ToUpperInvariant())
             Select Case tv.TypeCode
                 Case 0 : Return patterns.Any(Function(s) RXObject.GetClass(ent.GetType()).DxfName.ToUpperInvariant() Like s)
-                Case 8 : Return patterns.Any(Function(s) ent.Layer.ToUpperInvariant() Like s)
                 Case 1001 : Return patterns.Any(Function(s) If(s = "*", ent.XData IsNot Nothing, ent.GetXDataForApplication(s) IsNot Nothing))
                 Case Else : Return True
             End Select

@@ -68,12 +68,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function Add(vector As Vector3d) As Vector3d
             Return Me + vector
         End Function
-        Public Function Subtract(vector As Vector3d) As Vector3d
-            Return Me - vector
-        End Function
-        Public Function Negate() As Vector3d
-            Return -Me
-        End Function
         Public Function MultiplyBy(value As Double) As Vector3d
             Return Me * value
         End Function
@@ -161,9 +155,6 @@ Namespace Autodesk.AutoCAD.Geometry
 
         Public Function Add(vector As Vector3d) As Point3d
             Return Me + vector
-        End Function
-        Public Function Subtract(vector As Vector3d) As Point3d
-            Return Me - vector
         End Function
         Public Function GetVectorTo(point As Point3d) As Vector3d
             Return point - Me
@@ -345,9 +336,6 @@ Namespace Autodesk.AutoCAD.Geometry
                 Return If(mData Is Nothing, 0, mData(row * 4 + column))
             End Get
         End Property
-        Public Function ElementAt(row As Integer, column As Integer) As Double
-            Return Item(row, column)
-        End Function
         Public Function ToArray() As Double()
             Return If(mData Is Nothing, New Double(15) {}, CType(mData.Clone(), Double()))
         End Function
@@ -442,11 +430,6 @@ Namespace Autodesk.AutoCAD.Geometry
     Public Class Point3dCollection
         Inherits Collection(Of Point3d)
         Implements IDisposable
-        Public Sub New()
-        End Sub
-        Public Sub New(points As Point3d())
-            MyBase.New(New List(Of Point3d)(points))
-        End Sub
         Public Shadows Function Add(value As Point3d) As Integer
             MyBase.Add(value)
             Return Count - 1
@@ -458,10 +441,6 @@ Namespace Autodesk.AutoCAD.Geometry
     Public Class IntegerCollection
         Inherits Collection(Of Integer)
         Implements IDisposable
-        Public Shadows Function Add(value As Integer) As Integer
-            MyBase.Add(value)
-            Return Count - 1
-        End Function
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
@@ -550,11 +529,6 @@ Namespace Autodesk.AutoCAD.Geometry
             mPoint = point
             mVector = vector
         End Sub
-        Public ReadOnly Property PointOnLine As Point3d
-            Get
-                Return mPoint
-            End Get
-        End Property
         ''' <summary>Unit direction.</summary>
         Public ReadOnly Property Direction As Vector3d
             Get
@@ -699,11 +673,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public ReadOnly Property Normal As Vector3d
             Get
                 Return mNormal
-            End Get
-        End Property
-        Public ReadOnly Property ReferenceVector As Vector3d
-            Get
-                Return mReference
             End Get
         End Property
         Public ReadOnly Property Radius As Double

@@ -48,8 +48,6 @@ Namespace Autodesk.AutoCAD.GraphicsInterface
 
     Public Enum ArcType
         ArcSimple = 0
-        ArcSector = 1
-        ArcChord = 2
     End Enum
 
     ''' <summary>Records one readable line per primitive in Drawn (numbers G6, invariant culture).</summary>
@@ -112,16 +110,8 @@ Namespace Autodesk.AutoCAD.GraphicsInterface
     Public Structure FontDescriptor
         Public Sub New(fontTypeface As String, bold As Boolean, italic As Boolean, characterSet As Integer, pitchAndFamily As Integer)
             Me.TypeFace = fontTypeface
-            Me.Bold = bold
-            Me.Italic = italic
-            Me.CharacterSet = characterSet
-            Me.PitchAndFamily = pitchAndFamily
         End Sub
         Public ReadOnly Property TypeFace As String
-        Public ReadOnly Property Bold As Boolean
-        Public ReadOnly Property Italic As Boolean
-        Public ReadOnly Property CharacterSet As Integer
-        Public ReadOnly Property PitchAndFamily As Integer
     End Structure
 
 End Namespace

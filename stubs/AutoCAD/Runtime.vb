@@ -4,56 +4,36 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Namespace Autodesk.AutoCAD.Runtime
 
     Public Enum ErrorStatus
-        OK = 0
-        NotImplementedYet = 1
         NotApplicable = 2
         InvalidInput = 3
         NullObjectId = 16
         KeyNotFound = 22
-        DuplicateKey = 23
         InvalidIndex = 24
         AlreadyInDb = 26
         InvalidExtents = 30
-        WrongDatabase = 35
-        FileNotFound = 76
         WasErased = 78
         DuplicateRecordName = 93
         NotInDatabase = 123
         NoActiveTransactions = 227
     End Enum
 
-    ''' <summary>AutoCAD's exception: carries an ErrorStatus; the message is "eStatus" unless given.</summary>
+    ''' <summary>AutoCAD's exception: the message is "eStatus" unless given.</summary>
     Public Class Exception
         Inherits System.Exception
-        Private ReadOnly mStatus As ErrorStatus
 
         Public Sub New(errorStatus As ErrorStatus)
             MyBase.New("e" & errorStatus.ToString())
-            mStatus = errorStatus
         End Sub
-        Public Sub New(errorStatus As ErrorStatus, message As String)
-            MyBase.New(message)
-            mStatus = errorStatus
-        End Sub
-        ''' <summary>A message such as "eInvalidInput"; the status is read from it when it names one.</summary>
+        ''' <summary>A message such as "eInvalidInput".</summary>
         Public Sub New(message As String)
             MyBase.New(message)
-            Dim status As ErrorStatus
-            If message IsNot Nothing AndAlso message.StartsWith("e") AndAlso [Enum].TryParse(message.Substring(1), status) Then mStatus = status Else mStatus = ErrorStatus.NotApplicable
         End Sub
-        Public ReadOnly Property ErrorStatus As ErrorStatus
-            Get
-                Return mStatus
-            End Get
-        End Property
     End Class
 
     <Flags>
     Public Enum CommandFlags
         Modal = 0
-        Transparent = 1
         UsePickSet = 2
-        Redraw = 4
         Session = &H200000
     End Enum
 
@@ -173,9 +153,6 @@ Namespace Autodesk.AutoCAD.Runtime
                 Return [Of](mType.BaseType)
             End Get
         End Property
-        Public Function IsDerivedFrom(other As RXClass) As Boolean
-            Return other IsNot Nothing AndAlso other.mType.IsAssignableFrom(mType)
-        End Function
         Public Overrides Function ToString() As String
             Return mName
         End Function
@@ -261,12 +238,9 @@ Namespace Autodesk.AutoCAD.Runtime
             Select Case unit
                 Case DatabaseServices.UnitsValue.Inches : Return 25.4
                 Case DatabaseServices.UnitsValue.Feet : Return 304.8
-                Case DatabaseServices.UnitsValue.Miles : Return 1609344
                 Case DatabaseServices.UnitsValue.Millimeters : Return 1
                 Case DatabaseServices.UnitsValue.Centimeters : Return 10
                 Case DatabaseServices.UnitsValue.Meters : Return 1000
-                Case DatabaseServices.UnitsValue.Kilometers : Return 1000000
-                Case DatabaseServices.UnitsValue.Yards : Return 914.4
                 Case Else : Return 1
             End Select
         End Function

@@ -62,7 +62,7 @@ Public Module Host
                 Say("Unknown command """ & line.ToUpperInvariant() & """.  Press F1 for help.")
                 Continue Do
             End If
-            Guard(Sub() doc.RaiseCommandEnded(cmd.Name))
+            Guard(Sub() doc.RaiseCommandEnded())
             If Builtins.Gripped IsNot Nothing Then doc.Editor.SetImpliedSelection(Builtins.Gripped)
             Builtins.Gripped = Nothing
             Dialogs.PrintNewModeless()
