@@ -1,5 +1,3 @@
-Option Strict On
-
 Imports SrcUnits = zalranex.AutoRebar.Units
 
 Namespace Global.zalranex.AutoRebarX

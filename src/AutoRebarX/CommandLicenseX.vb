@@ -1,5 +1,3 @@
-Option Strict On
-
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports zalranex.AutoRebar

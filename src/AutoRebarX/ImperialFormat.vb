@@ -1,5 +1,3 @@
-Option Strict On
-
 Namespace Global.zalranex.AutoRebarX
 
     ''' <summary>

@@ -1,5 +1,3 @@
-Option Strict On
-
 Imports System.IO
 Imports System.Net
 Imports Microsoft.Win32

@@ -1,5 +1,3 @@
-Option Strict On
-
 Imports SrcOptions = zalranex.AutoRebar.Options
 
 Namespace Global.zalranex.AutoRebarX

@@ -1,4 +1,3 @@
-Option Strict On
 
 Imports System.Globalization
 Imports SrcOptions = zalranex.AutoRebar.Options

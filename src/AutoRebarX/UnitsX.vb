@@ -1,5 +1,3 @@
-Option Strict On
-
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports SrcOptions = zalranex.AutoRebar.Options
 Imports SrcUnits = zalranex.AutoRebar.Units

@@ -1,5 +1,3 @@
-Option Strict On
-
 Imports SrcVersion = zalranex.AutoRebar.Version
 
 Namespace Global.zalranex.AutoRebarX
