@@ -1,4 +1,3 @@
-
 Imports System.Globalization
 Imports SrcOptions = zalranex.AutoRebar.Options
 

@@ -289,6 +289,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             CheckIndex(index)
             Return mVertices(index).Bulge
         End Function
+        Public Sub SetBulgeAt(index As Integer, bulge As Double)
+            CheckIndex(index)
+            Dim v = mVertices(index)
+            v.Bulge = bulge
+            mVertices(index) = v
+        End Sub
         ''' <summary>The arc of a segment with a bulge (its start at vertex index); Runtime.Exception for a straight one.</summary>
         Public Function GetArcSegmentAt(index As Integer) As CircularArc3d
             CheckSegment(index)
