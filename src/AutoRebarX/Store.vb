@@ -599,7 +599,7 @@ Namespace Global.zalranex.AutoRebarX
                         assignments.Add(Sub() _values(key) = value)
                     Else
                         Dim field = GetType(Global.zalranex.AutoRebar.AutoRebarLayers).GetNestedType(names(0)).GetField(names(1))
-                        Dim value = System.Convert.ChangeType(pair(1), field.FieldType, CultureInfo.InvariantCulture)
+                        Dim value = ToItemType(pair(1), field.FieldType)
                         assignments.Add(Sub() field.SetValue(Nothing, value))
                     End If
                 Next
