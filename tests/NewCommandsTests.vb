@@ -75,18 +75,42 @@ Public Class NewCommandsTests
     End Sub
 
     <Fact>
-    Public Sub ASpiralIsItsSideViewInArcsWithCloseExtraTurnsAndTheTopViewLoop()
-        Dim output = Session.Script("SpiReb", "10", "0,0", "0,0", "SpiReb", "10", "0,0", "1000,0", "150", "100")
+    Public Sub ASpiralIsItsSideViewInArcsThatNeverTurnBackNorPassItsEndsWithTheTopViewLoop()
+        Dim output = Session.Script("SpiReb", "10", "0,0", "0,0", "SpiReb", "10", "0,0", "1000,0", "150", "100", "SpiReb", "10", "2000,0", "2015,0", "100", "200")
         ' An end point at the start ends the command there.
         Assert.Contains("Specify end point: 0,0" & vbLf & "Command: SpiReb", output)
-        ' Four arcs a half turn: the extra turn advances 10, the turns between fill the 980 left
-        ' in whole half turns, the pitch refitted to 98, so the last extra turn ends at a crest.
-        Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) bulge -0.971953 (1.25,106.066,0) bulge 0.955884 (2.5,0,0)", output)
-        Assert.Contains("(10,150,0) bulge -0.759317 (22.25,106.066,0) bulge 0.642337 (34.5,0,0)", output)
+        ' The close extra turns, the turns between and a spiral shorter than its extra turns: walked
+        ' along its arcs, each bar runs on along the axis and stays between its picked ends.
+        Dim bars = Regex.Matches(output, "AcDbPolyline layer AutoRebar - Rebars (\(0,150,0\) .*\(1000,150,0\)|\(2000,100,0\) .*\(2015,100,0\))" & vbLf)
+        Assert.Equal(2, bars.Count)
+        For Each bar As Match In bars
+            Dim xs = WalkX(bar.Groups(1).Value)
+            Assert.InRange(xs.Min(), xs(0) - 1, xs(0))
+            Assert.InRange(xs.Max(), xs.Last(), xs.Last() + 1)
+            Assert.All(Enumerable.Range(1, xs.Count - 1), Sub(i) Assert.True(xs(i) > xs.Take(i).Max() - 1, "turns back at " & xs(i)))
+        Next
         Assert.Contains("(1000,150,0)" & vbLf & "    xdata AReb.Rebar: 10 ", output)
         Assert.Contains("xdata AReb.Spiral: ", output)
         Assert.Contains("AcDbCircle layer AutoRebar - Rebars center (1300,0,0) radius 150", output)
     End Sub
+
+    ''' <summary>
+    ''' The x of points along a printed polyline, each segment walked in twenty steps along its arc.
+    ''' </summary>
+    Private Shared Function WalkX(vertices As String) As List(Of Double)
+        Dim matches = Regex.Matches(vertices, "\(([-\d.E]+),([-\d.E]+),0\)(?: bulge ([-\d.E]+))?")
+        Dim xs As New List(Of Double) From {Val(matches(0).Groups(1).Value)}
+        For i = 1 To matches.Count - 1
+            Dim x = Val(matches(i - 1).Groups(1).Value), y = Val(matches(i - 1).Groups(2).Value)
+            Dim dx = Val(matches(i).Groups(1).Value) - x, dy = Val(matches(i).Groups(2).Value) - y
+            Dim sweep = 4 * Math.Atan(If(matches(i - 1).Groups(3).Success, Val(matches(i - 1).Groups(3).Value), 0))
+            For f = 0.05 To 1.001 Step 0.05
+                Dim chord = If(sweep = 0, f, Math.Sin(f * sweep / 2) / Math.Sin(sweep / 2)) * Math.Sqrt(dx * dx + dy * dy)
+                xs.Add(x + chord * Math.Cos(Math.Atan2(dy, dx) + (f - 1) * sweep / 2))
+            Next
+        Next
+        Return xs
+    End Function
 
     <Fact>
     Public Sub ASpiralOfSegmentationOneIsAZWhoseExtraTurnsKeepThePitch()
@@ -142,7 +166,8 @@ Public Class NewCommandsTests
 
     <Fact>
     Public Sub UpgradeGivesABarOfTheOlderLayoutTheNewFieldsAndCountsEveryObject()
-        Dim output = Session.Script(TwoMarkedBars.Concat({"OldLayout", "17", "Upgrade"}).ToArray())
+        ' The line after the marks is not AutoRebar's.
+        Dim output = Session.Script(TwoMarkedBars.Concat({"LINE", "0,-500", "1000,-500", "", "OldLayout", "17", "Upgrade"}).ToArray())
         Assert.Contains("4 AutoRebar objects upgraded, 1 of them from an older layout.", output)
         Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1A" & vbLf, output)
         Assert.Contains("xdata AReb.Rebar: 16 2 1 50 (1,0,0) 0 0 0 0 0 B450C 0 0 0 0 0 1B" & vbLf, output)

@@ -40,8 +40,8 @@ Namespace Global.zalranex.AutoRebarX.Commands
             Dim [end] As Point3d = resEnd.Value.ToGlobal(doc)
             ' Segmentation 1 joins the points with straight lines (the Z), whose bends leave no
             ' room for close turns: its extra turns advance by the pitch. A finer segmentation
-            ' joins them with arcs, each one leaving the last along its end: a half turn starts at
-            ' a crest, along the axis, and so ends at the next one, along the axis too.
+            ' joins them with arcs, each one leaving the last along its end: the spiral starts at a
+            ' crest, along the axis, and each two arcs reach the next point along the projection.
             Dim isZ As Boolean = CInt(Store.Get(Store.Item.Segmentation)) <= 1
             Dim points As List(Of Point3d) = GetSideView(start, [end], resRadius.Value, resPitch.Value, If(isZ, resPitch.Value, diameter_ud),
                 CInt(Store.Get(Store.Item.Segmentation)), CDbl(Store.Get(Store.Item.ExtraTurns1)), CDbl(Store.Get(Store.Item.ExtraTurns2)))
@@ -84,20 +84,24 @@ Namespace Global.zalranex.AutoRebarX.Commands
         ''' The side view's vertices from start to end: the spiral's axis runs along the line, the
         ''' turns swing radius_ud either side of it. The first extraTurns1 and the last extraTurns2
         ''' turns advance extraPitch_ud each, the turns between fill the rest of the length in whole
-        ''' half turns, the fewest whose refitted pitch is not over pitch_ud. Each half turn is
-        ''' segmentation pieces, whose ends lie on the projection of the 3D spiral.
+        ''' half turns, the fewest whose refitted pitch is not over pitch_ud; a spiral shorter than
+        ''' its extra turns closes them up to its length. Each half turn is segmentation pieces,
+        ''' whose ends lie on the projection of the 3D spiral; above segmentation 1, each piece is
+        ''' two arcs that meet at the point GetJunction puts between its ends.
         ''' </summary>
         Friend Shared Function GetSideView(start As Point3d, [end] As Point3d, radius_ud As Double, pitch_ud As Double, extraPitch_ud As Double,
                                            segmentation As Integer, extraTurns1 As Double, extraTurns2 As Double) As List(Of Point3d)
             Dim length_ud As Double = start.DistanceTo([end])
             Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
             Dim side As Vector3d = axis.GetPerpendicularVector()
+            extraPitch_ud = Math.Min(extraPitch_ud, length_ud / (extraTurns1 + extraTurns2))
             Dim rest_ud As Double = Math.Max(0, length_ud - (extraTurns1 + extraTurns2) * extraPitch_ud)
             Dim turns As Double = Math.Ceiling(2 * rest_ud / pitch_ud - 0.000001) / 2
             If turns > 0 Then pitch_ud = rest_ud / turns
             Dim total_rad As Double = 2 * Math.PI * (extraTurns1 + turns + extraTurns2)
             Dim count As Integer = CInt(Math.Ceiling(total_rad / (Math.PI / Math.Max(1, segmentation)) - 0.000001))
             Dim points As New List(Of Point3d)
+            Dim tangent As Vector3d
             For index As Integer = 0 To count
                 Dim angle_rad As Double = Math.Min(total_rad, index * Math.PI / Math.Max(1, segmentation))
                 Dim turn As Double = angle_rad / (2 * Math.PI)
@@ -105,9 +109,33 @@ Namespace Global.zalranex.AutoRebarX.Commands
                 Dim along_ud As Double = Math.Min(turn, extraTurns1) * extraPitch_ud +
                     Math.Min(Math.Max(turn - extraTurns1, 0), turns) * pitch_ud +
                     Math.Max(turn - extraTurns1 - turns, 0) * extraPitch_ud
-                points.Add(start + along_ud * axis + radius_ud * Math.Cos(angle_rad) * side)
+                Dim point As Point3d = start + along_ud * axis + radius_ud * Math.Cos(angle_rad) * side
+                ' The projection's direction there: along the axis at a crest, across it between.
+                Dim rate_ud As Double = If(turn < extraTurns1 OrElse turn > extraTurns1 + turns, extraPitch_ud, pitch_ud) / (2 * Math.PI)
+                Dim nextTangent As Vector3d = (rate_ud * axis - radius_ud * Math.Sin(angle_rad) * side).GetNormal()
+                If index > 0 AndAlso segmentation > 1 Then points.Add(GetJunction(points.Last(), tangent, point, nextTangent))
+                points.Add(point)
+                tangent = nextTangent
             Next
             Return points
+        End Function
+
+        ''' <summary>
+        ''' Where the two tangent arcs from start, leaving along startTangent, to end, reaching it
+        ''' along endTangent, meet. When the tangents lie either side of the chord the arcs bend
+        ''' the same way and meet running along the chord; else (an S) they meet on the chord's
+        ''' perpendicular bisector. Either way no arc runs further off the chord than the farther
+        ''' tangent, so the bar goes on along the axis as the projection does.
+        ''' </summary>
+        Private Shared Function GetJunction(start As Point3d, startTangent As Vector3d, [end] As Point3d, endTangent As Vector3d) As Point3d
+            Dim chord As Vector3d = start.GetVectorTo([end])
+            Dim alpha_rad As Double = Utility.SignedAngleFromVaToVb(chord, startTangent)
+            Dim beta_rad As Double = Utility.SignedAngleFromVaToVb(chord, endTangent)
+            If alpha_rad * beta_rad < 0 Then
+                Return start + chord.Length * Math.Sin(Math.Abs(beta_rad) / 2) / Math.Sin((Math.Abs(alpha_rad) + Math.Abs(beta_rad)) / 2) *
+                    chord.GetNormal().RotateBy(alpha_rad / 2, Vector3d.ZAxis)
+            End If
+            Return start + chord.Length / (2 * Math.Cos((alpha_rad - beta_rad) / 4)) * chord.GetNormal().RotateBy((alpha_rad - beta_rad) / 4, Vector3d.ZAxis)
         End Function
 
     End Class

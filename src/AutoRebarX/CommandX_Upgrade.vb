@@ -37,7 +37,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
             End Using
             Dim count, older As Integer
             For Each id In ids
-                Dim upgraded As Boolean
+                Dim upgraded As Boolean = False
                 Using tr As Transaction = db.TransactionManager.StartTransaction()
                     Dim obj As DBObject = tr.GetObject(id, OpenMode.ForRead)
                     If TypeOf obj Is Polyline AndAlso XdataRebar.ContainsRebarXData(CType(obj, Polyline)) Then
