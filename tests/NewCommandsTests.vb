@@ -113,10 +113,15 @@ Public Class NewCommandsTests
     End Function
 
     <Fact>
-    Public Sub ASpiralOfSegmentationOneIsAZWhoseExtraTurnsKeepThePitch()
-        Dim output = Session.Script("arSettings", "textBoxSegmentation=1", "checkBoxDrawLoop=False", "ButtonOk", "SpiReb", "10", "0,0", "200,0", "150", "100")
+    Public Sub ASpiralOfSegmentationOneIsAZWhoseExtraTurnsKeepThePitchAndWhoseLegsAllCrossTheAxis()
+        Dim output = Session.Script("arSettings", "textBoxSegmentation=1", "checkBoxDrawLoop=False", "ButtonOk", "SpiReb", "10", "0,0", "200,0", "150", "100",
+                                    "SpiReb", "8", "0,1000", "1000,1000", "150", "75")
         Assert.Contains("AcDbPolyline layer AutoRebar - Rebars (0,150,0) (50,-150,0) (100,150,0) (150,-150,0) (200,150,0)" & vbLf, output)
         Assert.DoesNotContain("AcDbCircle", output)
+        ' A pitch closer than the bends fit in: no node is skipped, each leg crosses the axis up to the end point.
+        Dim vertices = Regex.Matches(Regex.Match(output, "Rebars \(0,1150,0\) .*").Value, "\(([-\d.]+),([-\d.]+),0\)")
+        Assert.All(Enumerable.Range(1, vertices.Count - 1), Sub(i) Assert.Equal(2000, Val(vertices(i).Groups(2).Value) + Val(vertices(i - 1).Groups(2).Value), 3))
+        Assert.Equal(1000, Val(vertices(vertices.Count - 1).Groups(1).Value), 0)
     End Sub
 
     <Fact>

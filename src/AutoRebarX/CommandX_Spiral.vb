@@ -39,11 +39,17 @@ Namespace Global.zalranex.AutoRebarX.Commands
             Dim start As Point3d = resStart.Value.ToGlobal(doc)
             Dim [end] As Point3d = resEnd.Value.ToGlobal(doc)
             ' Segmentation 1 joins the points with straight lines (the Z), whose bends leave no
-            ' room for close turns: its extra turns advance by the pitch. A finer segmentation
+            ' room for close turns: its extra turns advance by the pitch, and no half turn is
+            ' closer than the bends at both ends of its leg fit in. A leg crossing width_ud and
+            ' advancing h loses bendingRadius_ud * width_ud / h to each bend: they fit once
+            ' h^4 + width_ud^2 h^2 > 4 (bendingRadius_ud width_ud)^2. A finer segmentation
             ' joins them with arcs, each one leaving the last along its end: the spiral starts at a
             ' crest, along the axis, and each two arcs reach the next point along the projection.
             Dim isZ As Boolean = CInt(Store.Get(Store.Item.Segmentation)) <= 1
-            Dim points As List(Of Point3d) = GetSideView(start, [end], resRadius.Value, resPitch.Value, If(isZ, resPitch.Value, diameter_ud),
+            Dim width_ud As Double = 2 * resRadius.Value
+            Dim bendingRadius_ud As Double = Options.Current.Rebar.BendingRadius_ud(diameter_ud)
+            Dim closestPitch_ud As Double = If(isZ, 2 * Math.Sqrt((Math.Sqrt(width_ud ^ 4 + 16 * (bendingRadius_ud * width_ud) ^ 2) - width_ud ^ 2) / 2) + 0.000001, 0)
+            Dim points As List(Of Point3d) = GetSideView(start, [end], resRadius.Value, resPitch.Value, If(isZ, resPitch.Value, diameter_ud), closestPitch_ud,
                 CInt(Store.Get(Store.Item.Segmentation)), CDbl(Store.Get(Store.Item.ExtraTurns1)), CDbl(Store.Get(Store.Item.ExtraTurns2)))
             Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
             Dim first As Section
@@ -85,18 +91,27 @@ Namespace Global.zalranex.AutoRebarX.Commands
         ''' turns swing radius_ud either side of it. The first extraTurns1 and the last extraTurns2
         ''' turns advance extraPitch_ud each, the turns between fill the rest of the length in whole
         ''' half turns, the fewest whose refitted pitch is not over pitch_ud; a spiral shorter than
-        ''' its extra turns closes them up to its length. Each half turn is segmentation pieces,
-        ''' whose ends lie on the projection of the 3D spiral; above segmentation 1, each piece is
-        ''' two arcs that meet at the point GetJunction puts between its ends.
+        ''' its extra turns closes them up to its length. No half turn advances less than half of
+        ''' closestPitch_ud (the Z's, 0 for arcs): where the extra turns or the rest would, the
+        ''' turns between fill the whole length, at least one half turn. Each half turn is
+        ''' segmentation pieces, whose ends lie on the projection of the 3D spiral; above
+        ''' segmentation 1, each piece is two arcs that meet at the point GetJunction puts between
+        ''' its ends.
         ''' </summary>
         Friend Shared Function GetSideView(start As Point3d, [end] As Point3d, radius_ud As Double, pitch_ud As Double, extraPitch_ud As Double,
-                                           segmentation As Integer, extraTurns1 As Double, extraTurns2 As Double) As List(Of Point3d)
+                                           closestPitch_ud As Double, segmentation As Integer, extraTurns1 As Double, extraTurns2 As Double) As List(Of Point3d)
             Dim length_ud As Double = start.DistanceTo([end])
             Dim axis As Vector3d = start.GetVectorTo([end]).GetNormal()
             Dim side As Vector3d = axis.GetPerpendicularVector()
             extraPitch_ud = Math.Min(extraPitch_ud, length_ud / (extraTurns1 + extraTurns2))
             Dim rest_ud As Double = Math.Max(0, length_ud - (extraTurns1 + extraTurns2) * extraPitch_ud)
+            If extraPitch_ud < closestPitch_ud OrElse rest_ud > 0 AndAlso 2 * rest_ud < closestPitch_ud Then
+                extraTurns1 = 0
+                extraTurns2 = 0
+                rest_ud = length_ud
+            End If
             Dim turns As Double = Math.Ceiling(2 * rest_ud / pitch_ud - 0.000001) / 2
+            If closestPitch_ud > 0 Then turns = Math.Min(turns, Math.Max(0.5, Math.Floor(2 * rest_ud / closestPitch_ud) / 2))
             If turns > 0 Then pitch_ud = rest_ud / turns
             Dim total_rad As Double = 2 * Math.PI * (extraTurns1 + turns + extraTurns2)
             Dim count As Integer = CInt(Math.Ceiling(total_rad / (Math.PI / Math.Max(1, segmentation)) - 0.000001))
