@@ -115,7 +115,8 @@ Public Class AutoRebarLayers
                     unfroze = True
                 End If
                 If ltr.IsLocked = True Then
-                    ltr.UpgradeOpen()
+                    ' A layer just thawed is already open for write.
+                    If Not unfroze Then ltr.UpgradeOpen()
                     ltr.IsLocked = False
                     unfroze = True
                 End If

@@ -362,6 +362,10 @@ Public Class BBS
         Next
 
         Dim bh As BH = GetMaxBH(dbobjects)
+        ' The symbols' objects are only measured, so each is released with the collection.
+        For Each markdbobject As DBObject In dbobjects
+            markdbobject.Dispose()
+        Next
         dbobjects.Dispose()
 
         Return bh

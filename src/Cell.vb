@@ -100,7 +100,7 @@ Public MustInherit Class Cell
             For Each obj As DBObject In DBObjects
                obj.Dispose()
             Next
-            BoxRectangle.Dispose()
+            BoxRectangle?.Dispose()
          End If
       End If
       Me.disposedValue = True

@@ -51,26 +51,27 @@ Public Class CommandBarList
                 If System.IO.File.Exists(path) Then System.IO.File.Delete(path)
                 Dim fs As New System.IO.FileStream(path, System.IO.FileMode.CreateNew)
 
-                Dim sw As New System.IO.StreamWriter(fs)
+                ' Leaving the Using, also on an error, closes the writer and the file with it.
+                Using sw As New System.IO.StreamWriter(fs)
 
-                Dim cultura As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture
-                Dim listSep As String = cultura.TextInfo.ListSeparator
+                    Dim cultura As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture
+                    Dim listSep As String = cultura.TextInfo.ListSeparator
 
-                ' Row 1 is the header and rows 2 to linecnt + 1 hold the bars, so 3 bar lines give
-                ' rows 1 to 4. Index 0 of the array is never written.
-                For m As Integer = 1 To linecnt + 1
+                    ' Row 1 is the header and rows 2 to linecnt + 1 hold the bars, so 3 bar lines give
+                    ' rows 1 to 4. Index 0 of the array is never written.
+                    For m As Integer = 1 To linecnt + 1
 
-                    ' Columns 1 to 6 are each followed by the separator. Column 7 ends the record
-                    ' with CRLF, so no line has a trailing separator.
-                    For i As Integer = 1 To 6
-                        sw.Write(mystring(m, i) & listSep)
+                        ' Columns 1 to 6 are each followed by the separator. Column 7 ends the record
+                        ' with CRLF, so no line has a trailing separator.
+                        For i As Integer = 1 To 6
+                            sw.Write(mystring(m, i) & listSep)
+                        Next
+
+                        sw.Write(mystring(m, 7) & vbCrLf)
+
                     Next
 
-                    sw.Write(mystring(m, 7) & vbCrLf)
-
-                Next
-
-                sw.Close()
+                End Using
 
                 fs.Close()
 
@@ -114,6 +115,9 @@ Public Class CommandBarList
             mystring(i, 4) = BBS.Quantity
 
             mystring(i, 7) = BBS.Notes
+            ' Notes holding the separator, as merged marks' notes joined with "; " may, are quoted,
+            ' their quotes doubled, so they stay one field.
+            If InStr(mystring(i, 7), separator) > 0 Then mystring(i, 7) = """" & mystring(i, 7).Replace("""", """""") & """"
 
             ' With ";" as the separator, decimal points become commas so locales with a decimal
             ' comma read the numbers. With any other separator, columns 2, 3, 5 and 6 stay Nothing

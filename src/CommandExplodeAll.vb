@@ -303,6 +303,8 @@ Public Class CommandExplodeAll
                     ' Explode block
 
                     Dim br As BlockReference = oid_br.GetObject(OpenMode.ForWrite)
+                    ' The pieces go where the reference is: its layout, or the block it is nested in.
+                    Dim ownerBtr As BlockTableRecord = br.OwnerId.GetObject(OpenMode.ForWrite)
                     Dim coll As New DBObjectCollection
                     ' Explode fills coll with new entities that are not in the database. Each must
                     ' be appended and added to the transaction, or it would not be kept.
@@ -312,10 +314,10 @@ Public Class CommandExplodeAll
 
                     For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In coll
 
-                        ' The exploded pieces all go on the Cartiglio layer in the current space,
+                        ' The exploded pieces all go on the Cartiglio layer in the reference's owner,
                         ' whatever their layers were inside the block.
                         ent.LayerId = Layers.GetId(db, Layers.Key.Cartiglio)
-                        curbtr.AppendEntity(ent)
+                        ownerBtr.AppendEntity(ent)
                         tr.AddNewlyCreatedDBObject(ent, True)
 
                     Next

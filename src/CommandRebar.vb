@@ -113,7 +113,7 @@ LProssimo:
                     Dim res_vertice2 As PromptPointResult = EditorAutoRebar.GetVertice2(puntoPartenza)
                     Select Case res_vertice2.Status
                         Case PromptStatus.None
-                            Exit Sub
+                            GoTo LFineRebar
                         Case PromptStatus.OK
                             Dim prn2 As NodeInput = New NodeInput(Utility.ToGlobal(res_vertice2.Value, doc))
                             '' in caso si ritorni indietro
@@ -150,12 +150,12 @@ LProssimo:
                     Dim res_calandratura2di3 As PromptPointResult = EditorAutoRebar.GetCalandratura2di3(puntoPartenza)
                     Select Case res_calandratura2di3.Status
                         Case PromptStatus.None
-                            Exit Sub
+                            GoTo LFineRebar
                         Case PromptStatus.OK
                             Dim res_calandratura3di3 As PromptPointResult = EditorAutoRebar.GetCalandratura3di3(res_calandratura2di3.Value)
                             Select Case res_calandratura3di3.Status
                                 Case PromptStatus.None
-                                    Exit Sub
+                                    GoTo LFineRebar
                                 Case PromptStatus.OK
 
                                     ' costruisco le mie impostazioni
@@ -406,8 +406,9 @@ LProssimoNodo2:
 
         End Select
 
-' Only the Enter and Esc exits of the later prompts pass through here. Every other Exit Sub
-' returns before this point.
+' The Enter and Esc exits of the later prompts pass through here, and Enter at the first ones,
+' which also ends a bar that Undo has taken back to its start. Every other Exit Sub returns
+' before this point.
 LFineRebar:
         If Not IsNothing(r) Then r.Dispose()
     End Sub

@@ -6,12 +6,13 @@ Imports Autodesk.AutoCAD.ApplicationServices
 
 ''' <summary>
 ''' Bar piece along a circular arc. Zero radius or zero angle stores no arc, and mArco3d stays
-''' Nothing.
+''' Nothing: the piece then has no length and runs along its start tangent.
 ''' </summary>
 Public Class CurvedSection
     Inherits Section
 
     Private mArco3d As CircularArc3d
+    Private mStartTangent As Vector3d
     Public Overrides ReadOnly Property PointInitial As Point3d
         Get
             Return mArco3d.StartPoint
@@ -25,7 +26,8 @@ Public Class CurvedSection
     Public Overrides ReadOnly Property TangenteInitial As Vector3d
         Get
             ' With no radius, or if the tangent lookup throws, the unit chord from start to end is
-            ' used instead.
+            ' used instead. With no arc, the start tangent.
+            If mArco3d Is Nothing Then Return mStartTangent.GetNormal
             If mArco3d.Radius > 0 Then
                 Try
                     Dim lTangente1 = CType(mArco3d.GetTangent(PointInitial), LinearEntity3d)
@@ -40,6 +42,7 @@ Public Class CurvedSection
     End Property
     Public Overrides ReadOnly Property TangenteFinal As Vector3d
         Get
+            If mArco3d Is Nothing Then Return mStartTangent.GetNormal
             If mArco3d.Radius > 0 Then
                 Try
                     Dim lTangente2 = CType(mArco3d.GetTangent(PointFinal), LinearEntity3d)
@@ -55,7 +58,7 @@ Public Class CurvedSection
 
     Public Overrides ReadOnly Property Lunghezza As Double
         Get
-            If mArco3d.Radius > 0 Then
+            If mArco3d IsNot Nothing AndAlso mArco3d.Radius > 0 Then
                 ' Radius 2 swept from 0 to π/2 gives a length of π ≈ 3.14.
                 Return mArco3d.GetLength(Arco3d.StartAngle, Arco3d.EndAngle, 0)
             Else
@@ -87,6 +90,7 @@ Public Class CurvedSection
     Public Sub New(startPoint As Point3d, startTangent As Vector3d, radius As Double, signedAngle As Double)
         If radius = 0 Or signedAngle = 0 Then
             mArco3d = Nothing
+            mStartTangent = startTangent
             Exit Sub
         End If
         Dim lNormal = startTangent.GetPerpendicularVector

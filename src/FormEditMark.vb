@@ -108,7 +108,7 @@ Partial Public Class FormEditMark
         Dim GroupingData As New GroupingData
         If xdata.IsVariable Then
             Using tempMark As New Mark(HostApplicationServices.WorkingDatabase, xdata.MarkNumber, GroupingData, xdata.RebarHandle1, xdata.RebarHandle2, xdata.Description, New Point3d(0, 0, 0), New Point3d(1, 0, 0), 1, False)
-                description += Units.Convert(tempMark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit).ToString
+                description += Math.Round(Units.Convert(tempMark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit), Options.Current.Digits.RebarDiameterDigits).ToString
                 description += " / S"
                 description += "  L = "
                 Dim startLength As String = Math.Round(Units.Convert(tempMark.StartLength_mm, UnitsValue.Millimeters, Options.Current.Units.RebarTotalLengthUnit), Options.Current.Digits.RebarTotalLengthDigits).ToString

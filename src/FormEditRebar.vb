@@ -19,7 +19,7 @@ Public Class FormEditRebar
 		AddHandler Me.Load, AddressOf FormEditRebar_Load
 		AddHandler Me.FormClosed, AddressOf FormEditRebar_Closed
 	End Sub
-	Private Sub FormEditRebar_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+	Private Sub FormEditRebar_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
 		_keeper.BarDiameterOrSize_Boxes.Add(Me.TextBoxDiameter)
 		_keeper.Real_Boxes.Add(Me.TextBox_Cover)
 		_keeper.PositiveInteger_Boxes.Add(Me.TextBoxScale)

@@ -84,6 +84,8 @@ Partial Public Class FormOptions
             CheckBoxTrimEnd2.Checked = Convert.ToBoolean(Store.GetDefault(Store.Item.TrimEnd2))
             ' Crosshairs, bend lines, bend angles, half bend angles, perpendicular bend lines
             ComboBoxCrossHairs.SelectedIndex = Options.Defaults.SecBars.CrossHairs
+            CheckBox_FillCrosshairs.Checked = CBool(Store.GetDefault(Store.Item.CrosshairsFill, _unitsSystem))
+            ComboBox_SpacingPattern.SelectedIndex = CInt(Store.GetDefault(Store.Item.SpacingPattern, _unitsSystem))
             ' Multipliers 1 and 2 and limit in millimeters from which to add a factor of increase of the design bends
             TextBoxDiameterMultiplier1.Text = Options.Defaults.Rebar.BendingDiameterMultiplier1.ToString()
             TextBoxDiameterMultiplier2.Text = Options.Defaults.Rebar.BendingDiameterMultiplier2.ToString()
@@ -116,6 +118,9 @@ Partial Public Class FormOptions
             TextBoxHookMinimumNetLengthDiameterMultiplier.Text = Options.Defaults.Rebar.HookMinimumNetLengthDiameterMultiplier.ToString()
             ' Hook minimum total length in millimeters
             TextBoxHookMinimumTotalLength_mm.Text = Options.Defaults.Rebar.HookMinimumTotalLength_mm.ToString()
+            ' Stirrups: lap length and termination
+            TextBoxLapLength.Text = Store.GetDefault(Store.Item.ExtensionLength, _unitsSystem).ToString()
+            ComboBoxTermination.SelectedIndex = CInt(Store.GetDefault(Store.Item.ExtensionBarEnd, _unitsSystem))
             ' Helicoid
             textBoxSegmentation.Text = Store.GetDefault(Store.Item.Helicoid_Segmentation, _unitsSystem).ToString()
             ' Extra turns and loop drawing have separate defaults for each unit system.

@@ -343,6 +343,7 @@ Partial Public Class FormOptions
 		Else
 			fontSyle = FontStyle.Regular
 		End If
+		If mFontBold Then fontSyle = fontSyle Or FontStyle.Bold
 
 		' The starting font uses the current typeface so the dialog opens on the last choice.
 		Dim dialogFont As New Drawing.Font(mFontTypeFace, fontSize, fontSyle)
@@ -359,6 +360,8 @@ Partial Public Class FormOptions
 			mfontItalic = dialog.Font.Italic
 
 		End If
+		dialogFont.Dispose()
+		dialog.Dispose()
 	End Sub
 
 	Private Sub ComboBoxlayoutUnits_SelectedIndexChanged(sender As Object, e As EventArgs)

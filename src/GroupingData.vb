@@ -59,6 +59,7 @@ Public Class GroupingData
                         Return 0
                     Else
                         Range_ud = dimension.Measurement
+                        dimension.Dispose()
                         mConnectionLost = False
                     End If
                 End If

@@ -33,6 +33,7 @@ Public Class ImperialDimension
         End Get
         Set(ByVal value As PrecisionEnum)
             mPrecision = value
+            SetMe(mDecimalValue, mDecimalUnits, mPrecision)
         End Set
     End Property
     Public ReadOnly Property FeetPart() As Integer

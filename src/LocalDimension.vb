@@ -77,9 +77,9 @@ Public Class LocalDimension
         Set(value As Vector3d)
             If value = Nothing Or value.Length = 0 Then
                 mDirection = Vector3d.XAxis
-                Exit Property
+            Else
+                mDirection = value
             End If
-            mDirection = value
             SetMe()
         End Set
     End Property ' Default is reference to XAxix
@@ -99,9 +99,9 @@ Public Class LocalDimension
     Public ReadOnly Property TypeOfSection As String
         Get
             If Section Is Nothing Then
-                Return Nothing.ToString
+                Return Nothing
             End If
-            Return GetType(Section).ToString
+            Return Section.GetType.ToString
         End Get
     End Property
 
@@ -335,6 +335,8 @@ Public Class LocalDimension
             End If
         End If
 
+        ' Built without a centerline, the object stays invalid.
+        If CenterLine Is Nothing Then Exit Sub
         Dim nSections As Integer = CenterLine.Count
 
         ' An index past the last section leaves the object invalid, and the earlier text and
@@ -803,6 +805,9 @@ Public Class LocalDimension
 
             Case ViewModality.AngleOnly
                 mText.TextString = strAngolo & "°"
+
+            Case ViewModality.RadiusOnly
+                mText.TextString = "R" & strRaggio
 
             Case ViewModality.AngleRadius
                 mText.TextString = "R" & strRaggio & " " & strAngolo & "°"

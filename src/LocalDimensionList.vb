@@ -44,6 +44,7 @@ Public Class LocalDimensionList
             Return mFactor
         End Get
         Set(value As Double)
+            mFactor = value
             For Each localDimenstion As LocalDimension In List
                 localDimenstion.Factor = value
             Next
@@ -55,6 +56,7 @@ Public Class LocalDimensionList
             Return mDigits
         End Get
         Set(value As Integer)
+            mDigits = value
             For Each localDimenstion As LocalDimension In List
                 localDimenstion.Digits = value
             Next
@@ -81,6 +83,7 @@ Public Class LocalDimensionList
         Set(value As ObjectId)
             ' An id that is not valid leaves the texts unchanged.
             If value.IsValid Then
+                mTextStyleId = value
                 For Each t As DBText In mDBObjectCollection
                     t.TextStyleId = value
                 Next
@@ -93,6 +96,7 @@ Public Class LocalDimensionList
             Return mUnitarOffset
         End Get
         Set(value As Double)
+            mUnitarOffset = value
             For Each localDimension As LocalDimension In List
                 localDimension.UnitarOffset = value
             Next
@@ -170,6 +174,9 @@ Public Class LocalDimensionList
 
         ' Updates the communicative modality of the sections forming the centerline
         ' and the list of local dimensions
+
+        ' A rebar without an overruled centerline has no dimensions, and the list stays as it is.
+        If mRebar.OverruledCenterLine Is Nothing Then Exit Sub
 
         ' Dispose of the electements of the list
         For Each ld As LocalDimension In List

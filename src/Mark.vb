@@ -537,9 +537,11 @@ Public Class Mark
 
         If IsConnectedToRebar Then
             If IsVariable = False Then
-                If Rebar.TryToGetRebarFromHandle(Database, mRebarHandle1) Is Nothing Then
-                    errorMsg = "**ERROR: Rebar " & mRebarHandle1.ToString() & " NOT FOUND**"
-                End If
+                Using foundRebar As Rebar = Rebar.TryToGetRebarFromHandle(Database, mRebarHandle1)
+                    If foundRebar Is Nothing Then
+                        errorMsg = "**ERROR: Rebar " & mRebarHandle1.ToString() & " NOT FOUND**"
+                    End If
+                End Using
             Else
                 Dim firstRebar As Rebar = Rebar.TryToGetRebarFromHandle(Database, RebarHandle1)
                 Dim secondRebar As Rebar = Rebar.TryToGetRebarFromHandle(Database, RebarHandle2)
@@ -553,6 +555,9 @@ Public Class Mark
                 Else
                     errorMsg = ""
                 End If
+                ' The rebars are fetched only to be checked.
+                firstRebar?.Dispose()
+                secondRebar?.Dispose()
             End If
         End If
 

@@ -89,8 +89,8 @@ Public Class Rebar
     Public ReadOnly Property Mass(modelUnits As Autodesk.AutoCAD.DatabaseServices.UnitsValue, massUnits As UnitsOfMass) As Double
         Get
             Dim massValue As Double
-            Dim conversion_factor_density_core = Units.Convert(1I, Options.Current.Units.ModelUnit, UnitsValue.Meters)
-            Dim conversion_factor_output As Double = Units.Convert(1I, UnitsOfMass.Kilograms, Options.Current.Units.UnitOfMass)
+            Dim conversion_factor_density_core = Units.Convert(1I, modelUnits, UnitsValue.Meters)
+            Dim conversion_factor_output As Double = Units.Convert(1I, UnitsOfMass.Kilograms, massUnits)
             ' Volume_ud is in model units cubed. Cubing the length factor gives cubic metres, 7850
             ' turns that into kilograms, and the last factor converts to the output mass unit.
             ' Example in millimetres: diameter 10 and length 1000 give 78 540 mm³ = 7.854e-5 m³,
@@ -798,8 +798,10 @@ Public Class Rebar
                     If TypeOf (myDBObject) Is Polyline Then
                         Dim myPolyline As Polyline = DirectCast(myDBObject, Polyline)
                         If XdataRebar.ContainsRebarXData(myPolyline) Then
+                            ' The bar is read while the transaction still holds the polyline open.
+                            Dim myRebar As Rebar = Rebar.GetRebar(myDatabase, myPolyline)
                             myTransaction.Commit()
-                            Return Rebar.GetRebar(myDatabase, myPolyline)
+                            Return myRebar
                         Else
                             myTransaction.Commit()
                             Return Nothing

@@ -16,9 +16,8 @@ Public Class SecBars : Implements IDisposable
     Private m_database As AcDb.Database
     Public ReadOnly Property Database As AcDb.Database
         Get
-            ' This returns the working database at the time of the call, not the db passed to
-            ' the constructor.
-            Return AcDb.HostApplicationServices.WorkingDatabase
+            ' The db passed to the constructor, where the bars and their layer are made and drawn.
+            Return Me.m_database
         End Get
     End Property
 
@@ -129,12 +128,12 @@ Public Class SecBars : Implements IDisposable
                 If Spacing_ud = 0 Then
                     Me.m_NumOfBars = 1 ' nel caso di spacing nulla devo avere 1 sola armatura sicuramente
                 Else
-                    ' Convert.ToInt32 rounds to nearest, ties to even, and the spacing is kept
-                    ' as given. Length 1000 at spacing 200 gives 6 bars ending on the end
-                    ' point. Length 1050 gives 5.25, rounded to 5, so 6 bars and the last one
-                    ' stops 50 short. Length 1100 gives 5.5, rounded to 6, so 7 bars and the
-                    ' last one sits 100 past the end point.
-                    Me.m_NumOfBars = Convert.ToInt32(myLength / Spacing_ud) + 1
+                    ' The spacings that fit are counted down, and the spacing is kept as given, so
+                    ' no bar lies past the end point. Length 1000 at spacing 200 gives 6 bars
+                    ' ending on the end point. Length 1050 or 1100 gives 5.25 or 5.5, so 5
+                    ' spacings, 6 bars, and the last one stops 50 or 100 short. The margin keeps a
+                    ' whole count whole.
+                    Me.m_NumOfBars = Convert.ToInt32(Math.Floor(myLength / Spacing_ud + 0.000001)) + 1
                 End If
             Case SpacingMode.FixedNumber
                 ' With 0 bars the loop below adds nothing and List stays empty. With 1 bar a

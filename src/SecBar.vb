@@ -177,10 +177,13 @@ Public Class SecBar
         Me.DBObjects.Add(c)
 
         ' The circle is always the first object; the lines follow only when a crosshair modality
-        ' is set.
+        ' is set, and are released otherwise.
         If Not Options.Current.SecBars.CrossHairs = Options.CrossHairsModality.none Then
             Me.DBObjects.Add(ln1)
             Me.DBObjects.Add(ln2)
+        Else
+            ln1.Dispose()
+            ln2.Dispose()
         End If
 
     End Sub

@@ -859,12 +859,11 @@ Public Class Utility
 
             LayerTableRecord.LineWeight = lineWeightIn
 
-            layerTable.Add(LayerTableRecord)
+            Dim layerId As ObjectId = layerTable.Add(LayerTableRecord)
             tr.AddNewlyCreatedDBObject(LayerTableRecord, True)
 
             tr.Commit()
-            ' The created layer's id is not returned. This exit also gives a null ObjectId.
-            Return Nothing
+            Return layerId
         End Using
     End Function
 
@@ -1441,9 +1440,10 @@ Public Class Utility
             Using tr As Transaction = db.TransactionManager.StartTransaction
                 Dim ent As Entity = CType(ObjId.GetObject(OpenMode.ForRead), Entity)
                 If TypeOf (ent) Is Dimension Then
-                    Dim dimension As Dimension = CType(ent, Dimension)
                     tr.Commit()
-                    Return dimension
+                    ' Opened on its own, so it stays open to be read once the transaction has ended;
+                    ' the caller closes it with Dispose.
+                    Return CType(ObjId.Open(OpenMode.ForRead), Dimension)
                 End If
                 tr.Commit()
                 Return Nothing
@@ -1695,6 +1695,7 @@ Public Class Utility
 
             myTransaction.Commit()
         End Using
+        Return True
     End Function
 
     ''' <summary>

@@ -28,9 +28,10 @@ Public Class myDrawableOverrule
 
     Public Overrides Function WorldDraw(drawable As Drawable, wd As WorldDraw) As Boolean
         Dim lineToDrawAsCircle As Line = drawable
-        Dim circleInsteadOfLine As New Circle(lineToDrawAsCircle.StartPoint + 0.5 * lineToDrawAsCircle.Delta,
+        Using circleInsteadOfLine As New Circle(lineToDrawAsCircle.StartPoint + 0.5 * lineToDrawAsCircle.Delta,
                                               lineToDrawAsCircle.Normal, 0.5 * lineToDrawAsCircle.Length)
-        Return MyBase.WorldDraw(circleInsteadOfLine, wd)
+            Return MyBase.WorldDraw(circleInsteadOfLine, wd)
+        End Using
     End Function
 End Class
 

@@ -17,6 +17,7 @@ Public Class myDoubleLineOverrule
         myTextStyle = New TextStyle
         ' ".00" gives two decimals without a leading zero, e.g. 12.5 → "12.50" and 0.25 → ".25".
         wd.Geometry.Text(myLine.StartPoint + 0.5 * myLine.Delta, myLine.Normal, myLine.Delta, Format(myLine.Length, ".00"), True, myTextStyle)
+        myTextStyle.Dispose()
 
         Return True
     End Function

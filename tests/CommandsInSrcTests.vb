@@ -139,6 +139,22 @@ Public Class CommandsInSrcTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Two copies of a mark with their own notes make one row, the notes joined with "; ": where
+    ''' ";" parts the fields, they are quoted to stay one.
+    ''' </summary>
+    <Fact>
+    Public Sub BarListQuotesMergedNotesThatHoldTheSeparator()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "barlist-" & Guid.NewGuid().ToString("N") & ".csv")
+        Try
+            Session.Script(MarkedBar.Concat({"Edit", "1A", "TextBoxDescription=top", "ButtonOk", "COPY", "1A", "0,0", "0,300",
+                                             "Edit", "1B", "TextBoxDescription=bottom", "ButtonOk", "Culture", "de-DE", "", "BarList", file}).ToArray())
+            Assert.EndsWith("1;16;1483;2;4,68;100%;""top; bottom""" & vbCrLf, IO.File.ReadAllText(file))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub EditScaleRedrawsTheObjectsAtTheNewScale()
         Dim output = Session.Script(MarkedBar.Concat({"EditScale", "18 1A", "100"}).ToArray())

@@ -104,7 +104,7 @@ Public Class ModelBarTests
     End Sub
 
     <Theory>
-    <InlineData("200", "(0,0,0)|(200,0,0)|(400,0,0)|(600,0,0)|(800,0,0)|(1000,0,0)")>
+    <InlineData("150", "(0,0,0)|(150,0,0)|(300,0,0)|(450,0,0)|(600,0,0)|(750,0,0)|(900,0,0)")>
     <InlineData("Number of bars|5", "(0,0,0)|(250,0,0)|(500,0,0)|(750,0,0)|(1000,0,0)")>
     Public Sub ARowTakesASpacingOrANumberOfBars(answers As String, centers As String)
         Dim output = Session.Script({"arSettings", "CheckBoxIsOverruling=False", "ButtonOk", "linCrosshairs", "16", "0,0", "1000,0"}.Concat(Lines(answers)).ToArray())
@@ -114,12 +114,14 @@ Public Class ModelBarTests
     End Sub
 
     ''' <summary>
-    ''' A half circle of radius 1000: by number the end bars sit on its ends; around the circle
+    ''' A half circle of radius 1000: by number the end bars sit on its ends, by spacing none passes
+    ''' its end (3142 / 1200 gives 2 spacings); around the circle
     ''' the bars share it evenly, by number or by spacing (6283 / 1571 rounds to 4); the off variant
     ''' moves them one offset (30 + 8) inside.
     ''' </summary>
     <Theory>
     <InlineData("arcCrosshairs|16", "Number of bars|5", "(1000,0,0)|(707.107,707.107,0)|(0,1000,0)|(-707.107,707.107,0)|(-1000,0,0)")>
+    <InlineData("arcCrosshairs|16", "1200", "(1000,0,0)|(362.358,932.039,0)|(-737.394,675.463,0)")>
     <InlineData("cirCrosshairs|16", "1571", "(1000,0,0)|(0,1000,0)|(-1000,0,0)|(0,-1000,0)")>
     <InlineData("offCirCrosshairs|16|30", "Number of bars|4", "(962,0,0)|(0,962,0)|(-962,0,0)|(0,-962,0)")>
     Public Sub BarsGoAlongAnArcOrAroundACircle(command As String, answers As String, points As String)

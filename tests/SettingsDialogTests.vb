@@ -61,6 +61,18 @@ Public Class SettingsDialogTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The font dialog opens on the saved font, bold too, so OK there with no change keeps it.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFontDialogKeepsABoldFont()
+        Dim settings = zalranex.AutoRebarX.Store.FullPathFileName()
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(settings))
+        IO.File.WriteAllText(settings, "Font_Bold=True")
+        Session.Script("arSettings", "ButtonFont", "OK", "ButtonOk")
+        Assert.Contains("Font_Bold=True", IO.File.ReadAllText(settings))
+    End Sub
+
     <Fact>
     Public Sub ALetterInANumericBoxKeepsOkDisabled()
         Dim output = Session.Script("arSettings", "TextBoxBbsScale=5O", "ButtonOk", "*Cancel*")

@@ -133,7 +133,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
         ''' <summary>
         ''' The bars' centres on the arc, or around the whole circle when isCircle, at offset_ud
         ''' inside it, from its start point on. By spacing, the bars keep the spacing along the arc,
-        ''' as SecBars does on a line: round(length / spacing) + 1 bars; around a circle round(length
+        ''' as SecBars does on a line: floor(length / spacing) + 1 bars; around a circle round(length
         ''' / spacing) bars share it evenly, since the last would meet the first. By number, the
         ''' first and last bars sit on the arc's ends, or the bars share the circle evenly. Nothing
         ''' when the offset reaches the centre.
@@ -151,7 +151,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
                     numberOfBars = Math.Max(1, Convert.ToInt32(length / spacing_ud))
                     stepAngle = sweep / numberOfBars
                 Else
-                    numberOfBars = Convert.ToInt32(length / spacing_ud) + 1
+                    numberOfBars = Convert.ToInt32(Math.Floor(length / spacing_ud + 0.000001)) + 1
                     stepAngle = spacing_ud / radius
                 End If
             Else

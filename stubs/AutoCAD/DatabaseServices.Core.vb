@@ -152,6 +152,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If top Is Nothing Then Throw New Runtime.Exception(ErrorStatus.NoActiveTransactions)
             Return top.GetObject(Me, mode, openErased)
         End Function
+        ''' <summary>Opens the object outside any transaction; the caller closes it with Dispose.</summary>
+        Public Function Open(mode As OpenMode) As DBObject
+            If mObject Is Nothing Then Throw New Runtime.Exception(ErrorStatus.NullObjectId)
+            If mObject.IsErased Then Throw New Runtime.Exception(ErrorStatus.WasErased)
+            Return mObject
+        End Function
         Public Overrides Function Equals(obj As Object) As Boolean
             Return TypeOf obj Is ObjectId AndAlso ReferenceEquals(DirectCast(obj, ObjectId).mObject, mObject)
         End Function
@@ -394,6 +400,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend ReadOnly Property Owner As DBObject
             Get
                 Return mOwner
+            End Get
+        End Property
+        Public ReadOnly Property OwnerId As ObjectId
+            Get
+                Return If(mOwner Is Nothing, ObjectId.Null, mOwner.Id)
             End Get
         End Property
         Public ReadOnly Property Handle As Handle
