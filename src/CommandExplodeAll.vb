@@ -278,8 +278,6 @@ Public Class CommandExplodeAll
                 Exit Sub
             End If
 
-            Dim curbtr As BlockTableRecord = blktbl(spaceName).GetObject(OpenMode.ForWrite)
-
             ' Get BTR
 
             If Not blktbl.Has("AutoRebar_BBS") Then

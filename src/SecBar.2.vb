@@ -128,12 +128,7 @@ Public Class SecBars : Implements IDisposable
                 If Spacing_ud = 0 Then
                     Me.m_NumOfBars = 1 ' nel caso di spacing nulla devo avere 1 sola armatura sicuramente
                 Else
-                    ' The spacings that fit are counted down, and the spacing is kept as given, so
-                    ' no bar lies past the end point. Length 1000 at spacing 200 gives 6 bars
-                    ' ending on the end point. Length 1050 or 1100 gives 5.25 or 5.5, so 5
-                    ' spacings, 6 bars, and the last one stops 50 or 100 short. The margin keeps a
-                    ' whole count whole.
-                    Me.m_NumOfBars = Convert.ToInt32(Math.Floor(myLength / Spacing_ud + 0.000001)) + 1
+                    Me.m_NumOfBars = NumberOfBarsBySpacing(myLength, Spacing_ud)
                 End If
             Case SpacingMode.FixedNumber
                 ' With 0 bars the loop below adds nothing and List stays empty. With 1 bar a
@@ -155,6 +150,16 @@ Public Class SecBars : Implements IDisposable
             Me.List.Add(SecBar)
         Next
     End Sub
+
+    ''' <summary>
+    ''' The spacings that fit are counted down, and the spacing is kept as given, so no bar lies
+    ''' past the end. Length 1000 at spacing 200 gives 6 bars ending on the end point. Length 1050
+    ''' or 1100 gives 5.25 or 5.5, so 5 spacings, 6 bars, and the last one stops 50 or 100 short.
+    ''' The margin keeps a whole count whole.
+    ''' </summary>
+    Friend Shared Function NumberOfBarsBySpacing(length As Double, spacing As Double) As Integer
+        Return Convert.ToInt32(Math.Floor(length / spacing + 0.000001)) + 1
+    End Function
 
     Private Sub SetMeDynamic()
         ' The line is only created in memory here. It reaches the drawing in DrawMe.

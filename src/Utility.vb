@@ -1437,17 +1437,12 @@ Public Class Utility
             ' Null is returned for an unknown handle, an erased object, or an entity that is not a
             ' Dimension.
             If (ObjId.IsErased) Then Return Nothing
-            Using tr As Transaction = db.TransactionManager.StartTransaction
-                Dim ent As Entity = CType(ObjId.GetObject(OpenMode.ForRead), Entity)
-                If TypeOf (ent) Is Dimension Then
-                    tr.Commit()
-                    ' Opened on its own, so it stays open to be read once the transaction has ended;
-                    ' the caller closes it with Dispose.
-                    Return CType(ObjId.Open(OpenMode.ForRead), Dimension)
-                End If
-                tr.Commit()
-                Return Nothing
-            End Using
+            ' Opened outside a transaction, so it stays open to be read; the caller closes it with
+            ' Dispose.
+            Dim ent As DBObject = ObjId.Open(OpenMode.ForRead)
+            If TypeOf (ent) Is Dimension Then Return CType(ent, Dimension)
+            ent.Dispose()
+            Return Nothing
         End If
         Return Nothing
     End Function

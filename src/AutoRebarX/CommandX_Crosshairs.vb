@@ -151,7 +151,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
                     numberOfBars = Math.Max(1, Convert.ToInt32(length / spacing_ud))
                     stepAngle = sweep / numberOfBars
                 Else
-                    numberOfBars = Convert.ToInt32(Math.Floor(length / spacing_ud + 0.000001)) + 1
+                    numberOfBars = SecBars.NumberOfBarsBySpacing(length, spacing_ud)
                     stepAngle = spacing_ud / radius
                 End If
             Else
