@@ -34,7 +34,7 @@ Namespace Global.zalranex.AutoRebarX
     End Class
 
     ''' <summary>
-    ''' Options.RebarLengthCalculationMode under the name FormOptions.2 compares it with.
+    ''' Options.RebarLengthCalculationMode under the name FormOptions.ReadStore compares it with.
     ''' </summary>
     Public Enum RebarLengthMode
         ActualLength = SrcOptions.RebarLengthCalculationMode.ActualLength

@@ -13,7 +13,7 @@ Namespace Global.zalranex.AutoRebarX
 
         ''' <summary>
         ''' The values are UnitsValue's. ToString gives the combo text ("Millimeters"...), and
-        ''' Parse takes it back. Millimiters is the spelling FormOptions.4 compares with; it is the
+        ''' Parse takes it back. Millimiters is the spelling FormOptions.WriteStore compares with; it is the
         ''' same value, declared after Millimeters so that ToString keeps giving "Millimeters".
         ''' </summary>
         Public Enum Length
