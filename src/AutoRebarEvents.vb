@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.ApplicationServices.Core.Application
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
-Imports Rtype = Autodesk.AutoCAD.Runtime.RXObject
+Imports Autodesk.AutoCAD.Runtime
 ''' <summary>
 ''' Watches each hooked document's database for changes and, when a command ends, refreshes
 ''' AutoRebar objects linked to the changed objects through their XData. Level 1 ids are objects
@@ -110,12 +110,12 @@ Public Class AutoRebarEvents
         ' ignored.
         Dim className As String = id.ObjectClass.Name
 
-        Dim plRebar As String = Rtype.GetClass(GetType(Polyline)).Name
-        Dim lin As String = Rtype.GetClass(GetType(Line)).Name
-        Dim p As String = Rtype.GetClass(GetType(DBPoint)).Name
-        Dim aligDim As String = Rtype.GetClass(GetType(AlignedDimension)).Name
-        Dim rotateddim As String = Rtype.GetClass(GetType(RotatedDimension)).Name
-        Dim arcdim As String = Rtype.GetClass(GetType(ArcDimension)).Name
+        Dim plRebar As String = RXObject.GetClass(GetType(Polyline)).Name
+        Dim lin As String = RXObject.GetClass(GetType(Line)).Name
+        Dim p As String = RXObject.GetClass(GetType(DBPoint)).Name
+        Dim aligDim As String = RXObject.GetClass(GetType(AlignedDimension)).Name
+        Dim rotateddim As String = RXObject.GetClass(GetType(RotatedDimension)).Name
+        Dim arcdim As String = RXObject.GetClass(GetType(ArcDimension)).Name
         If (className = plRebar Or
             className = lin Or
             className = p Or

@@ -6,7 +6,6 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.GraphicsInterface
 Imports Autodesk.AutoCAD.Runtime
-Imports zalranex.AutoRebarX.Callout
 Imports zalranex.AutoRebarX.Commands
 #End Region
 ''' <summary>

@@ -3,7 +3,6 @@ Option Strict On
 Imports System.Drawing.Text
 
 Imports zalranex.AutoRebarX
-Imports zalranex.AutoRebarX.Controls.InputControlsX
 
 Partial Public Class FormOptions
 	Inherits System.Windows.Forms.Form

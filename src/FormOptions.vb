@@ -1,7 +1,6 @@
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.DatabaseServices
-Imports zalranex.AutoRebarX.CAD
 Imports zalranex.AutoRebarX.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class FormOptions

@@ -1,4 +1,3 @@
-Imports arec.AutoCAD.EF
 Imports zalranex.AutoRebarX
 Imports Acad = Autodesk.AutoCAD.ApplicationServices.Application
 Imports AcCm = Autodesk.AutoCAD.Colors
