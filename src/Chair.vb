@@ -33,7 +33,7 @@ Public Class Chair
       xDirection = xDirection.GetNormal
       Dim yDirection As Vector3d = xDirection.GetPerpendicularVector
 
-      Dim r_ud As Double = RebarX.GetBendingRadius_ud(diameter_ud)
+      Dim r_ud As Double = Options.Current.Rebar.BendingRadius_ud(diameter_ud)
       Dim feetR_ud As Double = r_ud
       Dim bodyR_ud As Double = r_ud
 

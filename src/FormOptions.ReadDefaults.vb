@@ -143,11 +143,11 @@ Partial Public Class FormOptions
             TextBoxVariableSymbol.Text = Store.GetDefault(Store.Item.Marks_VariableSymbol, _unitsSystem).ToString()
             TextBoxRangeSymbol.Text = Store.GetDefault(Store.Item.Marks_RangeSymbol, _unitsSystem).ToString()
             TextBoxSeparator.Text = Store.GetDefault(Store.Item.Marks_Separator, _unitsSystem).ToString()
-            Dim _lengthCalculationMode = CType(Store.GetDefault(Store.Item.Marks_LengthCalculationMode, _unitsSystem), RebarX.LengthCalculationMode)
+            Dim _lengthCalculationMode = CType(Store.GetDefault(Store.Item.Marks_LengthCalculationMode, _unitsSystem), Options.RebarLengthCalculationMode)
             ' Both buttons are compared against the stored mode. If the mode is neither
             ' RebarLength nor SumOfDimensions, both stay unchecked.
-            RadioButtonActualRebarLength.Checked = (_lengthCalculationMode = RebarX.LengthCalculationMode.RebarLength)
-            RadioButtonSumOfRebarDimensions.Checked = (_lengthCalculationMode = RebarX.LengthCalculationMode.SumOfDimensions)
+            RadioButtonActualRebarLength.Checked = (_lengthCalculationMode = Options.RebarLengthCalculationMode.ActualLength)
+            RadioButtonSumOfRebarDimensions.Checked = (_lengthCalculationMode = Options.RebarLengthCalculationMode.SumOfDimensions)
 
             ' The mark tag and the starting mark are shown as text, whatever type they are stored
             ' as.

@@ -216,11 +216,11 @@ Partial Public Class FormOptions
         TextBoxRangeSymbol.Text = Store.Get(Store.Item.SymbolRange).ToString
         TextBoxSeparator.Text = Store.Get(Store.Item.Separator).ToString
 
-        Dim tempLengthCalculationMode = CType(Store.Get(Store.Item.RebarLengthCalculationMode), RebarX.LengthCalculationMode)
-        RadioButtonActualRebarLength.Checked = tempLengthCalculationMode = RebarX.LengthCalculationMode.ActualRebarLength
-        RadioButtonSumOfRebarDimensions.Checked = tempLengthCalculationMode = RebarX.LengthCalculationMode.SumOfTheLocalDimensionsX
+        Dim tempLengthCalculationMode = CType(Store.Get(Store.Item.RebarLengthCalculationMode), Options.RebarLengthCalculationMode)
+        RadioButtonActualRebarLength.Checked = tempLengthCalculationMode = Options.RebarLengthCalculationMode.ActualLength
+        RadioButtonSumOfRebarDimensions.Checked = tempLengthCalculationMode = Options.RebarLengthCalculationMode.SumOfDimensions
 
-        If Options.Current.Mark.RebarLengthModality = RebarLengthMode.RebarLength Then
+        If Options.Current.Mark.RebarLengthModality = Options.RebarLengthCalculationMode.ActualLength Then
             RadioButtonActualRebarLength.Checked = True
         Else
             RadioButtonSumOfRebarDimensions.Checked = True

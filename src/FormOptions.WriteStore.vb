@@ -131,9 +131,9 @@ Partial Public Class FormOptions
 		' Only these two modes can be saved. Anything other than the actual-length radio saves
 		' Projected.
 		If RadioButtonActualRebarLength.Checked Then
-			Store.Set(Store.Item.LengthCalculationMode, RebarX.LengthCalculationMode.Actual)
+			Store.Set(Store.Item.LengthCalculationMode, Options.RebarLengthCalculationMode.ActualLength)
 		Else
-			Store.Set(Store.Item.LengthCalculationMode, RebarX.LengthCalculationMode.Projected)
+			Store.Set(Store.Item.LengthCalculationMode, Options.RebarLengthCalculationMode.SumOfDimensions)
 		End If
 
 		Store.Set(Store.Item.MarkTag, TextBoxMarkTag.Text)
@@ -303,7 +303,7 @@ Partial Public Class FormOptions
 		Next
 
 		Dim unitCulture As UnitsX.Culture
-		If layoutUnit = UnitsX.Length.Millimiters Then
+		If layoutUnit = UnitsX.Length.Millimeters Then
 			unitCulture = UnitsX.Culture.Metric
 		Else
 			unitCulture = UnitsX.Culture.Imperial
@@ -381,7 +381,7 @@ Partial Public Class FormOptions
 
 		Dim unitCulture As UnitsX.Culture
 
-		If layoutUnit = UnitsX.Length.Millimiters Then
+		If layoutUnit = UnitsX.Length.Millimeters Then
 			unitCulture = UnitsX.Culture.Metric
 		Else
 			unitCulture = UnitsX.Culture.Imperial

@@ -13,14 +13,12 @@ Namespace Global.zalranex.AutoRebarX
 
         ''' <summary>
         ''' The values are UnitsValue's. ToString gives the combo text ("Millimeters"...), and
-        ''' Parse takes it back. Millimiters is the spelling FormOptions.WriteStore compares with; it is the
-        ''' same value, declared after Millimeters so that ToString keeps giving "Millimeters".
+        ''' Parse takes it back.
         ''' </summary>
         Public Enum Length
             Inches = UnitsValue.Inches
             Feet = UnitsValue.Feet
             Millimeters = UnitsValue.Millimeters
-            Millimiters = UnitsValue.Millimeters
             Centimeters = UnitsValue.Centimeters
             Meters = UnitsValue.Meters
         End Enum
