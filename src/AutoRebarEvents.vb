@@ -110,15 +110,15 @@ Public Class AutoRebarEvents
         ' ignored.
         Dim className As String = id.ObjectClass.Name
 
-        Dim plRebar As String = RXObject.GetClass(GetType(Polyline)).Name
+        Dim pline As String = RXObject.GetClass(GetType(Polyline)).Name
         Dim lin As String = RXObject.GetClass(GetType(Line)).Name
-        Dim p As String = RXObject.GetClass(GetType(DBPoint)).Name
+        Dim pnt As String = RXObject.GetClass(GetType(DBPoint)).Name
         Dim aligDim As String = RXObject.GetClass(GetType(AlignedDimension)).Name
         Dim rotateddim As String = RXObject.GetClass(GetType(RotatedDimension)).Name
         Dim arcdim As String = RXObject.GetClass(GetType(ArcDimension)).Name
-        If (className = plRebar Or
+        If (className = pline Or
             className = lin Or
-            className = p Or
+            className = pnt Or
             className = aligDim Or
             className = rotateddim Or
             className = arcdim) _
@@ -154,11 +154,11 @@ Public Class AutoRebarEvents
                     If XdataRebar.ContainsRebarXData(pl) Then _
                     Call UpdateObjectsLinkedToRebar(db, pl)
                 ElseIf TypeOf dbObj Is Line Then
-                    Dim intlin As Line = DirectCast(dbObj, Line)
-                    If XdataMark.ContainsMarkXData(intlin) Then
-                        Call UpdateObjectsLinkedToMark(db, intlin)
+                    Dim ln As Line = DirectCast(dbObj, Line)
+                    If XdataMark.ContainsMarkXData(ln) Then
+                        Call UpdateObjectsLinkedToMark(db, ln)
 
-                    ElseIf XdataCall.ContainsCalloutData(intlin) Then
+                    ElseIf XdataCall.ContainsCalloutData(ln) Then
                         'REMARK had no update procedures for Call
                     End If
                 ElseIf TypeOf dbObj Is Dimension Then
@@ -177,10 +177,10 @@ Public Class AutoRebarEvents
     Private Sub UpdateObjectsLinkedToRebar(db As Database, pl As Polyline)
         '         This will update mark linked to rebar
 
-        Dim xdatawrg As New XdataRebar
-        xdatawrg.Read(pl)
+        Dim xRebar As New XdataRebar
+        xRebar.Read(pl)
         Dim h As Handle
-        For Each h In xdatawrg.LinkedHandles
+        For Each h In xRebar.LinkedHandles
             Utility.TryRegen(db, h)
             'fire the level 2 event so the linked object is updated as well
             Dim id As ObjectId

@@ -108,21 +108,21 @@ Public Class AutoRebarLayers
             For i As Integer = 1 To lista.Count
                 ids(i - 1) = tLayer(lista(i - 1))
                 Dim ltr As LayerTableRecord = DirectCast(ids(i - 1).GetObject(OpenMode.ForRead), LayerTableRecord)
-                Dim unfroze As Boolean = False
+                Dim changed As Boolean = False
                 If ltr.IsFrozen = True Then
                     ltr.UpgradeOpen()
                     ltr.IsFrozen = False
-                    unfroze = True
+                    changed = True
                 End If
                 If ltr.IsLocked = True Then
                     ' A layer just thawed is already open for write.
-                    If Not unfroze Then ltr.UpgradeOpen()
+                    If Not changed Then ltr.UpgradeOpen()
                     ltr.IsLocked = False
-                    unfroze = True
+                    changed = True
                 End If
                 ' Regen runs once for each layer that changed, and it uses the active
                 ' document's editor, not one tied to databaseIn.
-                If unfroze = True Then Application.DocumentManager.MdiActiveDocument.Editor.Regen()
+                If changed = True Then Application.DocumentManager.MdiActiveDocument.Editor.Regen()
             Next
             ' Without Commit, disposing the transaction rolls back both the new layers and the
             ' thaw and unlock changes.

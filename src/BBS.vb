@@ -35,7 +35,7 @@ Public Class BBS
         End Get
     End Property
 
-    Public ReadOnly Property TotalMass_cu As Double
+    Public ReadOnly Property TotalMass_kg As Double
         Get
             Return mTotalMass_kg
         End Get
@@ -78,14 +78,14 @@ Public Class BBS
 
         'Extracting the maximum BH values for the different columns
 
-        Dim BHmark As BH = getMaxBH2(Titles.Mark)
-        Dim BHdiameter As BH = getMaxBH2(Titles.Diameter)
-        Dim BHshape As BH = getMaxBH2(Titles.Shape)
-        Dim BHlength As BH = getMaxBH2(Titles.Length)
-        Dim BHquantity As BH = getMaxBH2(Titles.Quantity)
-        Dim BHmass As BH = getMaxBH2(Titles.Mass)
-        Dim BHper As BH = getMaxBH2(Titles.Percentage)
-        Dim BHnotes As BH = getMaxBH2(Titles.Notes)
+        Dim BHmark As BH = GetMaxBHforTitle(Titles.Mark)
+        Dim BHdiameter As BH = GetMaxBHforTitle(Titles.Diameter)
+        Dim BHshape As BH = GetMaxBHforTitle(Titles.Shape)
+        Dim BHlength As BH = GetMaxBHforTitle(Titles.Length)
+        Dim BHquantity As BH = GetMaxBHforTitle(Titles.Quantity)
+        Dim BHmass As BH = GetMaxBHforTitle(Titles.Mass)
+        Dim BHper As BH = GetMaxBHforTitle(Titles.Percentage)
+        Dim BHnotes As BH = GetMaxBHforTitle(Titles.Notes)
 
 
         ' The mark column is measured from the same MarkSymbol objects MarkCell draws, at the same
@@ -407,33 +407,33 @@ Public Class BBS
                 For Each stringLineData As StringLineData In strLineDatas
                     names.Add(stringLineData.Diameter_cu)
                 Next
-                result = getMaxBH1(names)
+                result = GetMaxBHforEntries(names)
             Case Column.length
                 For Each stringLineData As StringLineData In strLineDatas
                     names.Add(stringLineData.Length_cu)
                 Next
-                result = getMaxBH1(names)
+                result = GetMaxBHforEntries(names)
             Case Column.quantity
                 For Each stringLineData As StringLineData In strLineDatas
                     names.Add(stringLineData.Quantity)
                 Next
-                result = getMaxBH1(names)
+                result = GetMaxBHforEntries(names)
             Case Column.mass
                 For Each stringLineData As StringLineData In strLineDatas
                     names.Add(stringLineData.Mass_cu)
                 Next
-                result = getMaxBH1(names)
+                result = GetMaxBHforEntries(names)
             Case Column.percentage
                 For Each stringLineData As StringLineData In strLineDatas
                     names.Add(stringLineData.Percent)
                 Next
-                result = getMaxBH1(names)
+                result = GetMaxBHforEntries(names)
             ' Any column not listed above, including notes, is measured from the notes text.
             Case Else
                 For Each stringLineData As StringLineData In strLineDatas
                     names.Add(stringLineData.Notes)
                 Next
-                result = getMaxBH1(names)
+                result = GetMaxBHforEntries(names)
         End Select
 
         Return result
@@ -508,7 +508,7 @@ Public Class BBS
     ''' Every string is placed in the same 2 × 2 box at angle 0, so the combined extents cover the
     ''' widest and the tallest string.
     ''' </summary>
-    Private Function getMaxBH1(ByVal strings As List(Of String)) As BH
+    Private Function GetMaxBHforEntries(ByVal strings As List(Of String)) As BH
         Dim dbobjects As DBObjectCollection = New DBObjectCollection()
         Dim bb As BoundingBox
         Dim height As Double = 1
@@ -541,7 +541,7 @@ Public Class BBS
     ''' All the strings go into one cell, so the height covers the stacked lines of a multi-line
     ''' title.
     ''' </summary>
-    Public Function getMaxBH2(ByVal strings As List(Of String)) As BH
+    Public Function GetMaxBHforTitle(ByVal strings As List(Of String)) As BH
 
         Dim bb As BoundingBox
         Dim height As Double = 1
@@ -550,7 +550,7 @@ Public Class BBS
 
 
         Using cell As TextCell = New TextCell(Me.Database, bb, strings)
-            getMaxBH2 = Me.GetMaxBH(cell.DBObjects)
+            GetMaxBHforTitle = Me.GetMaxBH(cell.DBObjects)
         End Using
 
 

@@ -8,11 +8,11 @@ Public Class CallDrawableOverrule
 	Inherits DrawableOverrule
 
 	Public Overrides Function WorldDraw(ByVal drawable As Drawable, ByVal wd As WorldDraw) As Boolean
-		Dim from As Database = HostApplicationServices.WorkingDatabase
-		Dim cMark As Line = CType(drawable, Line)
+		Dim db As Database = HostApplicationServices.WorkingDatabase
+		Dim callLine As Line = CType(drawable, Line)
 
 		' When no call can be built from this line, the line is drawn as a plain line instead.
-		Using [call] As MarkCall = MarkCall.GetCall(from, cMark)
+		Using [call] As MarkCall = MarkCall.GetCall(db, callLine)
 			If [call] Is Nothing Then
 				Return MyBase.WorldDraw(drawable, wd)
 			End If

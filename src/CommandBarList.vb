@@ -30,10 +30,10 @@ Public Class CommandBarList
         Dim bbsInputs = cmdBBS.GetBBSInputs(doc)
         ' A cancelled or empty selection ends the command before the file is asked for.
         If cmdBBS.SelectionCancelled Then Return
-        Dim bbsIngenious = New BBS(HostApplicationServices.WorkingDatabase, bbsInputs, New Geometry.Point3d(0, 0, 0), 0)
+        Dim schedule = New BBS(HostApplicationServices.WorkingDatabase, bbsInputs, Geometry.Point3d.Origin, 0)
 
-        Dim linecnt As Integer = bbsIngenious.strLineDatas.Count
-        Dim mystring(,) As String = GetBarList(bbsIngenious)
+        Dim linecnt As Integer = schedule.strLineDatas.Count
+        Dim mystring(,) As String = GetBarList(schedule)
 
         Dim myoption As New PromptSaveFileOptions("Export Bar List")
         myoption.Filter = "CSV (*.csv)|*.csv"
@@ -54,8 +54,7 @@ Public Class CommandBarList
                 ' Leaving the Using, also on an error, closes the writer and the file with it.
                 Using sw As New System.IO.StreamWriter(fs)
 
-                    Dim cultura As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture
-                    Dim listSep As String = cultura.TextInfo.ListSeparator
+                    Dim listSep As String = System.Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator
 
                     ' Row 1 is the header and rows 2 to linecnt + 1 hold the bars, so 3 bar lines give
                     ' rows 1 to 4. Index 0 of the array is never written.
@@ -104,17 +103,15 @@ Public Class CommandBarList
         mystring(1, 6) = ("%Mass/TOT")
         mystring(1, 7) = "Notes"
 
-        Dim separator As String
-        Dim cultudra As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CurrentCulture
-        separator = cultudra.TextInfo.ListSeparator
+        Dim separator As String = System.Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator
         For i = 2 To length + 1
-            Dim BBS As BBS.StringLineData = mybbs.strLineDatas.Item(i - 2)
+            Dim lineData As BBS.StringLineData = mybbs.strLineDatas.Item(i - 2)
 
-            mystring(i, 1) = BBS.MarkNumber.ToString
+            mystring(i, 1) = lineData.MarkNumber.ToString
 
-            mystring(i, 4) = BBS.Quantity
+            mystring(i, 4) = lineData.Quantity
 
-            mystring(i, 7) = BBS.Notes
+            mystring(i, 7) = lineData.Notes
             ' Notes holding the separator, as merged marks' notes joined with "; " may, are quoted,
             ' their quotes doubled, so they stay one field.
             If InStr(mystring(i, 7), separator) > 0 Then mystring(i, 7) = """" & mystring(i, 7).Replace("""", """""") & """"
@@ -125,15 +122,15 @@ Public Class CommandBarList
             Select Case separator
                 Case ","
                     ' The diameter symbol is removed so the column holds only the number.
-                    mystring(i, 2) = BBS.Diameter_cu.Replace(Options.Current.Mark.DiameterSymbol, "")
-                    mystring(i, 3) = BBS.Length_cu
-                    mystring(i, 5) = BBS.Mass_cu
-                    mystring(i, 6) = BBS.Percent
+                    mystring(i, 2) = lineData.Diameter_cu.Replace(Options.Current.Mark.DiameterSymbol, "")
+                    mystring(i, 3) = lineData.Length_cu
+                    mystring(i, 5) = lineData.Mass_cu
+                    mystring(i, 6) = lineData.Percent
                 Case ";"
-                    mystring(i, 2) = BBS.Diameter_cu.Replace(Options.Current.Mark.DiameterSymbol, "").Replace(".", ",")
-                    mystring(i, 3) = BBS.Length_cu.Replace(".", ",")
-                    mystring(i, 5) = BBS.Mass_cu.Replace(".", ",")
-                    mystring(i, 6) = BBS.Percent.Replace(".", ",")
+                    mystring(i, 2) = lineData.Diameter_cu.Replace(Options.Current.Mark.DiameterSymbol, "").Replace(".", ",")
+                    mystring(i, 3) = lineData.Length_cu.Replace(".", ",")
+                    mystring(i, 5) = lineData.Mass_cu.Replace(".", ",")
+                    mystring(i, 6) = lineData.Percent.Replace(".", ",")
             End Select
         Next
 

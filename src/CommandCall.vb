@@ -28,7 +28,7 @@ Public Class CommandCall
         Dim markObjectId As ObjectId
 
         ' Overruling Logic
-        Dim resultCheck As Boolean = Options.Current.Rebar.IsOverruling
+        Dim isOverruling As Boolean = Options.Current.Rebar.IsOverruling
         Dim resultSelectImplied As PromptSelectionResult = doc.Editor.SelectImplied
         ' A single preselected line carrying mark xdata is used directly and the mark prompt is
         ' skipped. Any other preselection is ignored.
@@ -70,8 +70,8 @@ Public Class CommandCall
                         Dim point2 As Point3d = Utility.ToGlobal(optPoint2.Value, doc)
 
                         ' The callout refers to the mark by its handle.
-                        Dim marco As New MarkCall(doc.Database, point1, point2, markObjectId.Handle, Options.Current.Scale)
-                        marco.DrawMe(resultCheck)
+                        Dim callout As New MarkCall(doc.Database, point1, point2, markObjectId.Handle, Options.Current.Scale)
+                        callout.DrawMe(isOverruling)
 
                         ' The mark is regenerated so its display reflects the new callout.
                         Utility.Regen(doc.Database, markObjectId)

@@ -30,7 +30,7 @@ Public Class CommandChair
       'set properties for rebars
       Dim modality As Rebar.Modality = Options.Current.Rebar.Modality
       Dim includeLocalDimension As Boolean = Options.Current.Rebar.IncludeLocalDimensions
-      Dim trimExtrusions As Boolean = Options.Current.Rebar.IsOverruling
+      Dim isOverruling As Boolean = Options.Current.Rebar.IsOverruling
       Dim hideData As HideData = New HideData(True, Options.Current.LocalDimension.Hide90, True)
       ' The current UCS X axis orients the chair.
       Dim xDirection As Vector3d = HostApplicationServices.WorkingDatabase.Ucsxdir
@@ -71,7 +71,7 @@ Public Class CommandChair
 
                      ' Dimensions too small for the bend radius give an invalid chair. DrawMe then
                      ' draws nothing and no message is shown.
-                     Dim myChair As New Chair(doc.Database, diameter_ud, feetLength_ud, bodyHeigth_ud, bodyWidth_ud, insertionPoint, xDirection, trimExtrusions, modality, Options.Current.Scale, hideData, Options.Current.Rebar.IncludeLocalDimensions)
+                     Dim myChair As New Chair(doc.Database, diameter_ud, feetLength_ud, bodyHeigth_ud, bodyWidth_ud, insertionPoint, xDirection, isOverruling, modality, Options.Current.Scale, hideData, Options.Current.Rebar.IncludeLocalDimensions)
 
                      myChair.DrawMe()
                   End If

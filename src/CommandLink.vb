@@ -79,34 +79,34 @@ Public Class CommandLink
             xmark.DimensionHandle = dimen.Handle
             xmark.IsconnectedToDimension = True
             xmark.Write(doc.Database, lin.Id)
-            Dim xmark2 As New XdataDimension
+            Dim xdimension As New XdataDimension
 
-            xmark2.Read(dimen)
+            xdimension.Read(dimen)
             ' The dimension keeps a list of mark handles. Running the command twice on the
             ' same pair does not add a duplicate.
-            If xmark2.LinkedHandles.Contains(lin.Handle) = False Then
-                xmark2.LinkedHandles.Add(lin.Handle)
-                xmark2.Write(doc.Database, dimen.Id)
+            If xdimension.LinkedHandles.Contains(lin.Handle) = False Then
+                xdimension.LinkedHandles.Add(lin.Handle)
+                xdimension.Write(doc.Database, dimen.Id)
             End If
 
             tr.Commit()
         End Using
-        Dim propertyDocument As AutoRebarX.UnitsX.Length = AutoRebarX.Store.Get(AutoRebarX.Store.Item.Unit_Length)
+        Dim modelUnit As AutoRebarX.UnitsX.Length = AutoRebarX.Store.Get(AutoRebarX.Store.Item.Unit_Length)
         Dim activUnit As AutoRebarX.UnitsX.Length = AutoRebarX.Store.Get(AutoRebarX.Store.Item.ActiveUnitLength)
         ' The measurement is converted from the document unit to the active unit and rounded
         ' to the mark's decimal count. For example, 1234.5 at a factor of 0.001 with 2
         ' decimals gives 1.23. Math.Round rounds halves to even, so 2.5 with 0 decimals gives
         ' 2.
-        Dim convert As Double = AutoRebarX.UnitsX.Convert(dim1, propertyDocument, activUnit)
-        Dim round As Integer = AutoRebarX.Store.Get(AutoRebarX.Store.Item.NumberDecimalMark)
-        Dim lg As Double = Math.Round(convert, round)
+        Dim convert As Double = AutoRebarX.UnitsX.Convert(dim1, modelUnit, activUnit)
+        Dim rangeDigits As Integer = AutoRebarX.Store.Get(AutoRebarX.Store.Item.NumberDecimalMark)
+        Dim lg As Double = Math.Round(convert, rangeDigits)
         Dim abbreviation As String = AutoRebarX.UnitsX.GetShortName(activUnit)
 
         doc.Editor.WriteMessage(vbCr & String.Format(" Mark successfully linked to dimension. Range = {0} {1}", lg, abbreviation))
 
     End Sub
 
-    Friend Shared Sub Palette_Button_Call_Click(sender As Object, e As EventArgs)
+    Friend Shared Sub Palette_Button_LinkDimension_Click(sender As Object, e As EventArgs)
         Dim doc As Document = DocumentManager.MdiActiveDocument
         ' The document is locked because the click comes from a palette, outside any command. The
         ' trailing space in the string acts as Enter.

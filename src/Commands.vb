@@ -95,8 +95,8 @@ Public Class Commands
 
     <CommandMethod("Chair")> _
     Public Sub Chair()
-        Dim options As CommandChair = New CommandChair
-        options.Run()
+        Dim command As CommandChair = New CommandChair
+        command.Run()
     End Sub
 
     ''' <summary>

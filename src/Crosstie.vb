@@ -140,29 +140,29 @@ Public Class Crosstie
             pt04_03 = To3d(ln03.IntersectWith(ln07)(0))
         End If
 
-        Dim mRebar As Rebar
+        Dim tieRebar As Rebar
         If hookAngle1 = HookAngle.deg180 Then
-            mRebar = New Rebar(database, New NodeInput(pt02_02), New NodeInput(pt02_01), Rebar.DefaultDirection, diameter_ud, isOverruling, modality, scale, _
+            tieRebar = New Rebar(database, New NodeInput(pt02_02), New NodeInput(pt02_01), Rebar.DefaultDirection, diameter_ud, isOverruling, modality, scale, _
                               hideData, SpecialEnd.SpecialEndType.None, SpecialEnd.SpecialEndType.None)
-            mRebar.BuildMe(New SingleNodeCurvedSectionInput(pt03_01))
+            tieRebar.BuildMe(New SingleNodeCurvedSectionInput(pt03_01))
         Else
-            mRebar = New Rebar(database, New NodeInput(pt02_02), New NodeInput(pt02_03), Rebar.DefaultDirection, diameter_ud, isOverruling, modality, scale, _
+            tieRebar = New Rebar(database, New NodeInput(pt02_02), New NodeInput(pt02_03), Rebar.DefaultDirection, diameter_ud, isOverruling, modality, scale, _
                               hideData, SpecialEnd.SpecialEndType.None, SpecialEnd.SpecialEndType.None)
         End If
 
         If hookAngle2 = HookAngle.deg180 Then
-            mRebar.BuildMe(New NodeInput(pt03_02))
-            mRebar.BuildMe(New SingleNodeCurvedSectionInput(pt04_01))
-            mRebar.BuildMe(New NodeInput(pt04_02))
+            tieRebar.BuildMe(New NodeInput(pt03_02))
+            tieRebar.BuildMe(New SingleNodeCurvedSectionInput(pt04_01))
+            tieRebar.BuildMe(New NodeInput(pt04_02))
         Else
-            mRebar.BuildMe(New NodeInput(pt04_03))
-            mRebar.BuildMe(New NodeInput(pt04_02))
+            tieRebar.BuildMe(New NodeInput(pt04_03))
+            tieRebar.BuildMe(New NodeInput(pt04_02))
         End If
 
-        mRebar.IncludeLocalDimensions = Options.Current.Rebar.IncludeLocalDimensions
+        tieRebar.IncludeLocalDimensions = Options.Current.Rebar.IncludeLocalDimensions
 
         mIsvalid = True
-        Me.mRebar = mRebar
+        Me.mRebar = tieRebar
     End Sub
 
     Public Sub DrawMe()

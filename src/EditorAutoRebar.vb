@@ -219,10 +219,10 @@ Public Class EditorAutoRebar
     Public Shared Function GetPiega() As PromptDoubleResult
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
-        Dim myPromptKeywordOptions As PromptDoubleOptions
-        myPromptKeywordOptions = New PromptDoubleOptions("" & vbCrLf & "Specify bending angle (-360° < angle < +360°) or")
-        myPromptKeywordOptions.AllowZero = False
-        With myPromptKeywordOptions
+        Dim myPromptDoubleOptions As PromptDoubleOptions
+        myPromptDoubleOptions = New PromptDoubleOptions("" & vbCrLf & "Specify bending angle (-360° < angle < +360°) or")
+        myPromptDoubleOptions.AllowZero = False
+        With myPromptDoubleOptions
             .Keywords.Add("Node")
             .Keywords.Add("Arc")
             .Keywords.Add("Hook")
@@ -230,7 +230,7 @@ Public Class EditorAutoRebar
             .AllowNone = False
         End With
         Dim myPromptKeywordResult As PromptDoubleResult
-        myPromptKeywordResult = ed.GetDouble(myPromptKeywordOptions)
+        myPromptKeywordResult = ed.GetDouble(myPromptDoubleOptions)
         Return myPromptKeywordResult
     End Function
     ''' <summary>
@@ -380,18 +380,18 @@ Public Class EditorAutoRebar
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
 
-        Dim senfopt As PromptDoubleOptions
+        Dim myPromptDoubleOptions As PromptDoubleOptions
 
-        senfopt = New PromptDoubleOptions(vbCr & "Specify concrete cover (" & Options.Current.Units.RebarDiameterUnit.ToString & ")")
-        senfopt.AllowZero = True
-        senfopt.AllowNegative = False
+        myPromptDoubleOptions = New PromptDoubleOptions(vbCr & "Specify concrete cover (" & Options.Current.Units.RebarDiameterUnit.ToString & ")")
+        myPromptDoubleOptions.AllowZero = True
+        myPromptDoubleOptions.AllowNegative = False
 
         ' convert default value stored in mm to rebar unit
 
-        senfopt.DefaultValue = Units.Convert(Last.ConcreteCover_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit)
+        myPromptDoubleOptions.DefaultValue = Units.Convert(Last.ConcreteCover_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit)
 
 
-        Dim result As PromptDoubleResult = ed.GetDouble(senfopt)
+        Dim result As PromptDoubleResult = ed.GetDouble(myPromptDoubleOptions)
 
         If result.Status = PromptStatus.OK Then
             Last.ConcreteCover_mm = Units.Convert(result.Value, Options.Current.Units.RebarDiameterUnit, UnitsValue.Millimeters)
@@ -437,7 +437,7 @@ Public Class EditorAutoRebar
     ''' </summary>
     ''' <param name="index"></param>
     ''' <returns></returns>
-    Public Shared Function GeHookedtDiameter_RebarUnitOrSize(ByVal index As Byte) As PromptDoubleResult
+    Public Shared Function GetHookedDiameter_RebarUnitOrSize(ByVal index As Byte) As PromptDoubleResult
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
 
@@ -461,23 +461,23 @@ Public Class EditorAutoRebar
         End If
 
 
-        Dim senfopt As New PromptDoubleOptions(msg1)
-        senfopt.AllowZero = False
-        senfopt.AllowNegative = False
+        Dim myPromptDoubleOptions As New PromptDoubleOptions(msg1)
+        myPromptDoubleOptions.AllowZero = False
+        myPromptDoubleOptions.AllowNegative = False
 
         Select Case Options.Current.Units.UseImperialBarSizes
             Case False
                 ' default value in mm
-                senfopt.DefaultValue = Units.Convert(defaultValue_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit)
+                myPromptDoubleOptions.DefaultValue = Units.Convert(defaultValue_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit)
             Case True
                 ' convert mm to bar size # for default
-                senfopt.DefaultValue = Units.ConvertToImperialBarSize_imp(defaultValue_mm)
+                myPromptDoubleOptions.DefaultValue = Units.ConvertToImperialBarSize_imp(defaultValue_mm)
 
         End Select
 
 
         ' first value check
-        Dim result As PromptDoubleResult = ed.GetDouble(senfopt)
+        Dim result As PromptDoubleResult = ed.GetDouble(myPromptDoubleOptions)
 
         If result.Status = PromptStatus.OK Then
 
@@ -556,7 +556,7 @@ Public Class EditorAutoRebar
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
 
-        Dim senfopt As PromptDoubleOptions
+        Dim myPromptDoubleOptions As PromptDoubleOptions
         Dim msg As String = ""
         Select Case wichDimension
             Case Chair.WhichDimension.FeetLength
@@ -566,27 +566,26 @@ Public Class EditorAutoRebar
             Case Chair.WhichDimension.BodyWidth
                 msg = "Specify body width ("
         End Select
-        senfopt = New PromptDoubleOptions(vbCr & msg & Options.Current.Units.ModelUnit.ToString & ")")
-        senfopt.AllowZero = False
-        senfopt.AllowNegative = False
+        myPromptDoubleOptions = New PromptDoubleOptions(vbCr & msg & Options.Current.Units.ModelUnit.ToString & ")")
+        myPromptDoubleOptions.AllowZero = False
+        myPromptDoubleOptions.AllowNegative = False
 
         ' set default value
-        Dim defaultModelUnit As Double
-        ' Despite its name, defaultModelUnit holds the stored mm value; the conversion below turns
-        ' it into model units. A dimension not listed leaves both the message text and the default
-        ' at 0.
+        Dim defaultValue_mm As Double
+        ' The stored mm value; the conversion below turns it into model units. A dimension not
+        ' listed leaves both the message text and the default at 0.
         Select Case wichDimension
             Case Chair.WhichDimension.FeetLength
-                defaultModelUnit = Last.ChairFeetLength_mm
+                defaultValue_mm = Last.ChairFeetLength_mm
             Case Chair.WhichDimension.BodyHeigth
-                defaultModelUnit = Last.ChairBodyHeigth_mm
+                defaultValue_mm = Last.ChairBodyHeigth_mm
             Case Chair.WhichDimension.BodyWidth
-                defaultModelUnit = Last.ChairBodyWidth_mm
+                defaultValue_mm = Last.ChairBodyWidth_mm
         End Select
-        senfopt.DefaultValue = Units.Convert(defaultModelUnit, UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
+        myPromptDoubleOptions.DefaultValue = Units.Convert(defaultValue_mm, UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
 
         ' first value check
-        Dim result As PromptDoubleResult = ed.GetDouble(senfopt)
+        Dim result As PromptDoubleResult = ed.GetDouble(myPromptDoubleOptions)
 
         If result.Status = PromptStatus.OK Then
             Dim value As Double
@@ -887,13 +886,13 @@ Public Class EditorAutoRebar
     ''' <param name="doc"></param>
     ''' <returns></returns>
     Public Shared Function GetScale(ByVal doc As Document) As PromptDoubleResult
-        Dim promptNewSical As PromptDoubleOptions = New PromptDoubleOptions("New scale")
-        promptNewSical.AllowNegative = False
-        promptNewSical.AllowZero = False
+        Dim promptNewScale As PromptDoubleOptions = New PromptDoubleOptions("New scale")
+        promptNewScale.AllowNegative = False
+        promptNewScale.AllowZero = False
 
-        promptNewSical.DefaultValue = Options.Current.Scale
+        promptNewScale.DefaultValue = Options.Current.Scale
 
-        Return doc.Editor.GetDouble(promptNewSical)
+        Return doc.Editor.GetDouble(promptNewScale)
     End Function
 
     Public Shared Function GetSpacing_mm(ByVal doc As Document) As PromptDoubleResult

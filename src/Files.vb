@@ -11,11 +11,11 @@ Public Class Files
     ''' file name has no extension.
     ''' </summary>
     Public Shared Function OptionsFullPathFileName() As String
-        Dim doc = My.Computer.FileSystem.CombinePath(MyDocuments, "AutoRebar")
-        If Not My.Computer.FileSystem.DirectoryExists(doc) Then
-            My.Computer.FileSystem.CreateDirectory(doc)
+        Dim optionsDirectory = My.Computer.FileSystem.CombinePath(MyDocuments, Constants.OptionsDirectoryName)
+        If Not My.Computer.FileSystem.DirectoryExists(optionsDirectory) Then
+            My.Computer.FileSystem.CreateDirectory(optionsDirectory)
         End If
-        Return My.Computer.FileSystem.CombinePath(doc, "Options")
+        Return My.Computer.FileSystem.CombinePath(optionsDirectory, Constants.OptionsFileName)
     End Function
 
     ''' <summary>

@@ -103,27 +103,27 @@ Partial Public Class FormEditMark
     ''' length as "start~end", e.g. "1200~1500".
     ''' </summary>
     Private Function GetExampleLabel(ByVal xdata As XdataMark) As String
-        Dim description As String = ""
-        description += "n x (a + b) Φ "
-        Dim GroupingData As New GroupingData
+        Dim exampleLabel As String = ""
+        exampleLabel += "n x (a + b) Φ "
+        Dim grouping As New GroupingData
         If xdata.IsVariable Then
-            Using tempMark As New Mark(HostApplicationServices.WorkingDatabase, xdata.MarkNumber, GroupingData, xdata.RebarHandle1, xdata.RebarHandle2, xdata.Description, New Point3d(0, 0, 0), New Point3d(1, 0, 0), 1, False)
-                description += Math.Round(Units.Convert(tempMark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit), Options.Current.Digits.RebarDiameterDigits).ToString
-                description += " / S"
-                description += "  L = "
+            Using tempMark As New Mark(HostApplicationServices.WorkingDatabase, xdata.MarkNumber, grouping, xdata.RebarHandle1, xdata.RebarHandle2, xdata.Description, Point3d.Origin, New Point3d(1, 0, 0), 1, False)
+                exampleLabel += Math.Round(Units.Convert(tempMark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit), Options.Current.Digits.RebarDiameterDigits).ToString
+                exampleLabel += " / S"
+                exampleLabel += "  L = "
                 Dim startLength As String = Math.Round(Units.Convert(tempMark.StartLength_mm, UnitsValue.Millimeters, Options.Current.Units.RebarTotalLengthUnit), Options.Current.Digits.RebarTotalLengthDigits).ToString
                 Dim endLength As String = Math.Round(Units.Convert(tempMark.EndLength_mm, UnitsValue.Millimeters, Options.Current.Units.RebarTotalLengthUnit), Options.Current.Digits.RebarTotalLengthDigits).ToString
-                description += startLength & "~" & endLength
+                exampleLabel += startLength & "~" & endLength
             End Using
         Else
-            Using tempMark As New Mark(HostApplicationServices.WorkingDatabase, xdata.MarkNumber, GroupingData, xdata.RebarHandle1, xdata.Description, New Point3d(0, 0, 0), New Point3d(1, 0, 0), 1, False)
-                description += Math.Round(Units.Convert(tempMark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit), Options.Current.Digits.RebarDiameterDigits).ToString
-                description += " / S"
-                description += "  L = "
-                description += Math.Round(Units.Convert(tempMark.StartLength_mm, UnitsValue.Millimeters, Options.Current.Units.RebarTotalLengthUnit), Options.Current.Digits.RebarTotalLengthDigits).ToString
+            Using tempMark As New Mark(HostApplicationServices.WorkingDatabase, xdata.MarkNumber, grouping, xdata.RebarHandle1, xdata.Description, Point3d.Origin, New Point3d(1, 0, 0), 1, False)
+                exampleLabel += Math.Round(Units.Convert(tempMark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit), Options.Current.Digits.RebarDiameterDigits).ToString
+                exampleLabel += " / S"
+                exampleLabel += "  L = "
+                exampleLabel += Math.Round(Units.Convert(tempMark.StartLength_mm, UnitsValue.Millimeters, Options.Current.Units.RebarTotalLengthUnit), Options.Current.Digits.RebarTotalLengthDigits).ToString
             End Using
         End If
-        Return description
+        Return exampleLabel
     End Function
 
     Private Sub ButtonDimension_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonDimension.Click
@@ -138,10 +138,10 @@ Partial Public Class FormEditMark
     End Sub
 
     Private Function TryGetDimension() As Boolean
-        Dim Rebar1 As PromptEntityResult = EditorAutoRebar.GetDimension()
-        If Rebar1.Status = PromptStatus.OK Then
+        Dim dimensionResult As PromptEntityResult = EditorAutoRebar.GetDimension()
+        If dimensionResult.Status = PromptStatus.OK Then
             Using tr1 As Transaction = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction()
-                Dim dim1 As Dimension = DirectCast(Rebar1.ObjectId.GetObject(OpenMode.ForRead), Dimension)
+                Dim dim1 As Dimension = DirectCast(dimensionResult.ObjectId.GetObject(OpenMode.ForRead), Dimension)
                 ' Handle and measurement are copied while the transaction is open, and the
                 ' dimension object is not used after it closes.
                 DimensionHandle = dim1.Handle

@@ -24,7 +24,7 @@ Public Class FormVersion
         End Set
     End Property
 
-    Private Sub FormAlert_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormVersion_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Dim strObject As String
         Select Case mAlertObject

@@ -65,15 +65,15 @@ Public Class ImperialDimension
     End Sub
 
     Private Sub SetMe(ByVal decimalValue As Double, ByVal decimalUnits As UnitsValue, ByVal precision As PrecisionEnum)
-        Dim decimalAsInches As Double, intFeet As Integer, remainderDecimalInches As Double
+        Dim decimalAsFeet As Double, intFeet As Integer, remainderDecimalInches As Double
         Dim intInch As Integer, remainderDecimalInchesUnits As Double, intFractionNumerator As Byte
 
         'feet
-        decimalAsInches = Units.Convert(decimalValue, decimalUnits, UnitsValue.Feet)
+        decimalAsFeet = Units.Convert(decimalValue, decimalUnits, UnitsValue.Feet)
         'feet integer part
-        intFeet = Convert.ToInt32(Math.Truncate(decimalAsInches))
+        intFeet = Convert.ToInt32(Math.Truncate(decimalAsFeet))
         'feet decimal remainder as inches
-        remainderDecimalInches = Units.Convert(decimalAsInches - intFeet, UnitsValue.Feet, UnitsValue.Inches)
+        remainderDecimalInches = Units.Convert(decimalAsFeet - intFeet, UnitsValue.Feet, UnitsValue.Inches)
         'inches integer part
         intInch = Convert.ToInt32(Math.Truncate(remainderDecimalInches))
         remainderDecimalInchesUnits = remainderDecimalInches - intInch
@@ -109,18 +109,18 @@ Public Class ImperialDimension
     End Function
     Private Function GetFraction(ByVal num As Integer, ByVal den As Integer) As String
         Dim fraction As String
-        Dim isNumReduced As Integer
-        Dim isDenReduced As Integer
+        Dim numPowersOfTwo As Integer
+        Dim denPowersOfTwo As Integer
         Dim nDivisorRequired As Integer
 
         fraction = ""
 
         ' number of times num and den both could be divided by 2
 
-        isNumReduced = nDivisorTimes(num, 2)
-        isDenReduced = nDivisorTimes(den, 2)
+        numPowersOfTwo = nDivisorTimes(num, 2)
+        denPowersOfTwo = nDivisorTimes(den, 2)
 
-        nDivisorRequired = CInt(2 ^ Math.Min(isNumReduced, isDenReduced))
+        nDivisorRequired = CInt(2 ^ Math.Min(numPowersOfTwo, denPowersOfTwo))
 
         ' This reduce the numerator and denomonator 
         num = Convert.ToInt32(num / nDivisorRequired)

@@ -520,12 +520,12 @@ Public Class LocalDimension
 
                     ' This mirrors the start-point case, using the following bend's final point
                     ' and final tangent.
-                    Dim tgFinPrev As Vector3d = curvedSection.TangenteFinal.GetNormal
-                    Dim vSinIniPrev As Vector3d = -1 * tgFinPrev.GetPerpendicularVector
+                    Dim tgFinNext As Vector3d = curvedSection.TangenteFinal.GetNormal
+                    Dim vSinFinNext As Vector3d = -1 * tgFinNext.GetPerpendicularVector
 
 
-                    Dim line1 As New Line3d(curvedSection.PointFinal + (0.5 * diameterOffset) * vSinIniPrev,
-                                            tgFinPrev)
+                    Dim line1 As New Line3d(curvedSection.PointFinal + (0.5 * diameterOffset) * vSinFinNext,
+                                            tgFinNext)
 
                     Dim line2 As New Line3d(pointfim + (0.5 * diameterOffset) * versoreSinistro,
                                             tangenteUnitaria)
@@ -543,11 +543,11 @@ Public Class LocalDimension
 
                 ElseIf -0.5 * Math.PI < angoloDev And angoloDev < 0.0 Then
 
-                    Dim tgFinPrev As Vector3d = curvedSection.TangenteFinal.GetNormal
-                    Dim vDesIniPrev As Vector3d = tgFinPrev.GetPerpendicularVector
+                    Dim tgFinNext As Vector3d = curvedSection.TangenteFinal.GetNormal
+                    Dim vDesFinNext As Vector3d = tgFinNext.GetPerpendicularVector
 
-                    Dim line1 As New Line3d(curvedSection.PointFinal + (0.5 * diameterOffset) * vDesIniPrev,
-                                            tgFinPrev)
+                    Dim line1 As New Line3d(curvedSection.PointFinal + (0.5 * diameterOffset) * vDesFinNext,
+                                            tgFinNext)
 
                     Dim line2 As New Line3d(pointfim + (0.5 * diameterOffset) * versoreDestro, ' linea
                                             tangenteUnitaria)
@@ -766,13 +766,13 @@ Public Class LocalDimension
         midLine.RotateBy(0.5 * curvedSection.AngoloDiDeviazioneConSegno, Vector3d.ZAxis, curvedSection.Arco3d.Center)
 
         Dim insertionPoint As Point3d = midLine.EndPoint
-        ' Here tangent is the unit radial direction from the arc centre outward. normal runs along
-        ' the arc at its midpoint.
-        Dim tangent As Vector3d = (midLine.EndPoint - midLine.StartPoint) / midLine.Length
-        Dim normal As Vector3d = tangent.CrossProduct(Vector3d.ZAxis)
+        ' radial is the unit direction from the arc centre outward; arcTangent runs along the arc
+        ' at its midpoint.
+        Dim radial As Vector3d = (midLine.EndPoint - midLine.StartPoint) / midLine.Length
+        Dim arcTangent As Vector3d = radial.CrossProduct(Vector3d.ZAxis)
 
-        Dim angPhiPerpRad As Double = AngleFromVaToVb(Vector3d.XAxis, normal)
-        Dim dirRefPhiOrdRad As Double = AngleFromVaToVb(Direction, tangent)
+        Dim angPhiPerpRad As Double = AngleFromVaToVb(Vector3d.XAxis, arcTangent)
+        Dim dirRefPhiOrdRad As Double = AngleFromVaToVb(Direction, radial)
 
         ' The text goes above when the radial direction lies within (0, π] measured from
         ' Direction, and below otherwise.
@@ -846,14 +846,14 @@ Public Class LocalDimension
                 ' UnitarOffset text heights, then shifted back half its estimated width so it is
                 ' centred on the arc.
                 insertionPointText = insertionPoint +
-                  (0.5 * delta_dir + Me.UnitarOffset * mText.Height) * tangent +
-                                      0.5 * width * (-normal)
+                  (0.5 * delta_dir + Me.UnitarOffset * mText.Height) * radial +
+                                      0.5 * width * (-arcTangent)
             Case SideAB.below
                 ' The flipped text needs one more text height outward, for the same reason as on
                 ' straight segments.
                 insertionPointText = insertionPoint +
-                                   (0.5 * delta_dir + (1 + UnitarOffset) * mText.Height) * tangent +
-                                   0.5 * width * (normal)
+                                   (0.5 * delta_dir + (1 + UnitarOffset) * mText.Height) * radial +
+                                   0.5 * width * (arcTangent)
         End Select
 
         mText.Position = insertionPointText

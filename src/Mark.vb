@@ -503,13 +503,12 @@ Public Class Mark
 
             Dim directionVector As Vector3d = StartPoint.GetVectorTo(EndPoint).GetNormal()
             Dim sidewaysVector As Vector3d = directionVector.GetPerpendicularVector() 'It returns a unit vector
-            ' Named radius, but the value is the bar diameter converted from millimetres to model
-            ' units.
-            Dim radius As Double = Units.Convert(Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
+            ' The bar diameter converted from millimetres to model units.
+            Dim diameter_ud As Double = Units.Convert(Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
 
             ' Example: with a 10 mm bar in a millimetre drawing, the circle centre sits 5 units
             ' sideways from StartPoint.
-            Dim circleCenter As Point3d = StartPoint + 0.5 * radius * sidewaysVector
+            Dim circleCenter As Point3d = StartPoint + 0.5 * diameter_ud * sidewaysVector
             ' Same length and direction as StartPoint to EndPoint, shifted by the same sideways
             ' offset as the circle centre.
             Dim endMinusCen As Point3d = circleCenter + StartPoint.GetVectorTo(EndPoint)
@@ -577,7 +576,7 @@ Public Class Mark
     Public Sub DrawMe(ByVal blockTableRecordName As String)
         If Me.IsOverruling Then
             '*****************************************************************************************************
-            'Here we should create only the line to overrule, the strings are drawn by AutoRebarCommandOverruling
+            'Here we should create only the line to overrule, the strings are drawn by MarkDrawableOverrule
             '*****************************************************************************************************
             XdataAutoRebar.RegisterAutoRebarXdataAppNames(Database)
             ' App names were registered just above because xdata can only be written under

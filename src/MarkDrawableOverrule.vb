@@ -10,11 +10,11 @@ Public Class MarkDrawableOverrule
 	Inherits DrawableOverrule
 
 	Public Overrides Function WorldDraw(ByVal drawable As Drawable, ByVal wd As WorldDraw) As Boolean
-		Dim from As Database = HostApplicationServices.WorkingDatabase
-		Dim cMark As Line = CType(drawable, Line)
+		Dim db As Database = HostApplicationServices.WorkingDatabase
+		Dim markLine As Line = CType(drawable, Line)
 
 		' When no mark can be built from this line, the line is drawn as a plain line instead.
-		Using markObj As Mark = Mark.GetMark(from, cMark)
+		Using markObj As Mark = Mark.GetMark(db, markLine)
 			If markObj Is Nothing Then
 				Return MyBase.WorldDraw(drawable, wd)
 			End If

@@ -44,14 +44,14 @@ Public Class MiniatureCell
    End Sub
 
    ''' <summary>
-   ''' Built only once. The gap is scaled by the bending-schedule unit, the same unit the table text
+   ''' Built only once. The gap is scaled by the bending-schedule scale, the same scale the table text
    ''' uses.
    ''' </summary>
    Private Sub setMiniature()
 
-      Dim Unit As Double = Options.Current.ScaleForBendingSchedule
+      Dim scale As Double = Options.Current.ScaleForBendingSchedule
       If mMiniature Is Nothing Then
-         mMiniature = New Miniature(mRebar, BoundingBox, Options.Current.BendingSchedule.Gap_ud(Unit))
+         mMiniature = New Miniature(mRebar, BoundingBox, Options.Current.BendingSchedule.Gap_ud(scale))
       End If
 
    End Sub

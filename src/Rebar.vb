@@ -737,9 +737,8 @@ Public Class Rebar
     End Function
 
     Public Shared Function GetRebar(ByVal myDatabase As Autodesk.AutoCAD.DatabaseServices.Database, ByVal myRawPolyline As Polyline) As Rebar
-        ' Holds the vertex count, not the last index. GetPoint3dAt(1) below requires at least two
-        ' vertices.
-        Dim lastIndex As Integer = myRawPolyline.NumberOfVertices
+        ' GetPoint3dAt(1) below requires at least two vertices.
+        Dim vertexCount As Integer = myRawPolyline.NumberOfVertices
         Dim mySection As Section
         Dim point0 As Point3d = myRawPolyline.GetPoint3dAt(0)
         Dim point1 As Point3d = myRawPolyline.GetPoint3dAt(1)
@@ -773,8 +772,8 @@ Public Class Rebar
             .Direction = direction,
             .SpecialEnd1Type = myRebarXdataRebar.SpecialEnd1Type,
             .SpecialEnd2Type = myRebarXdataRebar.SpecialEnd2Type}
-        If lastIndex > 2 Then
-            For i = 2 To lastIndex - 1
+        If vertexCount > 2 Then
+            For i = 2 To vertexCount - 1
 
                 ' The bulge of segment i-1 decides whether vertex i ends a straight or an arc.
                 If myRawPolyline.GetBulgeAt(i - 1) = 0 Then

@@ -24,8 +24,8 @@ Public Class TextCell
       Dim points As List(Of Point3d) = New List(Of Point3d)
 
       'building text
-      Dim unit As Double = Options.Current.ScaleForBendingSchedule
-      Dim h As Double = Options.Current.BendingSchedule.TableTextHeigh_ud(unit)
+      Dim scale As Double = Options.Current.ScaleForBendingSchedule
+      Dim h As Double = Options.Current.BendingSchedule.TableTextHeigh_ud(scale)
 
       Dim translationVector_ud As Vector3d = Vector3d.YAxis.GetNormal
       Dim firstInsertionPoint As Point3d = Point3d.Origin

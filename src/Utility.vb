@@ -941,10 +941,10 @@ Public Class Utility
 
                 'Clone layer
                 Dim objectIdMapping As New IdMapping
-                Dim blockIds As New ObjectIdCollection From {SourceLayerTableRecord.ObjectId}
+                Dim layerIds As New ObjectIdCollection From {SourceLayerTableRecord.ObjectId}
                 ' Replace applies to the records this layer depends on, such as its linetype, when
                 ' the target already has them by name.
-                TargetDatabase.WblockCloneObjects(blockIds, TargetlayerTable.ObjectId, objectIdMapping,
+                TargetDatabase.WblockCloneObjects(layerIds, TargetlayerTable.ObjectId, objectIdMapping,
                                                     DuplicateRecordCloning.Replace, False)
 
                 tr.Commit()
@@ -981,8 +981,8 @@ Public Class Utility
 
                 'Clone linetype
                 Dim objectIdMapping As New IdMapping
-                Dim blockIds As New ObjectIdCollection From {SourceLinetypeTableRecord.ObjectId}
-                TargetDatabase.WblockCloneObjects(blockIds, TargetlineTypeTable.ObjectId, objectIdMapping,
+                Dim linetypeIds As New ObjectIdCollection From {SourceLinetypeTableRecord.ObjectId}
+                TargetDatabase.WblockCloneObjects(linetypeIds, TargetlineTypeTable.ObjectId, objectIdMapping,
                                                     DuplicateRecordCloning.Replace, False)
 
                 tr.Commit()

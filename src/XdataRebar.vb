@@ -97,10 +97,10 @@ Public Class XdataRebar
 
         ' Entries past the fixed fields are handles. For example, 19 entries give 19 - 16 - 1 = 2
         ' linked handles, at indices 17 and 18.
-        Dim numLinkedPlines As Integer = resultArray.Count - fixedFields - 1
+        Dim numLinkedHandles As Integer = resultArray.Count - fixedFields - 1
         ' Emptied first so that reading twice does not pile up handles.
         Me.LinkedHandles.Clear()
-        For index As Integer = 1 To numLinkedPlines
+        For index As Integer = 1 To numLinkedHandles
             Me.LinkedHandles.Add(GetHandle(resultArray(fixedFields + index).Value.ToString))
         Next
 
@@ -119,10 +119,10 @@ Public Class XdataRebar
     Public Sub Write(database As Database, ByRef polylineaId As ObjectId)
 
         Using t = database.TransactionManager.StartTransaction
-            Dim numLinkedPlines As Integer = Me.LinkedHandles.Count
+            Dim numLinkedHandles As Integer = Me.LinkedHandles.Count
             ' VB declares the upper bound, so there are 17 + count entries. With 2 handles that is
             ' indices 0 to 18.
-            Dim values(numOfFixedFields + numLinkedPlines) As TypedValue
+            Dim values(numOfFixedFields + numLinkedHandles) As TypedValue
             values(0) = New TypedValue(DxfCode.ExtendedDataRegAppName, XdataAppNameRebar)
             values(1) = New TypedValue(DxfCode.ExtendedDataReal, Me.Diameter_ud)
             values(2) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.Modality)
@@ -142,7 +142,7 @@ Public Class XdataRebar
             values(15) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.TrimEnd2)
             values(numOfFixedFields) = New TypedValue(DxfCode.ExtendedDataInteger32, Me.Hide180)
 
-            For index As Integer = 1 To numLinkedPlines
+            For index As Integer = 1 To numLinkedHandles
                 values(numOfFixedFields + index) = New TypedValue(DxfCode.ExtendedDataHandle, Me.LinkedHandles.Item(index - 1).ToString)
             Next
 

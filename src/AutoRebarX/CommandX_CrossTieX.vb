@@ -24,9 +24,9 @@ Namespace Global.zalranex.AutoRebarX.Commands
 
             Dim resDiameter As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnitOrSize(Utility.RebarType.Crosstie)
             If resDiameter.Status <> PromptStatus.OK Then Return
-            Dim resHooked1 As PromptDoubleResult = EditorAutoRebar.GeHookedtDiameter_RebarUnitOrSize(1)
+            Dim resHooked1 As PromptDoubleResult = EditorAutoRebar.GetHookedDiameter_RebarUnitOrSize(1)
             If resHooked1.Status <> PromptStatus.OK Then Return
-            Dim resHooked2 As PromptDoubleResult = EditorAutoRebar.GeHookedtDiameter_RebarUnitOrSize(2)
+            Dim resHooked2 As PromptDoubleResult = EditorAutoRebar.GetHookedDiameter_RebarUnitOrSize(2)
             If resHooked2.Status <> PromptStatus.OK Then Return
 
             Dim resCenter1 As PromptPointResult = EditorAutoRebar.GetHookedBarCenter1(EditorAutoRebar.GetMyPromptPointOptions())

@@ -62,7 +62,7 @@ Namespace Global.zalranex.AutoRebarX.PaletteX
             AddButton(panel, "ButtonPolRebar", "polRebar", AddressOf CommandPRebar.Palette_Button_PRebar_Click)
             AddButton(panel, "ButtonMark", "Mark", AddressOf CommandMark.Palette_Button_Mark_click)
             AddButton(panel, "ButtonCallout", "Callout", AddressOf CommandCall.Palette_ButtonCall_Click)
-            AddButton(panel, "ButtonLinkDimension", "LinkDimension", AddressOf CommandLink.Palette_Button_Call_Click)
+            AddButton(panel, "ButtonLinkDimension", "LinkDimension", AddressOf CommandLink.Palette_Button_LinkDimension_Click)
             mPaletteSet.Controls.Add(panel)
             ReadStore()
 

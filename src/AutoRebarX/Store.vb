@@ -335,7 +335,7 @@ Namespace Global.zalranex.AutoRebarX
             Dim inch = UnitsX.Length.Inches
             Dim ft = UnitsX.Length.Feet
 
-            ' General. The scale example of Options (2.5 at scale 50) is the default.
+            ' General
             Define(Item.UnitsCulture, SrcOptions.UnitsCulture.Metric)
             Define(Item.Scale, 50.0)
             Define(Item.ScaleForBendingSchedule, 50.0)
@@ -377,7 +377,7 @@ Namespace Global.zalranex.AutoRebarX
             Define(Item.LayerSameColor, True)
 
             ' Rebars. Mandrel 4 diameters up to a 16 mm bar and 7 above it; hooks at least 50 mm or
-            ' 5 diameters straight and 100 mm in all (the examples in Options.Current.Rebar).
+            ' 5 diameters straight and 100 mm in all.
             Define(Item.IncludeLocalDimensions, True)
             Define(Item.IsOverruling, True)
             Define(Item.Modality, Global.zalranex.AutoRebar.Rebar.Modality.Thick)
