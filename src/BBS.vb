@@ -181,10 +181,9 @@ Public Class BBS
 
 
         'Init current position
-        Dim currPlace As Point3d = New Point3d(position.ToArray())
         ' currentPos moves across the header while position stays fixed as the origin for the data
         ' rows.
-        Dim currentPos As New Point3d(currPlace.ToArray)
+        Dim currentPos As New Point3d(position.ToArray())
 
         'Getting the 2 vectors for the current angle
         Dim rotVector As Vector3d = Vector3d.XAxis.RotateBy(angle_rad, Vector3d.ZAxis)

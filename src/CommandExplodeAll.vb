@@ -103,8 +103,7 @@ Public Class CommandExplodeAll
                 For Each oid As ObjectId In psr_line.Value.GetObjectIds
 
                     Dim RO As Line = oid.GetObject(OpenMode.ForRead)
-                    Dim mr As Mark = Mark.GetMark(doc.Database, RO)
-                    marks.Add(mr)
+                    marks.Add(Mark.GetMark(doc.Database, RO))
                     erase_bid.Add(RO.Id)
 
                 Next
@@ -129,8 +128,7 @@ Public Class CommandExplodeAll
                 For Each oid As ObjectId In psr_polyline.Value.GetObjectIds
 
                     Dim RO As Polyline = oid.GetObject(OpenMode.ForRead)
-                    Dim rb As Rebar = Rebar.GetRebar(doc.Database, RO)
-                    rebars.Add(rb)
+                    rebars.Add(Rebar.GetRebar(doc.Database, RO))
                     erase_bid.Add(RO.Id)
 
                 Next
@@ -155,8 +153,7 @@ Public Class CommandExplodeAll
                 For Each oid As ObjectId In psr_call.Value.GetObjectIds
 
                     Dim RO As Line = oid.GetObject(OpenMode.ForRead)
-                    Dim mr As MarkCall = MarkCall.GetCall(doc.Database, RO)
-                    calls.Add(mr)
+                    calls.Add(MarkCall.GetCall(doc.Database, RO))
                     erase_bid.Add(RO.Id)
 
                 Next
@@ -183,8 +180,7 @@ Public Class CommandExplodeAll
                     Dim pt As DBPoint = oid.GetObject(OpenMode.ForRead)
                     ' The SecBar built here is static, so drawing it emits circle and crosshairs
                     ' rather than a new overruled point.
-                    Dim SecBar As SecBar = SecBar.GetSecBar(doc.Database, pt)
-                    SecBar_list.Add(SecBar)
+                    SecBar_list.Add(SecBar.GetSecBar(doc.Database, pt))
                     erase_bid.Add(pt.Id)
 
                 Next
@@ -208,8 +204,7 @@ Public Class CommandExplodeAll
                 For Each oid As ObjectId In psr_SecBars.Value.GetObjectIds
 
                     Dim ln As Line = oid.GetObject(OpenMode.ForRead)
-                    Dim SecBars As SecBars = SecBars.GetSecBars(doc.Database, ln)
-                    SecBars_list.Add(SecBars)
+                    SecBars_list.Add(SecBars.GetSecBars(doc.Database, ln))
                     erase_bid.Add(ln.Id)
 
                 Next

@@ -46,13 +46,11 @@ Public Class CommandPRebar
       ' length unit.
       If CType(Store.Get(Store.Item.rebarDiaByName_B), Boolean) Then
         Dim name = CType(Store.Get(Store.Item.rebarID_BS), Integer)
-        Dim bc = New BarDiameter(CType(name, BarSize))
-        diameter_ud = bc.GetDiameter(lengthUnit)
+        diameter_ud = New BarDiameter(CType(name, BarSize)).GetDiameter(lengthUnit)
       Else
         Dim sizeUnit = CType(Store.Get(Store.Item.rebarDiaUnit_L), Length)
         Dim size = CDbl(Store.Get(Store.Item.rebarDiaSize_d))
-        Dim bc = New BarDiameter(size, sizeUnit)
-        diameter_ud = bc.GetDiameter(lengthUnit)
+        diameter_ud = New BarDiameter(size, sizeUnit).GetDiameter(lengthUnit)
       End If
     Else
       Dim res = EditorAutoRebar.GetDiameter_rebarUnitOrSize(RebarType.Rebar)

@@ -448,8 +448,7 @@ LFineRebar:
         System.Windows.Forms.SendKeys.Send("{ESC}")
         Autodesk.AutoCAD.Internal.Utils.SetFocusToDwgView()
 
-        Dim c As String = "Rebar"
-        doc.SendStringToExecute(c & " ", True, False, True)
+        doc.SendStringToExecute("Rebar ", True, False, True)
 
     End Sub
 

@@ -30,8 +30,7 @@ Public Class CurvedSection
             If mArco3d Is Nothing Then Return mStartTangent.GetNormal
             If mArco3d.Radius > 0 Then
                 Try
-                    Dim lTangente1 = CType(mArco3d.GetTangent(PointInitial), LinearEntity3d)
-                    Return lTangente1.Direction
+                    Return mArco3d.GetTangent(PointInitial).Direction
                 Catch ex As Exception
                     Return mArco3d.StartPoint.GetVectorTo(mArco3d.EndPoint).GetNormal
                 End Try
@@ -45,8 +44,7 @@ Public Class CurvedSection
             If mArco3d Is Nothing Then Return mStartTangent.GetNormal
             If mArco3d.Radius > 0 Then
                 Try
-                    Dim lTangente2 = CType(mArco3d.GetTangent(PointFinal), LinearEntity3d)
-                    Return lTangente2.Direction
+                    Return mArco3d.GetTangent(PointFinal).Direction
                 Catch ex As Exception
                     Return mArco3d.StartPoint.GetVectorTo(mArco3d.EndPoint).GetNormal
                 End Try

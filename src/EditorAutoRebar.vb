@@ -115,9 +115,7 @@ Public Class EditorAutoRebar
         Dim myPromptPointOptions As PromptPointOptions
         myPromptPointOptions = New PromptPointOptions("" & vbCrLf & "Specify start point")
         myPromptPointOptions.AllowNone = True
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
     ''' <summary>
     ''' The rubber band line from basePoint shows the segment being drawn. "Arc" comes back as
@@ -132,9 +130,7 @@ Public Class EditorAutoRebar
         myPromptPointOptions.UseBasePoint = True
         myPromptPointOptions.BasePoint = basePoint
         myPromptPointOptions.AllowNone = True
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
     ''' <summary>
     ''' Second of three arc points. The dashed rubber band from the previous point marks it as a
@@ -150,9 +146,7 @@ Public Class EditorAutoRebar
         myPromptPointOptions.BasePoint = basePoint
         myPromptPointOptions.UseDashedLine = True
         myPromptPointOptions.AllowNone = True
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
     Public Shared Function GetCalandratura3di3(ByVal basePoint As Point3d) As PromptPointResult
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
@@ -167,9 +161,7 @@ Public Class EditorAutoRebar
         ' Unlike the other point prompts, Enter is not accepted here. Once the second arc point is
         ' given, the user must pick an end point, choose a keyword or cancel.
         myPromptPointOptions.AllowNone = False
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
     ''' <summary>
     ''' Offers every segment option once a segment exists; "Undo" is only added after the first
@@ -187,9 +179,7 @@ Public Class EditorAutoRebar
         myPromptPointOptions.UseBasePoint = True
         myPromptPointOptions.BasePoint = basePoint
         myPromptPointOptions.AllowNone = True
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
     ''' <summary>
     ''' Ends an arc that continues the previous segment. Enter is allowed here, unlike in
@@ -208,9 +198,7 @@ Public Class EditorAutoRebar
         myPromptPointOptions.BasePoint = basePoint
         myPromptPointOptions.AllowNone = True
         myPromptPointOptions.UseDashedLine = True
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
     ''' <summary>
     ''' Only zero is rejected; negative angles pass because AllowNegative keeps its default. The
@@ -229,9 +217,7 @@ Public Class EditorAutoRebar
             .Keywords.Add("Undo")
             .AllowNone = False
         End With
-        Dim myPromptKeywordResult As PromptDoubleResult
-        myPromptKeywordResult = ed.GetDouble(myPromptDoubleOptions)
-        Return myPromptKeywordResult
+        Return ed.GetDouble(myPromptDoubleOptions)
     End Function
     ''' <summary>
     ''' A keyword-only prompt: the chosen side or "Undo" comes back in StringResult. Enter is not
@@ -248,9 +234,7 @@ Public Class EditorAutoRebar
             .Keywords.Add("Undo")
             .AllowNone = False
         End With
-        Dim myPromptKeywordResult As PromptResult
-        myPromptKeywordResult = ed.GetKeywords(myPromptKeywordOptions)
-        Return myPromptKeywordResult
+        Return ed.GetKeywords(myPromptKeywordOptions)
     End Function
     ''' <summary>
     ''' Repeats the pick until a lightweight polyline carrying "AReb.Rebar" extended data is
@@ -324,9 +308,7 @@ Public Class EditorAutoRebar
         myPromptPointOptions.UseBasePoint = True
         myPromptPointOptions.BasePoint = basePoint
         myPromptPointOptions.AllowNone = True
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
 
     ''' <summary>
@@ -426,10 +408,7 @@ Public Class EditorAutoRebar
 
         myPromptPointOptions.AllowNone = True
 
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetCorner(myPromptPointOptions)
-
-        Return myPromptPointresult
+        Return ed.GetCorner(myPromptPointOptions)
     End Function
 
     ''' <summary>
@@ -542,9 +521,7 @@ Public Class EditorAutoRebar
         myPromptPointOptions.BasePoint = basepoint
         myPromptPointOptions.AllowNone = True
 
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
 
     ''' <summary>
@@ -645,10 +622,7 @@ Public Class EditorAutoRebar
         myPromptPointOptions.BasePoint = basePoint
         myPromptPointOptions.AllowNone = True
 
-        Dim myPromptPointresult As PromptPointResult
-        myPromptPointresult = ed.GetPoint(myPromptPointOptions)
-
-        Return myPromptPointresult
+        Return ed.GetPoint(myPromptPointOptions)
     End Function
 
     ''' <summary>

@@ -67,7 +67,7 @@ Public Class FormEditRebar
 		' The offset arrives in model units and is shown in dimension units. Write
 		' converts it back the other way.
 		Me.TextBox_Cover.Text = CStr(UnitsX.Convert(offset, uModel, uCover))
-		Me.Label_CoverUnits.Text = UnitsX.GetShortName(uCover).ToString
+		Me.Label_CoverUnits.Text = UnitsX.GetShortName(uCover)
 
 		Me.CheckBoxDrawConcreteEdge.Checked = xd.DrawConcreteEdge
 		Me.CheckBoxDrawConcreteEdge.Enabled = Me.CheckBox_Cover.Checked
@@ -122,7 +122,7 @@ Public Class FormEditRebar
 			'NOTE: I don't check against zero or other nonsense values, because the BarDiamOrSize_Boxes prevent to input "bad values".
 			xd.Diameter_ud = Units.Convert(Units.ConvertFromImperialBarSize_mm(CDbl(Me.TextBoxDiameter.Text)), UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
 		End If
-		xd.Modality = CInt(Me.ComboBoxModality.SelectedIndex) + 1
+		xd.Modality = Me.ComboBoxModality.SelectedIndex + 1
 		If Me.CheckBox_Cover.Checked Then
 			Dim uCover As UnitsX.Length = Store.Get(Store.Item.Units_Length_Dimensions)
 			Dim uModel As UnitsX.Length = Store.Get(Store.Item.ModelUnit)

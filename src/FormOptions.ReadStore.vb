@@ -165,17 +165,17 @@ Partial Public Class FormOptions
         ' Tab3: Layers
 
         ' Tab4: Dimensions
-        TextBoxDiameterMultiplier1.Text = CStr(Options.Current.Rebar.BendingDiameterMultiplier1.ToString)
-        TextBoxDiameterMultiplier2.Text = CStr(Options.Current.Rebar.BendingDiameterMultiplier2.ToString)
+        TextBoxDiameterMultiplier1.Text = Options.Current.Rebar.BendingDiameterMultiplier1.ToString
+        TextBoxDiameterMultiplier2.Text = Options.Current.Rebar.BendingDiameterMultiplier2.ToString
         TextBoxDiameterLimit_mm.Text = Options.Current.Rebar.DiameterLimit_mm.ToString
 
         CheckBoxLocalDimension.Checked = Options.Current.Rebar.IncludeLocalDimensions
 
-        TextBoxDimensionsPaperTextHeight.Text = CStr(Options.Current.LocalDimension.TextHeight_pa.ToString)
+        TextBoxDimensionsPaperTextHeight.Text = Options.Current.LocalDimension.TextHeight_pa.ToString
         ' This unit name is reused for the paper-size labels on the BBS tab.
         Dim unitsShortName = UnitsX.GetShortName(CType(Store.Get(Store.Item.FileUnits), UnitsX.Length))
         LabelDimensionsPaterTextHeightUnits.Text = unitsShortName
-        TextBoxUnitarOffset.Text = CStr(Options.Current.LocalDimension.UnitarOffset.ToString)
+        TextBoxUnitarOffset.Text = Options.Current.LocalDimension.UnitarOffset.ToString
 
         CheckBoxHide45.Checked = Options.Current.LocalDimension.Hide45
         CheckBoxHide90.Checked = Options.Current.LocalDimension.Hide90
@@ -190,9 +190,9 @@ Partial Public Class FormOptions
         ComboBoxCrosstieHookAngle1.SelectedIndex = CInt(Options.Current.Rebar.CrosstieHookAngle1)
         ComboBoxCrosstieHookAngle2.SelectedIndex = CInt(Options.Current.Rebar.CrosstieHookAngle2)
 
-        TextBoxHookMinimumNetLength_mm.Text = CStr(Options.Current.Rebar.HookMinimumNetLength_mm.ToString)
-        TextBoxHookMinimumNetLengthDiameterMultiplier.Text = CStr(Options.Current.Rebar.HookMinimumNetLengthDiameterMultiplier.ToString)
-        TextBoxHookMinimumTotalLength_mm.Text = CStr(Options.Current.Rebar.HookMinimumTotalLength_mm.ToString)
+        TextBoxHookMinimumNetLength_mm.Text = Options.Current.Rebar.HookMinimumNetLength_mm.ToString
+        TextBoxHookMinimumNetLengthDiameterMultiplier.Text = Options.Current.Rebar.HookMinimumNetLengthDiameterMultiplier.ToString
+        TextBoxHookMinimumTotalLength_mm.Text = Options.Current.Rebar.HookMinimumTotalLength_mm.ToString
 
         TextBoxLapLength.Text = Store.Get(Store.Item.ExtensionLength).ToString
         ComboBoxTermination.SelectedIndex = CInt(Store.Get(Store.Item.ExtensionBarEnd))

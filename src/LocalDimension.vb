@@ -627,7 +627,6 @@ Public Class LocalDimension
 
         End Select
 
-        Dim insPnt As Point3d = pointEquidistante
         Dim delta_dir As Double
 
         ' In Thin modality the bar is drawn as a line, so no half-diameter gap is added.
@@ -714,9 +713,7 @@ Public Class LocalDimension
                 End Select
         End Select
 
-        Dim insPntReal As Point3d = insPnt + offset
-
-        mText.Position = insPntReal
+        mText.Position = pointEquidistante + offset
         mIsValid = True
 
     End Sub
@@ -728,7 +725,6 @@ Public Class LocalDimension
         Dim angoloDevAssRad As Double = Math.Abs(curvedSection.AngoloDiDeviazioneConSegno)
         Dim angoloDevAssGrad As Double = (180.0 / Math.PI) * angoloDevAssRad
 
-        Dim sign As Integer = Math.Sign(curvedSection.AngoloDiDeviazioneConSegno)
         Dim raggio As Double = curvedSection.Arco3d.Radius
         ' The value is the centerline arc length, |angle| × radius. For example, 90° at radius 40
         ' gives about 62.83.
@@ -831,7 +827,6 @@ Public Class LocalDimension
             delta_dir = Diameter_ud
         End If
 
-        Dim nChar As Integer = mText.TextString.Length
         Dim width As Double
         width = mText.TextString.Length * 0.75 * mText.Height
 

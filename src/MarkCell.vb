@@ -29,7 +29,6 @@ Public Class MarkCell
             mIsValid = False
             Return
         End If
-        Dim str As String = MarkNumber.ToString()
         Dim myMarkCellHeigth As Double
         myMarkCellHeigth = Options.Current.BendingSchedule.TableTextHeigh_ud(Options.Current.ScaleForBendingSchedule)
 

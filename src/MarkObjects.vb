@@ -90,8 +90,7 @@ Public Class MarkObjects
       Next
    End Sub
    Public Sub DrawMe(ByVal blockTableRecordName As String)
-      Dim db As Database = Database
-      Utility.AddToBTR(db, DBObjects, blockTableRecordName)
+      Utility.AddToBTR(Database, DBObjects, blockTableRecordName)
    End Sub
 
 End Class

@@ -74,29 +74,25 @@ Public Class Rebar
             ' Area scales with the square of the length factor. Example: a 10 mm diameter gives
             ' 78.54 mm²; converting to centimetres, the factor 0.1 squared is 0.01, giving 0.785
             ' cm².
-            Dim crossSectionDesired_ud = (Units.Convert(1, modelUnit, desiredUnit)) ^ 2 * CrossSection_ud
-            Return crossSectionDesired_ud
+            Return (Units.Convert(1, modelUnit, desiredUnit)) ^ 2 * CrossSection_ud
         End Get
     End Property
 
     Public ReadOnly Property Volume_ud As Double
         Get
-            Dim volume_ud_temp = CrossSection_ud * Length_ud
-            Return volume_ud_temp
+            Return CrossSection_ud * Length_ud
         End Get
     End Property
 
     Public ReadOnly Property Mass(modelUnits As Autodesk.AutoCAD.DatabaseServices.UnitsValue, massUnits As UnitsOfMass) As Double
         Get
-            Dim massValue As Double
             Dim conversion_factor_density_core = Units.Convert(1I, modelUnits, UnitsValue.Meters)
             Dim conversion_factor_output As Double = Units.Convert(1I, UnitsOfMass.Kilograms, massUnits)
             ' Volume_ud is in model units cubed. Cubing the length factor gives cubic metres, 7850
             ' turns that into kilograms, and the last factor converts to the output mass unit.
             ' Example in millimetres: diameter 10 and length 1000 give 78 540 mm³ = 7.854e-5 m³,
             ' about 0.617 kg.
-            massValue = conversion_factor_output * 7850 * conversion_factor_density_core ^ 3 * Volume_ud
-            Return massValue
+            Return conversion_factor_output * 7850 * conversion_factor_density_core ^ 3 * Volume_ud
         End Get
     End Property
 
@@ -640,7 +636,6 @@ Public Class Rebar
             Dim nextOrientation As Vector3d = currentPoint.GetVectorTo(newNodePoint3d).GetNormal
             Dim signedAngle_rad As Double = Utility.SignedAngleFromVaToVb(currentOrientation, nextOrientation)
 
-            Dim lunghezzaTrattoCorrente = myTrattoCorrente.Lunghezza
             Dim lunghezzaTrattoCorrenteOverruled = myOverruledTrattoCorrente.Lunghezza
             Dim remainingLength = currentPoint.DistanceTo(newNodePoint3d)
             Dim trim = Utility.GetBulgeDistanceForAngle(signedAngle_rad, bendingRadius_ud)
@@ -763,8 +758,6 @@ Public Class Rebar
         Dim scale As Double = myRebarXdataRebar.Scale
         Dim direction As Vector3d = myRebarXdataRebar.Direction
         Dim hideData = New HideData(myRebarXdataRebar.Hide45, myRebarXdataRebar.Hide90, myRebarXdataRebar.Hide135)
-        Dim specialEnd1Type = myRebarXdataRebar.SpecialEnd1Type
-        Dim SpecialEnd2Type = myRebarXdataRebar.SpecialEnd2Type
         ' Built as not overruling, so the BuildMe calls below insert the bends that the stored
         ' polyline leaves out.
         Dim newRebar As Rebar = New Rebar(myDatabase, mySection, direction, diameter_ud, False, modality, scale, hideData) With _

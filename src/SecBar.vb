@@ -235,13 +235,11 @@ Public Class SecBar
             Dim xda As New XdataSecBar
             xda.Read(pointWithXdata)
 
-            Dim SecBar As New SecBar(db,
-                                 pointWithXdata.Position,
-                                 xda.Direction,
-                                 xda.Diameter_ud,
-                                 False)
-
-            GetSecBar = SecBar
+            GetSecBar = New SecBar(db,
+                                   pointWithXdata.Position,
+                                   xda.Direction,
+                                   xda.Diameter_ud,
+                                   False)
 
         Else
 

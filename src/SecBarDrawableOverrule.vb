@@ -20,7 +20,7 @@ Public Class SecBarDrawableOverrule : Inherits DrawableOverrule
 
       For Each part As Entity In bar.DBObjects
         If Not part Is Nothing Then
-          CType(part, Drawable).WorldDraw(wd)
+          part.WorldDraw(wd)
         End If
       Next
 

@@ -145,8 +145,7 @@ Public Class SecBars : Implements IDisposable
             ' every bar would share StartPoint, which is why FixedSpacing forces a single bar
             ' in that case.
             Dim center = Me.StartPoint + (index - 1) * Spacing_ud * Direction
-            Dim SecBar As SecBar = New SecBar(Me.Database, center, Me.Direction, Me.Diameter_ud, False)
-            Me.List.Add(SecBar)
+            Me.List.Add(New SecBar(Me.Database, center, Me.Direction, Me.Diameter_ud, False))
         Next
     End Sub
 

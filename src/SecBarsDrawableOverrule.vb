@@ -21,7 +21,7 @@ Public Class SecBarsDrawableOverrule : Inherits DrawableOverrule
       For Each bar As SecBar In bars.List
         For Each part As Entity In bar.DBObjects
           If Not part Is Nothing Then
-            CType(part, Drawable).WorldDraw(wd)
+            part.WorldDraw(wd)
           End If
         Next
       Next

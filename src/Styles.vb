@@ -15,8 +15,7 @@ Friend Class Styles
         ''' </summary>
         Public Shared Function Id(database As Database) As ObjectId
             Using transaction = database.TransactionManager.StartTransaction
-                Dim target = transaction.GetObject(database.TextStyleTableId, 0)
-                Dim textStyleTable = TryCast(target, TextStyleTable)
+                Dim textStyleTable = TryCast(transaction.GetObject(database.TextStyleTableId, OpenMode.ForRead), TextStyleTable)
                 If textStyleTable.Has(TextStyle.Name) Then
                     Dim result = textStyleTable(TextStyle.Name)
                     transaction.Commit()

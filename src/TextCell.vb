@@ -20,7 +20,6 @@ Public Class TextCell
       End If
 
       Dim n As Integer = texts.Count
-      Dim c As Point3d = box.Center
       Dim points As List(Of Point3d) = New List(Of Point3d)
 
       'building text

@@ -234,8 +234,7 @@ Public Class Utility
             ' CurrentSpaceId follows whichever space is active when the call runs. There is no Try
             ' here, so exceptions reach the caller unwrapped, and the undisposed work is not
             ' committed.
-            Dim currentSpaceId As ObjectId = DBIn.CurrentSpaceId
-            Dim btCurrent As BlockTableRecord = CType(currentSpaceId.GetObject(OpenMode.ForWrite), BlockTableRecord)
+            Dim btCurrent As BlockTableRecord = CType(DBIn.CurrentSpaceId.GetObject(OpenMode.ForWrite), BlockTableRecord)
 
             For Each myentityIn As Entity In entitiesIn
                 btCurrent.AppendEntity(myentityIn)
@@ -279,8 +278,7 @@ Public Class Utility
         Dim myObjectIdCollection As New ObjectIdCollection
 
         Using tr As Transaction = DBIn.TransactionManager.StartTransaction
-            Dim currentSpaceId As ObjectId = DBIn.CurrentSpaceId
-            Dim btCurrent As BlockTableRecord = CType(currentSpaceId.GetObject(OpenMode.ForWrite), BlockTableRecord)
+            Dim btCurrent As BlockTableRecord = CType(DBIn.CurrentSpaceId.GetObject(OpenMode.ForWrite), BlockTableRecord)
 
             For Each myentityIn As Entity In entitiesIn
                 btCurrent.AppendEntity(myentityIn)
@@ -380,8 +378,7 @@ Public Class Utility
     Public Shared Function ToGlobal(ByVal myLocalPoint3d As Point3d, ByVal myDwg As Document) As Point3d
         ' CurrentUserCoordinateSystem maps UCS coordinates to world coordinates, so applying it
         ' turns a local point into a world point.
-        Dim myMatrix3d As Matrix3d = myDwg.Editor.CurrentUserCoordinateSystem
-        Return myLocalPoint3d.TransformBy(myMatrix3d)
+        Return myLocalPoint3d.TransformBy(myDwg.Editor.CurrentUserCoordinateSystem)
     End Function
     ''' <summary>
     ''' Returns a vector in the global COORDINATE SYSTEM that is @myLocalVector3d relative to the
@@ -393,8 +390,7 @@ Public Class Utility
     Public Shared Function ToGlobal(ByVal myLocalVector3d As Vector3d, ByVal myDwg As Document) As Vector3d
         ' Transforming a vector applies only the rotation and scale parts of the matrix, so the
         ' UCS origin has no effect.
-        Dim myMatrix3d As Matrix3d = myDwg.Editor.CurrentUserCoordinateSystem
-        Return myLocalVector3d.TransformBy(myMatrix3d)
+        Return myLocalVector3d.TransformBy(myDwg.Editor.CurrentUserCoordinateSystem)
     End Function
     ''' <summary>
     ''' Returns an angle in the global COORDINATE SYSTEM that is @myLocalAngle relative to the

@@ -166,8 +166,7 @@ Public Class XdataCall
 
         values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameCall)
 
-        Dim resBuf As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
-        line.XData = resBuf
+        line.XData = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
 
     End Sub
 End Class

@@ -93,9 +93,7 @@ Public Class XdataDimension
         Dim values(0) As Autodesk.AutoCAD.DatabaseServices.TypedValue
         values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameDimension)
 
-        Dim resBuf As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
-
-        dimen.XData = resBuf
+        dimen.XData = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
 
     End Sub
 

@@ -280,8 +280,7 @@ Public Class XdataMark
 
         values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameMark)
 
-        Dim resBuf As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
-        line.XData = resBuf
+        line.XData = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
     End Sub
 
 

@@ -109,8 +109,7 @@ Namespace Global.zalranex.AutoRebarX.PaletteX
         ''' </summary>
         Private Sub ReadStore()
             mReading = True
-            Dim bySize = CBool(Store.Get(Store.Item.BarSizeOrDiameter))
-            mBarSizeOrDiameter.Checked = bySize
+            mBarSizeOrDiameter.Checked = CBool(Store.Get(Store.Item.BarSizeOrDiameter))
             mBarSize.SelectedItem = CType(CInt(Store.Get(Store.Item.BarSize)), BarSize)
             mSection.Text = CDbl(Store.Get(Store.Item.Section)).ToString(Globalization.CultureInfo.InvariantCulture)
             mUnitSection.SelectedIndex = Array.FindIndex(UnitNames, Function(n) UnitsX.Parse(n) = CType(Store.Get(Store.Item.UnitSection), UnitsX.Length))
