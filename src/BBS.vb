@@ -473,8 +473,8 @@ Public Class BBS
             End If
             ' Diameter and length are converted from millimetres to metres before the factor is
             ' applied. The length already includes the bar count. For example, 10 mm bars
-            ' totalling 2000 mm give 24661.502 × 0.01² / 4 × 2 ≈ 1.233 kg.
-            lineData.Mass_kg = 24661.502330679876 * (lineData.Diameter_mm / 1000) ^ 2 / 4 * (length / 1000)
+            ' totalling 2000 mm give 7850 × π × 0.01² / 4 × 2 ≈ 1.233 kg.
+            lineData.Mass_kg = Constants.SteelWeight_kgm3 * Math.PI * (lineData.Diameter_mm / 1000) ^ 2 / 4 * (length / 1000)
 
             lineData.Notes = bbsinput.Mark.Notes
             lineDatas.Add(lineData)

@@ -11,8 +11,8 @@ Public Class CallPropertiesOverrule
 	Public Overrides Sub List(ByVal entity As Entity)
 		Dim xCall As New XdataCall()
 		xCall.Read(CType(entity, Line))
-		' Chr(13) & Chr(10) puts the handle on its own line under the heading.
-		Dim sCall As String = "               Call " & Chr(13) & Chr(10) & _
+		' vbCrLf puts the handle on its own line under the heading.
+		Dim sCall As String = "               Call " & vbCrLf & _
 			  "                   Handle: " & entity.Handle.ToString()
 		acApp.DocumentManager.MdiActiveDocument.Editor.WriteMessage(sCall)
 

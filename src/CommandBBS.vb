@@ -27,8 +27,7 @@ Public Class CommandBBS
    Protected Overrides Sub Implementation()
       Dim doc As Document = Application.DocumentManager.MdiActiveDocument
       Dim db As Database = doc.Database
-      ' Must match Constants.BBS_BTR_Name.
-      Dim btrName As String = "AutoRebar_BBS"
+      Dim btrName As String = Constants.BBS_BTR_Name
       AddBTR(db, btrName)
 
       ' The block reference is inserted only the first time. Later runs redraw the definition, so
@@ -102,7 +101,7 @@ Public Class CommandBBS
       If Inclusion = Include.All Then Return Nothing
       Dim res As PromptSelectionResult = doc.Editor.SelectImplied
       If res.Status <> PromptStatus.OK Then
-         Dim filter As New SelectionFilter({New TypedValue(DxfCode.Start, "LINE"), New TypedValue(1001, "AReb.Mark")})
+         Dim filter As New SelectionFilter({New TypedValue(DxfCode.Start, "LINE"), New TypedValue(DxfCode.ExtendedDataRegAppName, "AReb.Mark")})
          res = doc.Editor.GetSelection(New PromptSelectionOptions With {.MessageForAdding = "Select marks"}, filter)
       End If
       SelectionCancelled = res.Status <> PromptStatus.OK

@@ -275,13 +275,13 @@ Public Class CommandExplodeAll
 
             ' Get BTR
 
-            If Not blktbl.Has("AutoRebar_BBS") Then
+            If Not blktbl.Has(Constants.BBS_BTR_Name) Then
                 ' Nothing to do.
                 tr.Commit()
                 Exit Sub
             End If
 
-            Dim bid As ObjectIdCollection = CType(blktbl("AutoRebar_BBS").GetObject(OpenMode.ForRead), BlockTableRecord).GetBlockReferenceIds(False, False)
+            Dim bid As ObjectIdCollection = CType(blktbl(Constants.BBS_BTR_Name).GetObject(OpenMode.ForRead), BlockTableRecord).GetBlockReferenceIds(False, False)
 
             If bid.Count = 0 Then
                 tr.Commit()

@@ -671,7 +671,7 @@ Public Class EditorAutoRebar
         ' that carry the given extended data application name.
         Dim acTypedValue(1) As TypedValue
         acTypedValue(0) = New TypedValue(DxfCode.Start, typeName)
-        acTypedValue(1) = New TypedValue(1001, extendedDataAppName)
+        acTypedValue(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, extendedDataAppName)
 
         Dim filterlist As SelectionFilter
         filterlist = New SelectionFilter(acTypedValue)
@@ -836,17 +836,17 @@ Public Class EditorAutoRebar
 
         s(1) = New TypedValue(DxfCode.Operator, "<AND")
         s(2) = New TypedValue(DxfCode.Start, "LWPOLYLINE")
-        s(3) = New TypedValue(1001, "AReb.Rebar")
+        s(3) = New TypedValue(DxfCode.ExtendedDataRegAppName, "AReb.Rebar")
         s(4) = New TypedValue(DxfCode.Operator, "AND>")
 
         s(5) = New TypedValue(DxfCode.Operator, "<AND")
         s(6) = New TypedValue(DxfCode.Start, "LINE")
-        s(7) = New TypedValue(1001, "AReb.Mark")
+        s(7) = New TypedValue(DxfCode.ExtendedDataRegAppName, "AReb.Mark")
         s(8) = New TypedValue(DxfCode.Operator, "AND>")
 
         s(9) = New TypedValue(DxfCode.Operator, "<AND")
         s(10) = New TypedValue(DxfCode.Start, "LINE")
-        s(11) = New TypedValue(1001, "AReb.Call")
+        s(11) = New TypedValue(DxfCode.ExtendedDataRegAppName, "AReb.Call")
         s(12) = New TypedValue(DxfCode.Operator, "AND>")
         s(13) = New TypedValue(DxfCode.Operator, "OR>")
 

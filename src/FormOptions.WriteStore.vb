@@ -252,12 +252,12 @@ Partial Public Class FormOptions
 	''' <summary>
 	''' This handler, like the three below it, also listens to ComboBoxInchFractions, so changing
 	''' the inch format re-evaluates every imperial group. A fraction combo is usable only when
-	''' imperial display is on and the inch format index is 0. Its digits combo is always in the
+	''' imperial display is on and the inch format is Fractions. Its digits combo is always in the
 	''' opposite state, so exactly one of the two is enabled.
 	''' </summary>
 	Private Sub ImperialLocalDimensions_Changed(sender As Object, e As EventArgs) Handles ComboBoxInchFractions.SelectedIndexChanged, CheckBoxDisplayImperialLocalDimensions.CheckedChanged
 		ComboBoxLocalDimensionUnits.Enabled = Not CheckBoxDisplayImperialLocalDimensions.Checked
-		ComboBoxRebarDimensionFraction.Enabled = CheckBoxDisplayImperialLocalDimensions.Checked And ComboBoxInchFractions.SelectedIndex = 0
+		ComboBoxRebarDimensionFraction.Enabled = CheckBoxDisplayImperialLocalDimensions.Checked And ComboBoxInchFractions.SelectedIndex = ImperialFormat.InchFormat.Fractions
 		ComboBoxRebarDimensionDigits.Enabled = Not ComboBoxRebarDimensionFraction.Enabled
 	End Sub
 
@@ -266,19 +266,19 @@ Partial Public Class FormOptions
 	''' display is on.
 	''' </summary>
 	Private Sub ImperialTotalLength_Changed(sender As Object, e As EventArgs) Handles ComboBoxInchFractions.SelectedIndexChanged, CheckBoxDisplayImperialTotalLength.CheckedChanged
-		ComboBoxRebarLengthFraction.Enabled = CheckBoxDisplayImperialTotalLength.Checked And ComboBoxInchFractions.SelectedIndex = 0
+		ComboBoxRebarLengthFraction.Enabled = CheckBoxDisplayImperialTotalLength.Checked And ComboBoxInchFractions.SelectedIndex = ImperialFormat.InchFormat.Fractions
 		ComboBoxRebarTotalLengthDigits.Enabled = Not ComboBoxRebarLengthFraction.Enabled
 	End Sub
 
 	Private Sub ImperialSpacing_Changed(sender As Object, e As EventArgs) Handles ComboBoxInchFractions.SelectedIndexChanged, CheckBoxDisplayImperialSpacing.CheckedChanged
 		ComboBoxSpacingUnits.Enabled = Not CheckBoxDisplayImperialSpacing.Checked
-		ComboBoxSpacingFraction.Enabled = CheckBoxDisplayImperialSpacing.Checked And ComboBoxInchFractions.SelectedIndex = 0
+		ComboBoxSpacingFraction.Enabled = CheckBoxDisplayImperialSpacing.Checked And ComboBoxInchFractions.SelectedIndex = ImperialFormat.InchFormat.Fractions
 		ComboBoxSpacingDigits.Enabled = Not ComboBoxSpacingFraction.Enabled
 	End Sub
 
 	Private Sub ImperialRange_Changed(sender As Object, e As EventArgs) Handles ComboBoxInchFractions.SelectedIndexChanged, CheckBoxDisplayImperialRange.CheckedChanged
 		ComboBoxRangeUnits.Enabled = Not CheckBoxDisplayImperialRange.Checked
-		ComboBoxRangeFraction.Enabled = CheckBoxDisplayImperialRange.Checked And ComboBoxInchFractions.SelectedIndex = 0
+		ComboBoxRangeFraction.Enabled = CheckBoxDisplayImperialRange.Checked And ComboBoxInchFractions.SelectedIndex = ImperialFormat.InchFormat.Fractions
 		ComboBoxRangeDigits.Enabled = Not ComboBoxRangeFraction.Enabled
 	End Sub
 

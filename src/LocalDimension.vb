@@ -686,7 +686,7 @@ Public Class LocalDimension
         ' The width is only estimated, at 0.75 text heights per character scaled by WidthFactor.
         ' For example, 4 characters at height 2.5 give 7.5. Half of it, alpha, centres the text
         ' along the segment.
-        Dim width As Double = 0.75 * mText.TextString.Count * mText.WidthFactor * mTextHeight_ud
+        Dim width As Double = Constants.fontWidthFactor * mText.TextString.Count * mText.WidthFactor * mTextHeight_ud
         ' The gap from the centerline is half the bar diameter (zero in Thin modality) plus
         ' UnitarOffset text heights. For example, 16, 0.5 and 2.5 give 8 + 1.25 = 9.25.
         Dim heigth As Double = 0.5 * delta_dir + (mUnitarOffset * mTextHeight_ud)
@@ -828,7 +828,7 @@ Public Class LocalDimension
         End If
 
         Dim width As Double
-        width = mText.TextString.Length * 0.75 * mText.Height
+        width = mText.TextString.Length * Constants.fontWidthFactor * mText.Height
 
         Dim insertionPointText As Point3d
 

@@ -199,24 +199,24 @@ Public Class LocalDimensionList
             If TypeOf mySection Is CurvedSection Then
                 Dim mySectionL As CurvedSection = mySection
                 'Calculates the propert phrase modality
-                If mySectionL.Arco3d.Radius >= 1.1 * Options.Current.Rebar.BendingRadius_ud(mRebar.Diameter_ud) Then
+                If mySectionL.Arco3d.Radius >= Constants.toleranceRAL * Options.Current.Rebar.BendingRadius_ud(mRebar.Diameter_ud) Then
                     vm = zalranex.AutoRebar.LocalDimension.ViewModality.LengthAngleRadius
                 Else
                     'In case of a curve the calculated phrase modlity depends on the parameters passed to the options
                     Dim alpha As Double = Math.Abs(mySectionL.AngoloDiDeviazioneConSegno)
-                    If Utility.AreEquals(alpha, Math.PI / 4, Math.PI / 180) Then
+                    If Utility.AreEquals(alpha, Math.PI / 4, Constants.tolerance_rad) Then
                         If mHide.Hide45 Then
                             vm = zalranex.AutoRebar.LocalDimension.ViewModality.Hide
                         Else
                             vm = zalranex.AutoRebar.LocalDimension.ViewModality.AngleOnly
                         End If
-                    ElseIf Utility.AreEquals(alpha, Math.PI / 2, Math.PI / 180) Then
+                    ElseIf Utility.AreEquals(alpha, Math.PI / 2, Constants.tolerance_rad) Then
                         If mHide.Hide90 Then
                             vm = zalranex.AutoRebar.LocalDimension.ViewModality.Hide
                         Else
                             vm = zalranex.AutoRebar.LocalDimension.ViewModality.AngleOnly
                         End If
-                    ElseIf Utility.AreEquals(alpha, 3 * (Math.PI / 4), Math.PI / 180) Then
+                    ElseIf Utility.AreEquals(alpha, 3 * (Math.PI / 4), Constants.tolerance_rad) Then
                         If mHide.Hide135 Then
                             vm = zalranex.AutoRebar.LocalDimension.ViewModality.Hide
                         Else

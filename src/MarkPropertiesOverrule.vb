@@ -7,9 +7,9 @@ Public Class MarkPropertiesOverrule
 	Public Overrides Sub List(ByVal entity As Entity)
 		Dim xMark As New XdataMark()
 		xMark.Read(CType(entity, Line))
-		' MarkNumber comes from the mark's xdata. Chr(13) & Chr(10) puts the handle on a second
+		' MarkNumber comes from the mark's xdata. vbCrLf puts the handle on a second
 		' line.
-		Dim sMark As String = "               MARK " & CStr(xMark.MarkNumber) & Chr(13) & Chr(10) & _
+		Dim sMark As String = "               MARK " & CStr(xMark.MarkNumber) & vbCrLf & _
 			  "                   Handle: " & entity.Handle.ToString()
 		acApp.DocumentManager.MdiActiveDocument.Editor.WriteMessage(sMark)
 

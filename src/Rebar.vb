@@ -92,7 +92,7 @@ Public Class Rebar
             ' turns that into kilograms, and the last factor converts to the output mass unit.
             ' Example in millimetres: diameter 10 and length 1000 give 78 540 mm³ = 7.854e-5 m³,
             ' about 0.617 kg.
-            Return conversion_factor_output * 7850 * conversion_factor_density_core ^ 3 * Volume_ud
+            Return conversion_factor_output * Constants.SteelWeight_kgm3 * conversion_factor_density_core ^ 3 * Volume_ud
         End Get
     End Property
 

@@ -448,7 +448,7 @@ Public Class Utility
     Public Shared Function UcsAngle(ByVal myDocument As Document) As Double
         ' The angle of Database.Ucsxdir from world X, in [0, 2π). Example: Ucsxdir = (0,1,0) gives
         ' π/2.
-        Return AngleFromVaToVb(New Vector3d(1.0, 0.0, 0.0),
+        Return AngleFromVaToVb(Vector3d.XAxis,
                                myDocument.Database.Ucsxdir)
     End Function
 
@@ -1142,7 +1142,7 @@ Public Class Utility
             ' line from the center to it would have no direction. In that case the perpendicular
             ' to the chord through the center is used instead. Otherwise the line through the
             ' center and the chord midpoint crosses the arc at its middle.
-            If Math.Abs(Math.Abs(arco.StartAngle - arco.EndAngle) - Math.PI) < 0.0031415926535897933 Then
+            If Math.Abs(Math.Abs(arco.StartAngle - arco.EndAngle) - Math.PI) < Constants.AngleTolerance Then
                 'Nel caso in cui l'angolo compreso tra le estremità supera i 180° va a prendere il punto
                 'di intersezione tra il symmetricline Start-End e l'arco
                 Dim vettore3d As Vector3d = segmento.StartPoint.GetVectorTo(segmento.EndPoint).GetPerpendicularVector

@@ -111,14 +111,14 @@ Public Class XdataCall
         Dim values() As Autodesk.AutoCAD.DatabaseServices.TypedValue = resBuf.AsArray()
         ' The flags are stored under code 1071 and become Booleans here by implicit conversion, so
         ' any nonzero value reads as True.
-        DisplayD = values(1).Value
-        DisplayN = values(2).Value
-        DisplayL = values(3).Value
-        DisplayE = values(4).Value
-        DisplayNotes = values(5).Value
+        DisplayD = values(IndiceXdataCall.DisplayD).Value
+        DisplayN = values(IndiceXdataCall.DisplayN).Value
+        DisplayL = values(IndiceXdataCall.DisplayL).Value
+        DisplayE = values(IndiceXdataCall.DisplayE).Value
+        DisplayNotes = values(IndiceXdataCall.DisplayNotes).Value
         ' The handle is stored as its hex text, so it is parsed back as hex: "1A3" gives 419.
-        MarkHandle = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(values(6).Value.ToString, NumberStyles.HexNumber))
-        Scale = (values(7).Value)
+        MarkHandle = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(values(IndiceXdataCall.MarkHandle).Value.ToString, NumberStyles.HexNumber))
+        Scale = (values(IndiceXdataCall.Scale).Value)
 
         Return True
 
@@ -133,14 +133,14 @@ Public Class XdataCall
             ' VB array bounds are upper indexes, so values(numOfFixedFields) holds 8 slots, 0 to
             ' 7.
             Dim values(numOfFixedFields) As Autodesk.AutoCAD.DatabaseServices.TypedValue
-            values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameCall)
-            values(1) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, DisplayD)
-            values(2) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, DisplayN)
-            values(3) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, DisplayL)
-            values(4) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, DisplayE)
-            values(5) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, DisplayNotes)
-            values(6) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1005, MarkHandle.ToString)
-            values(7) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1040, Scale)
+            values(IndiceXdataCall.AppName) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, XdataAppNameCall)
+            values(IndiceXdataCall.DisplayD) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, DisplayD)
+            values(IndiceXdataCall.DisplayN) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, DisplayN)
+            values(IndiceXdataCall.DisplayL) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, DisplayL)
+            values(IndiceXdataCall.DisplayE) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, DisplayE)
+            values(IndiceXdataCall.DisplayNotes) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, DisplayNotes)
+            values(IndiceXdataCall.MarkHandle) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataHandle, MarkHandle.ToString)
+            values(IndiceXdataCall.Scale) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataReal, Scale)
 
             Dim resBuf As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
 
@@ -164,7 +164,7 @@ Public Class XdataCall
 
         Dim values(0) As Autodesk.AutoCAD.DatabaseServices.TypedValue
 
-        values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameCall)
+        values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, XdataAppNameCall)
 
         line.XData = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
 

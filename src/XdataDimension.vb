@@ -71,9 +71,9 @@ Public Class XdataDimension
             ' values(n) holds n + 1 slots: the name plus one per handle. For example, 3 handles
             ' fill slots 0 to 3.
             Dim values(n) As Autodesk.AutoCAD.DatabaseServices.TypedValue
-            values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameDimension)
+            values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, XdataAppNameDimension)
             For i As Integer = 1 To n
-                values(i) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1005, LinkedHandles(i - 1).ToString)
+                values(i) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataHandle, LinkedHandles(i - 1).ToString)
             Next
 
 
@@ -91,7 +91,7 @@ Public Class XdataDimension
     ''' </summary>
     Public Sub Clear(ByVal dimen As Autodesk.AutoCAD.DatabaseServices.Dimension)
         Dim values(0) As Autodesk.AutoCAD.DatabaseServices.TypedValue
-        values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameDimension)
+        values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, XdataAppNameDimension)
 
         dimen.XData = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
 

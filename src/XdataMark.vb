@@ -187,21 +187,21 @@ Public Class XdataMark
         tvCount = values.Count
 
 
-        MarkNumber = (values(1).Value)
+        MarkNumber = (values(IndiceXdataMark.MarkNumber).Value)
 
         ' Rebar handles are stored as hex text and parsed back as hex, like the dimension handle.
-        RebarHandle1 = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(values(2).Value.ToString, NumberStyles.HexNumber))
+        RebarHandle1 = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(values(IndiceXdataMark.RebarHandle1).Value.ToString, NumberStyles.HexNumber))
         ' Stored under code 1071, so any nonzero value reads as True.
-        IsVariable = (values(3).Value)
-        RebarHandle2 = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(values(4).Value.ToString, NumberStyles.HexNumber))
-        Description = (values(5).Value).ToString
-        Scale = (values(6).Value)
-        n = (values(7).Value)
-        a = (values(8).Value)
-        b = (values(9).Value)
-        Spacing_ud = (values(10).Value)
-        IsconnectedToDimension = (values(11).Value)
-        Extension_ud = (values(12).Value)
+        IsVariable = (values(IndiceXdataMark.IsVariable).Value)
+        RebarHandle2 = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(values(IndiceXdataMark.RebarHandle2).Value.ToString, NumberStyles.HexNumber))
+        Description = (values(IndiceXdataMark.Description).Value).ToString
+        Scale = (values(IndiceXdataMark.Scale).Value)
+        n = (values(IndiceXdataMark.n).Value)
+        a = (values(IndiceXdataMark.a).Value)
+        b = (values(IndiceXdataMark.b).Value)
+        Spacing_ud = (values(IndiceXdataMark.Spacing).Value)
+        IsconnectedToDimension = (values(IndiceXdataMark.IsConnectedToDimension).Value)
+        Extension_ud = (values(IndiceXdataMark.Extension).Value)
         ' numOfFixedFields is both the number of fixed slots after the name and the index of the
         ' last of them.
         DimensionHandle = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(values(numOfFixedFields).Value.ToString, NumberStyles.HexNumber))
@@ -236,27 +236,27 @@ Public Class XdataMark
             Dim n As Integer = LinkedHandles.Count
             ' The upper bound 13 + n gives 14 fixed slots plus one slot per linked handle.
             Dim values(numOfFixedFields + n) As Autodesk.AutoCAD.DatabaseServices.TypedValue
-            values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameMark)
-            values(1) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, MarkNumber)
-            values(2) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1005, RebarHandle1.ToString)
-            values(3) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, IsVariable)
-            values(4) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1005, RebarHandle2.ToString)
-            values(5) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1000, Description)
-            values(6) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1040, Scale)
+            values(IndiceXdataMark.AppName) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, XdataAppNameMark)
+            values(IndiceXdataMark.MarkNumber) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, MarkNumber)
+            values(IndiceXdataMark.RebarHandle1) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataHandle, RebarHandle1.ToString)
+            values(IndiceXdataMark.IsVariable) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, IsVariable)
+            values(IndiceXdataMark.RebarHandle2) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataHandle, RebarHandle2.ToString)
+            values(IndiceXdataMark.Description) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataAsciiString, Description)
+            values(IndiceXdataMark.Scale) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataReal, Scale)
             ' _n is the property's field here. A plain n would write the linked-handle count
             ' instead.
-            values(7) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, _n)
-            values(8) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, _a)
-            values(9) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, _b)
-            values(10) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1040, Spacing_ud)
-            values(11) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1071, IsconnectedToDimension)
-            values(12) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1040, Extension_ud)
+            values(IndiceXdataMark.n) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, _n)
+            values(IndiceXdataMark.a) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, _a)
+            values(IndiceXdataMark.b) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, _b)
+            values(IndiceXdataMark.Spacing) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataReal, Spacing_ud)
+            values(IndiceXdataMark.IsConnectedToDimension) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataInteger32, IsconnectedToDimension)
+            values(IndiceXdataMark.Extension) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataReal, Extension_ud)
             ' Always written at index numOfFixedFields, even when IsconnectedToDimension is False,
             ' because Read parses a handle from that slot unconditionally.
-            values(numOfFixedFields) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1005, DimensionHandle.ToString)
+            values(numOfFixedFields) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataHandle, DimensionHandle.ToString)
 
             For i As Integer = 1 To n
-                values(numOfFixedFields + i) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1005, LinkedHandles(i - 1).ToString)
+                values(numOfFixedFields + i) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataHandle, LinkedHandles(i - 1).ToString)
             Next
 
 
@@ -278,7 +278,7 @@ Public Class XdataMark
 
         Dim values(0) As Autodesk.AutoCAD.DatabaseServices.TypedValue
 
-        values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, XdataAppNameMark)
+        values(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataRegAppName, XdataAppNameMark)
 
         line.XData = New Autodesk.AutoCAD.DatabaseServices.ResultBuffer(values)
     End Sub

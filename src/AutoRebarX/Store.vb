@@ -364,7 +364,7 @@ Namespace Global.zalranex.AutoRebarX
             Define(Item.SpacingDigits, 0, 2)
             Define(Item.RangeDigits, 0, 2)
             Define(Item.SingleRebarMassDigits, 2, 2)
-            Define(Item.InchFractions, 0)
+            Define(Item.InchFractions, CInt(ImperialFormat.InchFormat.Fractions))
             Define(Item.ImperialLocalDimensionPrecision, ImperialFormat.Precision.second)
             Define(Item.ImperialTotalLengthPrecision, ImperialFormat.Precision.second)
             Define(Item.ImperialSpacingPrecision, ImperialFormat.Precision.second)

@@ -10,7 +10,7 @@ Namespace Global.zalranex.AutoRebarX
         ''' loop and a spiral also carry the bar's name, so their own names come first.
         ''' </summary>
         Private Shared ReadOnly EditableAppNames As String() = {
-            Xdata.XdataStirrupX.XdataAppNameStirrup, "AReb.Loop", "AReb.Spiral",
+            Xdata.XdataStirrupX.XdataAppNameStirrup, Xdata.XdataLoopX.XdataAppNameLoop, Xdata.XdataSpiralX.XdataAppNameSpiral,
             XdataAutoRebar.XdataAppNameRebar,
             XdataAutoRebar.XdataAppNameMark,
             XdataAutoRebar.XdataAppNameCall,

@@ -66,8 +66,8 @@ Public Class Commands2
                 myReference = CType(myTrans.GetObject(myObjId, OpenMode.ForWrite), AttributeReference)
                 ' Attach some dummy XData
                 Using myResBuf As New ResultBuffer( _
-                            New TypedValue(1001, mXdataName), _
-                            New TypedValue(1000, "Dummy text"))
+                            New TypedValue(DxfCode.ExtendedDataRegAppName, mXdataName), _
+                            New TypedValue(DxfCode.ExtendedDataAsciiString, "Dummy text"))
                     ' Replaces only this application's XData group. The filter checks only that
                     ' the group exists, not the dummy text.
                     myReference.XData = myResBuf
@@ -118,7 +118,7 @@ Public Class Commands2
                 myReference = CType(myTrans.GetObject(myObjId, OpenMode.ForWrite), AttributeReference)
                 ' XData with the application name only removes the overrule XData
                 Using myResBuf As New ResultBuffer( _
-                            New TypedValue(1001, mXdataName))
+                            New TypedValue(DxfCode.ExtendedDataRegAppName, mXdataName))
                     myReference.XData = myResBuf
                 End Using
             Next

@@ -453,7 +453,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return If(group Is Nothing, Nothing, New ResultBuffer(group.ToArray()))
         End Function
         Friend Function HasXData(applicationName As String) As Boolean
-            Return mXData.Any(Function(tv) tv.TypeCode = 1001 AndAlso String.Equals(CStr(tv.Value), applicationName, StringComparison.OrdinalIgnoreCase))
+            Return mXData.Any(Function(tv) tv.TypeCode = DxfCode.ExtendedDataRegAppName AndAlso String.Equals(CStr(tv.Value), applicationName, StringComparison.OrdinalIgnoreCase))
         End Function
         Private Shared Function SameApp(group As List(Of TypedValue), app As String) As Boolean
             Return String.Equals(CStr(group(0).Value), app, StringComparison.OrdinalIgnoreCase)
@@ -462,8 +462,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private Shared Function Groups(values As TypedValue()) As List(Of List(Of TypedValue))
             Dim result As New List(Of List(Of TypedValue))
             For Each tv In values
-                If tv.TypeCode = 1001 Then
-                    result.Add(New List(Of TypedValue) From {New TypedValue(1001, CStr(tv.Value))})
+                If tv.TypeCode = DxfCode.ExtendedDataRegAppName Then
+                    result.Add(New List(Of TypedValue) From {New TypedValue(DxfCode.ExtendedDataRegAppName, CStr(tv.Value))})
                 ElseIf result.Count > 0 Then
                     result(result.Count - 1).Add(tv)
                 End If

@@ -527,7 +527,7 @@ Namespace Autodesk.AutoCAD.EditorInput
             While i < items.Length
                 Dim tv = items(i)
                 i += 1
-                If tv.TypeCode = -4 Then
+                If tv.TypeCode = DxfCode.Operator Then
                     Dim word = CStr(tv.Value).Trim().ToUpperInvariant()
                     If Not word.StartsWith("<") Then Exit While
                     results.Add(Evaluate(ent, items, i, word.Substring(1)))
@@ -544,8 +544,8 @@ Namespace Autodesk.AutoCAD.EditorInput
         Private Shared Function Test(ent As Entity, tv As TypedValue) As Boolean
             Dim patterns = CStr(tv.Value).Split(","c).Select(Function(s) s.Trim().ToUpperInvariant())
             Select Case tv.TypeCode
-                Case 0 : Return patterns.Any(Function(s) RXObject.GetClass(ent.GetType()).DxfName.ToUpperInvariant() Like s)
-                Case 1001 : Return patterns.Any(Function(s) If(s = "*", ent.XData IsNot Nothing, ent.GetXDataForApplication(s) IsNot Nothing))
+                Case DxfCode.Start : Return patterns.Any(Function(s) RXObject.GetClass(ent.GetType()).DxfName.ToUpperInvariant() Like s)
+                Case DxfCode.ExtendedDataRegAppName : Return patterns.Any(Function(s) If(s = "*", ent.XData IsNot Nothing, ent.GetXDataForApplication(s) IsNot Nothing))
                 Case Else : Return True
             End Select
         End Function
