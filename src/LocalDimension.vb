@@ -684,13 +684,13 @@ Public Class LocalDimension
         mText.Rotation = dirRot
 
         ' The width is only estimated, at 0.75 text heights per character scaled by WidthFactor.
-        ' For example, 4 characters at height 2.5 give 7.5. Half of it, alpha, centres the text
-        ' along the segment.
+        ' For example, 4 characters at height 2.5 give 7.5. Half of it centres the text along the
+        ' segment.
         Dim width As Double = Constants.fontWidthFactor * mText.TextString.Count * mText.WidthFactor * mTextHeight_ud
         ' The gap from the centerline is half the bar diameter (zero in Thin modality) plus
         ' UnitarOffset text heights. For example, 16, 0.5 and 2.5 give 8 + 1.25 = 9.25.
-        Dim heigth As Double = 0.5 * delta_dir + (mUnitarOffset * mTextHeight_ud)
-        Dim alpha As Double = 0.5 * width
+        Dim gap As Double = 0.5 * delta_dir + (mUnitarOffset * mTextHeight_ud)
+        Dim halfWidth As Double = 0.5 * width
 
         Dim offset As Vector3d
 
@@ -698,18 +698,18 @@ Public Class LocalDimension
             Case SideLR.Left
                 Select Case mSideAB
                     Case SideAB.above
-                        offset = (heigth * versoreDestro) - (alpha * tangenteUnitaria)
+                        offset = (gap * versoreDestro) - (halfWidth * tangenteUnitaria)
                     Case SideAB.below
                         ' When the text is flipped, its body lies on the other side of the
                         ' baseline. One extra text height keeps the same clear gap from the bar.
-                        offset = ((heigth + mTextHeight_ud) * versoreDestro) + (alpha * tangenteUnitaria)
+                        offset = ((gap + mTextHeight_ud) * versoreDestro) + (halfWidth * tangenteUnitaria)
                 End Select
             Case SideLR.Right
                 Select Case mSideAB
                     Case SideAB.above
-                        offset = (heigth * versoreSinistro) + (alpha * tangenteUnitaria)
+                        offset = (gap * versoreSinistro) + (halfWidth * tangenteUnitaria)
                     Case SideAB.below
-                        offset = ((heigth + mTextHeight_ud) * versoreSinistro) - (alpha * tangenteUnitaria)
+                        offset = ((gap + mTextHeight_ud) * versoreSinistro) - (halfWidth * tangenteUnitaria)
                 End Select
         End Select
 

@@ -722,7 +722,7 @@ Public Class Mark
     ''' </summary>
     ''' <param name="doc"></param>
     ''' <returns>Returns a list with Mark numbers</returns>
-    Public Shared Function GestListOfMarkNumbers(ByVal doc As Document) As List(Of Integer)
+    Public Shared Function GetListOfMarkNumbers(ByVal doc As Document) As List(Of Integer)
         ' An empty list is returned when the selection does not succeed, for example when the
         ' drawing has no marks. Duplicate numbers are kept, and the list is sorted ascending.
         Dim res As PromptSelectionResult = EditorAutoRebar.SelectAllMarks(doc)
@@ -747,7 +747,7 @@ Public Class Mark
 
     Public Shared Function GetFreeMarkNumber(ByVal doc As Document, startingNumber As Integer) As Integer
         'Get number of selected marks.
-        Dim listOfNumbers As List(Of Integer) = GestListOfMarkNumbers(doc)
+        Dim listOfNumbers As List(Of Integer) = GetListOfMarkNumbers(doc)
         'Adjust newNumber to a value that does not exists
         Dim newNumber As Int32 = startingNumber
         ' Linear scan upward from startingNumber. Example: existing numbers {1, 2, 3, 5} with

@@ -20,7 +20,7 @@ Namespace Global.zalranex.AutoRebarX.Commands
 
         Protected Overrides Sub Implementation()
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-            Dim numbers As List(Of Integer) = Mark.GestListOfMarkNumbers(doc).Distinct().ToList()
+            Dim numbers As List(Of Integer) = Mark.GetListOfMarkNumbers(doc).Distinct().ToList()
             Dim count As Integer
             Dim res = EditorAutoRebar.SelectAllMarks(doc)
             If res.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then

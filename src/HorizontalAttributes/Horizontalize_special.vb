@@ -6,7 +6,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.ApplicationServices.Core.Application
 
 Namespace HorizontalAttributes
-Public Class Commands2
+Public Class CommandsSelective
 
     ''' <summary>
     ''' Used as the registered application name, the XData group name and the overrule filter. All
