@@ -1,5 +1,5 @@
 ''' <summary>
-''' Edit (J17): each AutoRebar object opens its editor, OK writes the edited values to it and it is
+''' Edit: each AutoRebar object opens its editor, OK writes the edited values to it and it is
 ''' redrawn with them; anything else goes to AutoCAD's own commands.
 ''' </summary>
 Public Class EditTests

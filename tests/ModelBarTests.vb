@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 11's bars from the model classes, run through the host by their Commands.vb names:
+''' The bars built on the model classes, run through the host by their Commands.vb names:
 ''' offRebar, Stirrup, offStirrup, Crosstie, Crosshair, the Crosshairs rows and LinkCrosshairs;
 ''' then the rules they rest on. Marks are made by "Mark" (Select rebar, insertion point, end
 ''' point), schedules by "BBS"; settings are changed in arSettings.

@@ -5,10 +5,10 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 
 ''' <summary>
-''' What the scripts of NewCommandsTests need that no command of the plug-in does: a bar as the
+''' What the scripts of AutoRebarXCommandsTests need that no command of the plug-in does: a bar as the
 ''' first release wrote it (its xdata without the last six fields, as a drawing saved then holds it).
 ''' </summary>
-Public Class NewCommandsFixtures
+Public Class AutoRebarXCommandsFixtures
 
     <CommandMethod("OldLayout")>
     Public Sub OldLayout()
@@ -25,10 +25,11 @@ Public Class NewCommandsFixtures
 End Class
 
 ''' <summary>
-''' Issue 12's commands through the host, by their Commands.vb names. In a new drawing the first
-''' object drawn gets handle 17. Settings are changed in arSettings, marks' numbers in Edit.
+''' The commands of zalranex.AutoRebarX.Commands through the host, by their Commands.vb names. In
+''' a new drawing the first object drawn gets handle 17. Settings are changed in arSettings, marks'
+''' numbers in Edit.
 ''' </summary>
-Public Class NewCommandsTests
+Public Class AutoRebarXCommandsTests
     Inherits SettingsRestored
 
     Private Shared ReadOnly TwoMarkedBars As String() = {"Rebar", "16", "0,0", "1000,0", "", "Rebar", "16", "0,500", "1000,500", "",
